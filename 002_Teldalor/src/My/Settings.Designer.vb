@@ -5,12 +5,12 @@ Option Explicit On
 Namespace My
     
     <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("Microsoft.VisualStudio.Editors.SettingsDesigner.SettingsSingleFileGenerator", "12.0.0.0")>  _
-    Friend NotInheritable Class Settings
+    Partial Friend NotInheritable Class MySettings
         Inherits Global.System.Configuration.ApplicationSettingsBase
         
-        Private Shared defaultInstance As Settings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New Settings()),Settings)
+        Private Shared defaultInstance As MySettings = CType(Global.System.Configuration.ApplicationSettingsBase.Synchronized(New MySettings()),MySettings)
         
-        Public Shared ReadOnly Property [Default]() As Settings
+        Public Shared ReadOnly Property [Default]() As MySettings
             Get
                 Return defaultInstance
             End Get
@@ -418,4 +418,13 @@ Namespace My
         Private Sub SettingsSavingEventHandler(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
         End Sub
     End Class
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
+    Friend Module MySettingsProperty
+        Friend ReadOnly Property Settings() As Global.Teldalor.My.MySettings
+            Get
+                Return Global.Teldalor.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace

@@ -9,20 +9,19 @@ Namespace My.Resources
     '''</summary>
     <Global.System.CodeDom.Compiler.GeneratedCodeAttribute("System.Resources.Tools.StronglyTypedResourceBuilder", "4.0.0.0"), _
      Global.System.Diagnostics.DebuggerNonUserCodeAttribute()> _
-    Friend Class Resources
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
+    Friend Module Resources
 
-        Private Shared resourceMan As Global.System.Resources.ResourceManager
+        Private resourceMan As Global.System.Resources.ResourceManager
 
-        Private Shared resourceCulture As Global.System.Globalization.CultureInfo
+        Private resourceCulture As Global.System.Globalization.CultureInfo
 
-        Friend Sub New()
-        End Sub
 
         '''<summary>
         '''  傳回這個類別使用的快取的 ResourceManager 執行個體。
         '''</summary>
         <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
-        Friend Shared ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
+        Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
             Get
                 If Object.ReferenceEquals(resourceMan, Nothing) Then
                     Dim temp As Global.System.Resources.ResourceManager = New Global.System.Resources.ResourceManager("Teldalor.Properties.Resources", GetType(Resources).Assembly)
@@ -37,7 +36,7 @@ Namespace My.Resources
         '''  使用這個強型別資源類別的資源查閱。
         '''</summary>
         <Global.System.ComponentModel.EditorBrowsableAttribute(Global.System.ComponentModel.EditorBrowsableState.Advanced)> _
-        Friend Shared Property Culture() As Global.System.Globalization.CultureInfo
+        Friend Property Culture() As Global.System.Globalization.CultureInfo
             Get
                 Return resourceCulture
             End Get
@@ -49,7 +48,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property A1() As System.Drawing.Bitmap
+        Friend ReadOnly Property A1() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("A1", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -59,7 +58,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property A2() As System.Drawing.Bitmap
+        Friend ReadOnly Property A2() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("A2", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -69,7 +68,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property A3() As System.Drawing.Bitmap
+        Friend ReadOnly Property A3() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("A3", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -79,7 +78,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property A4() As System.Drawing.Bitmap
+        Friend ReadOnly Property A4() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("A4", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -89,7 +88,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property A5() As System.Drawing.Bitmap
+        Friend ReadOnly Property A5() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("A5", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -99,7 +98,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property B1() As System.Drawing.Bitmap
+        Friend ReadOnly Property B1() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("B1", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -109,7 +108,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property B2() As System.Drawing.Bitmap
+        Friend ReadOnly Property B2() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("B2", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -119,7 +118,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property B3() As System.Drawing.Bitmap
+        Friend ReadOnly Property B3() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("B3", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -129,7 +128,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property B4() As System.Drawing.Bitmap
+        Friend ReadOnly Property B4() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("B4", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -139,7 +138,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property B5() As System.Drawing.Bitmap
+        Friend ReadOnly Property B5() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("B5", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -149,7 +148,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_AddNew() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_AddNew() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_AddNew", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -159,7 +158,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_AddNew_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_AddNew_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_AddNew_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -169,7 +168,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_AddNew_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_AddNew_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_AddNew_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -179,7 +178,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Back() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Back() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Back", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -189,7 +188,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Back_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Back_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Back_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -199,7 +198,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Back_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Back_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Back_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -209,7 +208,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Cancel() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Cancel() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Cancel", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -219,7 +218,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Cancel_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Cancel_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Cancel_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -229,7 +228,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Cancel_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Cancel_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Cancel_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -239,7 +238,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Close() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Close() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Close", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -249,7 +248,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Close_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Close_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Close_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -259,7 +258,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Close_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Close_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Close_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -269,7 +268,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Del() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Del() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Del", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -279,7 +278,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Del_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Del_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Del_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -289,7 +288,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Del_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Del_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Del_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -299,7 +298,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Down() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Down() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Down", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -309,7 +308,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Down_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Down_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Down_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -319,7 +318,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Down_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Down_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Down_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -329,7 +328,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Edit() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Edit() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Edit", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -339,7 +338,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Edit_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Edit_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Edit_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -349,7 +348,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Edit_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Edit_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Edit_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -359,7 +358,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Min() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Min() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Min", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -369,7 +368,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Min_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Min_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Min_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -379,7 +378,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Min_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Min_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Min_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -389,7 +388,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Next() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Next() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Next", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -399,7 +398,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Next_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Next_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Next_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -409,7 +408,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Next_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Next_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Next_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -419,7 +418,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_OK() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_OK() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_OK", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -429,7 +428,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_OK_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_OK_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_OK_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -439,7 +438,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_OK_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_OK_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_OK_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -449,7 +448,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Save() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Save() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Save", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -459,7 +458,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Save_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Save_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Save_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -469,7 +468,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_Save_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_Save_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_Save_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -479,7 +478,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_View() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_View() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_View", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -489,7 +488,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_View_Enter() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_View_Enter() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_View_Enter", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -499,7 +498,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property Button_View_Select() As System.Drawing.Bitmap
+        Friend ReadOnly Property Button_View_Select() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("Button_View_Select", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -509,7 +508,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property MainForm() As System.Drawing.Bitmap
+        Friend ReadOnly Property MainForm() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("MainForm", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -519,7 +518,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property pop_window() As System.Drawing.Bitmap
+        Friend ReadOnly Property pop_window() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("pop_window", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
@@ -529,7 +528,7 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (圖示) 的型別 System.Drawing.Icon。
         '''</summary>
-        Friend Shared ReadOnly Property Teldalor_Desktop_() As System.Drawing.Icon
+        Friend ReadOnly Property Teldalor_Desktop_() As System.Drawing.Icon
             Get
                 Dim obj As Object = ResourceManager.GetObject("Teldalor_Desktop_", resourceCulture)
                 Return CType(obj,System.Drawing.Icon)
@@ -539,11 +538,11 @@ Namespace My.Resources
         '''<summary>
         '''  查詢類似 (繪示) 的型別 System.Drawing.Bitmap。
         '''</summary>
-        Friend Shared ReadOnly Property welcome() As System.Drawing.Bitmap
+        Friend ReadOnly Property welcome() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("welcome", resourceCulture)
                 Return CType(obj,System.Drawing.Bitmap)
             End Get
         End Property
-    End Class
+    End Module
 End Namespace
