@@ -323,7 +323,7 @@ Public Class BGDataList
                         sData &= UserName & sDelimiter
                         ' Takes the date back from the cell's DateTime and formats it with the
                         ' same sDateFormat the grid uses.
-                        sData &= DateFormat(PublicFunction.DateTime2String_Date(CDate(BGDataGridView1.Rows(i).Cells("MR_Date").Value)), MainForm.sDateFormat) & sDelimiter
+                        sData &= PublicFunction.DateFormat(PublicFunction.DateTime2String_Date(CDate(BGDataGridView1.Rows(i).Cells("MR_Date").Value)), MainForm.sDateFormat) & sDelimiter
                         sData &= BGDataGridView1.Rows(i).Cells("MR_Time").Value.ToString & sDelimiter
 
                         sData &= BGDataGridView1.Rows(i).Cells("MR_ParameterType").Value.ToString.Trim & sDelimiter

@@ -268,7 +268,7 @@ Public Class BPDataList
                             str &= UserName & sDelimiter
                             ' DirectCast requires a Date in the cell, which holds because
                             ' Apply_Data adds MDate as a Date, not a string.
-                            str &= DateFormat(DateTime2String_Date(DirectCast(BPDataGridView1.Rows(iRec).Cells("MR_Date").Value, Date)), MainForm.sDateFormat) & sDelimiter
+                            str &= PublicFunction.DateFormat(DateTime2String_Date(DirectCast(BPDataGridView1.Rows(iRec).Cells("MR_Date").Value, Date)), MainForm.sDateFormat) & sDelimiter
                             str &= BPDataGridView1.Rows(iRec).Cells("MR_Time").Value.ToString & sDelimiter
                             str &= BPDataGridView1.Rows(iRec).Cells("MR_Value1").Value.ToString & sDelimiter
                             str &= BPDataGridView1.Rows(iRec).Cells("MR_Value2").Value.ToString & sDelimiter
@@ -296,7 +296,7 @@ Public Class BPDataList
                             str = String.Empty
                             str &= "=" & Chr(34) & UserID & Chr(34) & sDelimiter
                             str &= "=" & Chr(34) & UserName & Chr(34) & sDelimiter
-                            str &= "=" & Chr(34) & DateFormat(DateTime2String_Date(DirectCast(BPDataGridView1.Rows(iRec).Cells("MR_Date").Value, Date)), MainForm.sDateFormat) & Chr(34) & sDelimiter
+                            str &= "=" & Chr(34) & PublicFunction.DateFormat(DateTime2String_Date(DirectCast(BPDataGridView1.Rows(iRec).Cells("MR_Date").Value, Date)), MainForm.sDateFormat) & Chr(34) & sDelimiter
                             str &= "=" & Chr(34) & BPDataGridView1.Rows(iRec).Cells("MR_Time").Value.ToString & Chr(34) & sDelimiter
                             str &= "=" & Chr(34) & BPDataGridView1.Rows(iRec).Cells("MR_Value1").Value.ToString & Chr(34) & sDelimiter
                             str &= "=" & Chr(34) & BPDataGridView1.Rows(iRec).Cells("MR_Value2").Value.ToString & Chr(34) & sDelimiter

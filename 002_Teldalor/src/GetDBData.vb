@@ -746,6 +746,15 @@ Public Class GetDBData
         HCT_Gen = 33
         HCT_AC = 34
         HCT_PC = 35
+        Unit_Gloc = Glucose
+        Unit_Keto = Ketone
+        Unit_CHOL = CHOL
+        Unit_UA = UA
+        Unit_Lactate = Lactate
+        Unit_Hb = Hb
+        Unit_HbA1c = HCT
+        Unit_SBP = BP
+        Unit_Thermo = Thermo
     End Enum
 
     Friend Structure Meter_Measure

@@ -3291,6 +3291,12 @@ NotInheritable Class PublicFunction
         BP = 1
         IRT = 2
         Is2in1 = 3
+        BG = 0
+        _BP_Self = 1
+        PressureType = 1
+        BP1_Sys_Target = 9
+        BP1_Dia_Target = 10
+        BP1_HR_Target = 11
     End Enum
     ''' <summary>
     ''' The values are distinct powers of two, so supported units can be combined and tested as a
@@ -3410,6 +3416,87 @@ NotInheritable Class PublicFunction
         Height1
         Height2
         Weight
+    End Enum
+    ' Members and enums the screens name: values follow the sibling enums above (MeterSlotType,
+    ' UnitType, DB_MPType) and the literal numbers beside each use.
+    Public Enum DB_MeterSlotType
+        TwentyFourHourPP = 3
+    End Enum
+    Public Enum SlotTypeEnum
+        PARA1AVG = 3
+    End Enum
+    Public Enum EnumPMeasuredStatus
+        normal = 0
+        underLow = 1
+        overHi = 2
+    End Enum
+    Public Enum EnumSMeasuredStatus
+        normal = 0
+        underLow = 1
+        overHi = 2
+    End Enum
+    Public Enum SBPUnitEnum
+        mmHG = UnitType.mmHg
+    End Enum
+    Public Enum HeightUnit
+        cm = UnitType.cm
+    End Enum
+    Public Enum SHeightUnitEnum
+        cm = UnitType.cm
+    End Enum
+    Public Enum WeightUnit
+        kg = UnitType.kg
+    End Enum
+    Public Enum SWeightUnitEnum
+        kg = UnitType.kg
+    End Enum
+    Public Enum ChartGroup
+        Serial = BPChartGroup.byDay
+        Average_Time = BPChartGroup.byTime
+        Average_Week = BPChartGroup.byWeekDay
+    End Enum
+    Public Enum BPChartGroup
+        byDay = 0
+        byTime = 1
+        byWeekDay = 2
+    End Enum
+    Public Enum MetergraphType
+        Glucose = DB_MPType.Glucose
+        Ketone = DB_MPType.Ketone
+        CHOL = DB_MPType.CHOL
+        UA = DB_MPType.UA
+        Lactate = DB_MPType.Lactate
+        Hb = DB_MPType.HB
+        HCT = DB_MPType.HCT_Primary
+    End Enum
+    ''' <summary>
+    ''' Languages by LanguageName.AutoNo (My.Settings.SLang). 1, 2 and 8 are written as literals
+    ''' where they are meant, so no member takes them.
+    ''' </summary>
+    Public Enum MeterLingua_Language
+        portugues = 4
+        Espanol = 5
+        Magyar = 6
+        Deutsch = 7
+        Francais = 10
+        Slovensk = 12
+        Italiano = 13
+        Polski = 15
+        Nederl = 16
+        Hebrew = 18
+        Romanian = 21
+        Croatian = 22
+        Czech = 23
+        Latvian = 24
+        Lithuanian = 25
+        Estonian = 26
+    End Enum
+    Public Enum CultureLanguage
+        Polish = MeterLingua_Language.Polski
+        Russia = 27
+        Cyprus = 28
+        Bulgaria = 29
+        Greek = 30
     End Enum
 
 End Class
