@@ -66,6 +66,9 @@ Public Class GetDBData
 
         Dim CONNECT_STRING As String = String.Format("Data Source=" & DB_Path & ";")
         Dim SQL_CONN As New SQLiteConnection
+        ' First start: Open below creates the file, then the shipped script TeldalorData\Result.sql
+        ' makes its tables and seed rows. An existing file is left as it is.
+        Dim sCreateSQL As String = If(File.Exists(DB_Path), "", File.ReadAllText(Path.ChangeExtension(DB_Path, ".sql")))
 
         SQL_CONN.SetPassword("YOUR_DB_PASSWORD")
         SQL_CONN.ConnectionString = CONNECT_STRING
@@ -73,6 +76,11 @@ Public Class GetDBData
         If SQL_CONN.State = System.Data.ConnectionState.Open Then SQL_CONN.Close()
 
         SQL_CONN.Open()
+
+        If sCreateSQL <> "" Then
+            Dim SQL_CMD As New SQLiteCommand(sCreateSQL, SQL_CONN)
+            SQL_CMD.ExecuteNonQuery()
+        End If
 
         Return SQL_CONN
 
