@@ -132,7 +132,7 @@ Public Class Record2CarolChart
 
                     Dim _TOchart As New MPDataStruct
 
-                    _TOchart.mDate = DateFormat(dr("MDate").ToString(), MainForm.sDateFormat)
+                    _TOchart.mDate = PublicFunction.DateFormat(dr("MDate").ToString(), MainForm.sDateFormat)
                     _TOchart.mTime = TimeFormat(dr("MTime").ToString(), MainForm.sTimeFormat)
                     _TOchart.PSlot = Convert.ToInt16(dr("PMeterSlotType").ToString())
                     Dim pValue As Single = 0
@@ -207,7 +207,7 @@ Public Class Record2CarolChart
 
                 Dim _TOchart As New MPDataStruct
 
-                _TOchart.mDate = DateFormat(dr("MDate").ToString(), MainForm.sDateFormat)
+                _TOchart.mDate = PublicFunction.DateFormat(dr("MDate").ToString(), MainForm.sDateFormat)
                 _TOchart.mTime = TimeFormat(dr("MTime").ToString(), MainForm.sTimeFormat)
                 _TOchart.PSlot = Convert.ToInt16(dr("PMeterSlotType").ToString())
                 Dim p_Unit As String = String.Empty
@@ -281,7 +281,7 @@ Public Class Record2CarolChart
 
                 Dim _BPchart As New BPDataStruct
 
-                _BPchart.mDate = DateFormat(dr("MDate").ToString(), MainForm.sDateFormat)
+                _BPchart.mDate = PublicFunction.DateFormat(dr("MDate").ToString(), MainForm.sDateFormat)
                 _BPchart.mTime = TimeFormat(dr("MTime").ToString(), MainForm.sTimeFormat)
 
                 ' Systolic and diastolic use the same rounding, looked up by the primary parameter
