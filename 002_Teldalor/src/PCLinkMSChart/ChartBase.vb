@@ -49,8 +49,6 @@ Namespace Global.PCLinkMSChart
             Public IsY2 As Boolean
         End Class
 
-        ''' <summary>Day on which the by-time charts place every reading's time of day.</summary>
-        Private Shared ReadOnly BaseDay As New Date(2000, 1, 3)
 
         Private ReadOnly Kind As AxisKind
         Private ReadOnly zg As ZedGraphControl
@@ -175,37 +173,37 @@ Namespace Global.PCLinkMSChart
 
             Dim x1 As Double
             Dim x2 As Double
+            ' The X axis is linear in every chart, labelled by xLabel: days (OLE dates) by date,
+            ' hours 0-24 by time, 1-7 by weekday. (ZedGraph's date axis picks its own step unit,
+            ' and its text axis places points by their index.)
+            Dim fStep As Double
             Select Case Kind
                 Case AxisKind.ByDate
                     Dim dFrom As Date = DateFrom.Date
                     Dim dTo As Date = DateTo.Date.AddDays(1)
                     If dTo <= dFrom Then dTo = dFrom.AddDays(1)
-                    Dim iDays As Integer = CInt((dTo - dFrom).TotalDays)
                     x1 = XDate.DateTimeToXLDate(dFrom)
                     x2 = XDate.DateTimeToXLDate(dTo)
-                    pane.XAxis.Type = AxisType.Date
-                    pane.XAxis.Scale.Format = DateFormatNet
-                    pane.XAxis.Scale.MajorUnit = DateUnit.Day
-                    pane.XAxis.Scale.MajorStep = Math.Max(1, Math.Ceiling(iDays / 7.0))
-                    pane.XAxis.Scale.MinorUnit = DateUnit.Day
-                    pane.XAxis.Scale.MinorStep = If(iDays <= 62, 1, pane.XAxis.Scale.MajorStep)
+                    fStep = Math.Max(1, Math.Ceiling((x2 - x1) / 7.0))
+                    pane.XAxis.Scale.MinorStep = If(x2 - x1 <= 62, 1, fStep)
                 Case AxisKind.ByTime
-                    x1 = XDate.DateTimeToXLDate(BaseDay)
-                    x2 = XDate.DateTimeToXLDate(BaseDay.AddDays(1))
-                    pane.XAxis.Type = AxisType.Date
-                    pane.XAxis.Scale.Format = TimeFormatNet
-                    pane.XAxis.Scale.MajorUnit = DateUnit.Hour
-                    pane.XAxis.Scale.MajorStep = 2
-                    pane.XAxis.Scale.MinorUnit = DateUnit.Hour
+                    x1 = 0
+                    x2 = 24
+                    fStep = 2
                     pane.XAxis.Scale.MinorStep = 1
                 Case Else
                     x1 = 0.5
                     x2 = 7.5
-                    pane.XAxis.Type = AxisType.Text
-                    If WeekNames IsNot Nothing Then pane.XAxis.Scale.TextLabels = WeekNames.ToArray()
-                    pane.XAxis.Scale.MajorStep = 1
-                    pane.XAxis.MajorTic.IsBetweenLabels = False
+                    fStep = 1
+                    pane.XAxis.Scale.MinorStep = 1
             End Select
+            pane.XAxis.Type = AxisType.Linear
+            pane.XAxis.Scale.MagAuto = False
+            pane.XAxis.Scale.Mag = 0
+            pane.XAxis.Scale.MajorStep = fStep
+            pane.XAxis.Scale.BaseTic = If(Kind = AxisKind.ByWeek, 1, x1)
+            RemoveHandler pane.XAxis.ScaleFormatEvent, AddressOf xLabel
+            AddHandler pane.XAxis.ScaleFormatEvent, AddressOf xLabel
             pane.XAxis.Scale.Min = x1
             pane.XAxis.Scale.Max = x2
 
@@ -308,7 +306,7 @@ Namespace Global.PCLinkMSChart
                 Case AxisKind.ByDate
                     Return XDate.DateTimeToXLDate(at)
                 Case AxisKind.ByTime
-                    Return XDate.DateTimeToXLDate(BaseDay.Add(at.TimeOfDay))
+                    Return at.TimeOfDay.TotalHours
                 Case Else
                     Return weekPos(at) + fWeekShift
             End Select
@@ -322,8 +320,21 @@ Namespace Global.PCLinkMSChart
 
         ''' <summary>An hour's average sits at half past the hour; a weekday's on its label.</summary>
         Private Function bucketX(ByVal iBucket As Integer) As Double
-            If Kind = AxisKind.ByTime Then Return XDate.DateTimeToXLDate(BaseDay.AddHours(iBucket + 0.5))
+            If Kind = AxisKind.ByTime Then Return iBucket + 0.5
             Return iBucket
+        End Function
+
+        Private Function xLabel(ByVal pane As GraphPane, ByVal axis As Axis, ByVal fValue As Double, ByVal iIndex As Integer) As String
+            Select Case Kind
+                Case AxisKind.ByDate
+                    Return XDate.XLDateToDateTime(fValue).ToString(DateFormatNet, CultureInfo.InvariantCulture)
+                Case AxisKind.ByTime
+                    Return Date.MinValue.AddHours(fValue).ToString(TimeFormatNet, CultureInfo.InvariantCulture)
+                Case Else
+                    Dim i As Integer = CInt(Math.Round(fValue)) - 1
+                    If WeekNames Is Nothing OrElse i < 0 OrElse i >= WeekNames.Count Then Return String.Empty
+                    Return WeekNames(i)
+            End Select
         End Function
 
         ''' <summary>1 for Monday ... 7 for Sunday, the order of the screens' week lists.</summary>
