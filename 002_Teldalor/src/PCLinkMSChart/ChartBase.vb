@@ -254,10 +254,10 @@ Namespace Global.PCLinkMSChart
                         End If
                     Next
                     pts.Sort()
-                    Dim curve As LineItem = pane.AddCurve(s.Name, pts, s.LineColor, toSymbol(s.Mark, Not bJoined))
+                    Dim curve As LineItem = pane.AddCurve(s.Name, pts, s.LineColor, toSymbol(s.Mark))
                     curve.Line.IsVisible = bJoined
                     curve.Symbol.Fill = New Fill(s.LineColor)
-                    curve.Symbol.Size = fMark
+                    curve.Symbol.Size = If(s.Mark = MSchart_MarkerStyle.None, fMark - 2, fMark)
                     curve.IsY2Axis = s.IsY2
                 End If
 
@@ -343,10 +343,11 @@ Namespace Global.PCLinkMSChart
         End Function
 
         ''' <summary>
-        ''' ZedGraph's marker for a style. Readings drawn as loose points need a marker to be seen,
-        ''' so there None becomes a circle.
+        ''' ZedGraph's marker for a style. None (slots without a marker of their own, the
+        ''' thermometer) gets a small plain circle, so that loose points and a day's single reading
+        ''' still show.
         ''' </summary>
-        Private Shared Function toSymbol(ByVal mark As MSchart_MarkerStyle, ByVal bPointsOnly As Boolean) As SymbolType
+        Private Shared Function toSymbol(ByVal mark As MSchart_MarkerStyle) As SymbolType
             Select Case mark
                 Case MSchart_MarkerStyle.Square
                     Return SymbolType.Square
@@ -357,7 +358,7 @@ Namespace Global.PCLinkMSChart
                 Case MSchart_MarkerStyle.Star5
                     Return SymbolType.Star
                 Case Else
-                    Return If(bPointsOnly, SymbolType.Circle, SymbolType.None)
+                    Return SymbolType.Circle
             End Select
         End Function
 
