@@ -7,6 +7,7 @@ using System.Collections.Generic;
 using System.Globalization;
 using System.IO;
 using System.Net.Sockets;
+using System.Runtime.InteropServices;
 using System.Threading;
 
 namespace MeterStandIn
@@ -55,8 +56,9 @@ namespace MeterStandIn
 
             string dir = Path.GetFullPath(one("--dir", "."));
             List<string> links = new List<string>();
-            AppDomain.CurrentDomain.ProcessExit += (s, e) => { foreach (string l in links) File.Delete(l); };
-            Console.CancelKeyPress += (s, e) => { foreach (string l in links) File.Delete(l); };
+            Action<PosixSignalContext> cleanUp = c => { foreach (string l in links) File.Delete(l); };
+            using PosixSignalRegistration term = PosixSignalRegistration.Create(PosixSignal.SIGTERM, cleanUp);
+            using PosixSignalRegistration intr = PosixSignalRegistration.Create(PosixSignal.SIGINT, cleanUp);
 
             Pty pty = new Pty();
             Link(pty.SlavePath, int.Parse(one("--com", "7")), dir, links);
