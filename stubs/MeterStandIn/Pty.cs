@@ -52,12 +52,18 @@ namespace MeterStandIn
         /// <summary>The master side as a stream; Read waits for data and returns 0 once disposed.</summary>
         public Stream Stream { get { return new MasterStream(this); } }
 
+        readonly object gate = new object();
+
+        /// <summary>Closes the pair once no read is under way, so a reader never reads a reused fd.</summary>
         public void Dispose()
         {
             if (disposed) return;
             disposed = true;
-            close(slave);
-            close(master);
+            lock (gate)
+            {
+                close(slave);
+                close(master);
+            }
         }
 
         sealed class MasterStream : Stream
@@ -67,22 +73,26 @@ namespace MeterStandIn
             public override int Read(byte[] buffer, int offset, int count)
             {
                 byte[] tmp = new byte[count];
-                while (!pty.disposed)
+                while (true)
                 {
-                    PollFd p = new PollFd { fd = pty.master, events = POLLIN };
-                    if (poll(ref p, 1, 100) <= 0) continue;
-                    long n = read(pty.master, tmp, count);
-                    if (n <= 0) continue; // EIO while the slave is being reopened
-                    Array.Copy(tmp, 0, buffer, offset, (int)n);
-                    return (int)n;
+                    lock (pty.gate)
+                    {
+                        if (pty.disposed) return 0;
+                        PollFd p = new PollFd { fd = pty.master, events = POLLIN };
+                        if (poll(ref p, 1, 100) <= 0) continue;
+                        long n = read(pty.master, tmp, count);
+                        if (n <= 0) continue; // EIO while the slave is being reopened
+                        Array.Copy(tmp, 0, buffer, offset, (int)n);
+                        return (int)n;
+                    }
                 }
-                return 0;
             }
             public override void Write(byte[] buffer, int offset, int count)
             {
                 byte[] tmp = new byte[count];
                 Array.Copy(buffer, offset, tmp, 0, count);
-                if (!pty.disposed && write(pty.master, tmp, count) != count) throw new IOException("pty write failed");
+                lock (pty.gate)
+                    if (!pty.disposed && write(pty.master, tmp, count) != count) throw new IOException("pty write failed");
             }
             public override void Flush() { }
             public override bool CanRead { get { return true; } }
