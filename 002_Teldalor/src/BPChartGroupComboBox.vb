@@ -8,7 +8,7 @@ Public Class BPChartGroupComboBox
 
     End Sub
 
-    Private Sub BPChartGroupComboBox_Invalidated(ByVal sender As Object, ByVal e As System.Windows.Forms.InvalidateEventArgs)
+    Private Sub BPChartGroupComboBox_Invalidated(ByVal sender As Object, ByVal e As System.Windows.Forms.InvalidateEventArgs) Handles MyBase.Invalidated
         ComboBox1.Top = 0
         ComboBox1.Left = 0
         ComboBox1.Width = Me.Width

@@ -208,6 +208,7 @@ Partial Class BPDataCondition
         Me.Name = "BPDataCondition"
         Me.Size = New System.Drawing.Size(697, 165)
         AddHandler Me.Load, AddressOf Me.BPDataCondition_Load
+        AddHandler Me.Invalidated, AddressOf Me.BPDataCondition_Invalidated
         Me.GroupBox1.ResumeLayout(false)
         Me.GroupBox1.PerformLayout
         Me.ResumeLayout(false)

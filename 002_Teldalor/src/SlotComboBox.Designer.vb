@@ -42,6 +42,7 @@ Partial Class SlotComboBox
         Me.Name = "SlotComboBox"
         Me.Size = New System.Drawing.Size(155, 26)
         AddHandler Me.Load, AddressOf Me.SlotComboBox_Load
+        AddHandler Me.Invalidated, AddressOf Me.SlotComboBox_Invalidated
         Me.ResumeLayout(False)
 
     End Sub
