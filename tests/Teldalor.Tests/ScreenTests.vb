@@ -1,0 +1,141 @@
+Imports System.Reflection
+
+''' <summary>
+''' Screens (issue 5): the first-run user dialog, the flyout menu items, the glucose filter and the
+''' note editor, each driven through its controls. Fixture: TestDb.Fresh() (a new database in the
+''' exe folder with the seed rows: MPShow 127, SlotTypeShow 7, DBVersion 111) and the English
+''' strings; forms are shown under xvfb so their Load runs, and a click is the control's OnClick.
+''' </summary>
+Public Class ScreenTests
+
+    Private Shared Sub Click(ByVal c As Control)
+        GetType(Control).GetMethod("OnClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(c, New Object() {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>A new database with no user, and the main form's strings loaded.</summary>
+    Private Shared Sub Start()
+        TestDb.Fresh()
+        MainForm.Default.setLocalResource(PublicFunction.dt_SoftSetting.Rows(0)("InitialLang").ToString)
+    End Sub
+
+    ''' <summary>Fills in the dialog as a user would and presses OK.</summary>
+    Private Shared Function AddUser(ByVal type As AddNewUser.FType, ByVal userId As String) As AddNewUser
+        Dim f As New AddNewUser(type)
+        f.Show()
+        f.TB_UserID.Text = userId
+        f.TB_UserName.Text = "Name of " & userId
+        Click(f.PB_OK)
+        Return f
+    End Function
+
+    ''' <summary>The glucose list for the current user, shown so its Load fills the filter and queries.</summary>
+    Private Shared Function ShowGlucoseList() As BGDataList
+        Dim host As New Form With {.Width = 800, .Height = 600}
+        Dim list As New BGDataList
+        host.Controls.Add(list)
+        host.Show()
+        Return list
+    End Function
+
+    <Fact>
+    Public Sub FirstRunDialogMakesAUserTheProgramThenSelects()
+        Start()
+        Dim f As New AddNewUser(AddNewUser.FType.InitialApp)
+        f.Show()
+        f.Close()
+        Assert.True(f.Visible)      ' no user yet: the dialog stays
+        f.Dispose()
+
+        f = AddUser(AddNewUser.FType.InitialApp, "ann")
+
+        Assert.False(f.Visible)
+        Assert.Equal(1, PublicFunction.getUserCount())
+        Assert.Equal("ann", Global.Teldalor.My.MySettings.Default.SUserID)
+        Assert.Equal("ann", PublicFunction.dr_Now_UserProfile("UserID").ToString)
+        Assert.Equal("ann", MainForm.Default.CBox_UserName.Text)
+        Assert.Equal(CInt(PublicFunction.dt_SoftSetting.Rows(0)("Default_GlucoseUnit")), Global.Teldalor.My.MySettings.Default.GlucoseUnit)
+    End Sub
+
+    <Fact>
+    Public Sub SecondUserWithATakenOrEmptyIDIsRefused()
+        Start()
+        AddUser(AddNewUser.FType.InitialApp, "ann")
+
+        For Each sCase As String() In {New String() {"ann", "Msg_UserIDExist"}, New String() {"  ", "Msg_NotEmpty"}}
+            Dim f As AddNewUser = AddUser(AddNewUser.FType.AddNewUser, sCase(0))
+            Assert.True(f.Visible)
+            Assert.Equal(MainForm.Default.rm.GetString(sCase(1)), f.lb_MSG.Text)
+            f.Dispose()
+        Next
+        Assert.Equal(1, PublicFunction.getUserCount())
+        Assert.Equal("ann", Global.Teldalor.My.MySettings.Default.SUserID)
+    End Sub
+
+    <Fact>
+    Public Sub MenuItemOpensItsScreenAndHidesItsFlyout()
+        Start()
+        AddUser(AddNewUser.FType.InitialApp, "ann")
+        Dim m As MainForm = MainForm.Default
+        m.PB2.Visible = True
+
+        Click(m.MI2_2)      ' blood-pressure list
+
+        Assert.False(m.PB2.Visible)
+        Assert.Equal(5S, m.P_Panel)
+        Assert.IsType(Of BPDataList)(m.Panel2.Controls(0))
+    End Sub
+
+    <Fact>
+    Public Sub GlucoseFilterChoicesGiveTheQueryTheListRuns()
+        Start()
+        AddUser(AddNewUser.FType.InitialApp, "ann")
+        Dim sUserNo As String = PublicFunction.dr_Now_UserProfile("UserNo").ToString
+        Dim sToday As String = PublicFunction.DateTime2String_Date(Date.Today)
+        TestDb.AddReading(sUserNo, sToday, "12:30", "100")                          ' glucose, general
+        TestDb.AddReading(sUserNo, sToday, "07:00", "110", slotType:=1)             ' glucose, before a meal
+        TestDb.AddReading(sUserNo, "2001/01/01", "12:30", "120")                    ' glucose, long ago
+        TestDb.AddReading(sUserNo, sToday, "12:40", "30", subType:=7)               ' ketone
+        Dim list As BGDataList = ShowGlucoseList()
+        Dim c As BGDataCondition = list.BgDataCondition1
+
+        ' As it opens: last month, general slot, glucose.
+        Assert.Equal(New String() {"12:30"}, Times(list))
+
+        c.SlotComboBox1.ComboBox1.SelectedValue = 99
+        Click(list.PB_OK)
+        Assert.Equal(New String() {"12:30", "07:00"}, Times(list))
+
+        c.CB_Date_Range.SelectedValue = 99
+        c.cb_MP_Type.SelectedValue = 99
+        Click(list.PB_OK)
+        Assert.Equal(4, list.BGDataGridView1.Rows.Count)
+
+        c.cb_MP_Type.SelectedValue = 1      ' ketone
+        Click(list.PB_OK)
+        Assert.Equal(New String() {"12:40"}, Times(list))
+        list.ParentForm.Dispose()
+    End Sub
+
+    Private Shared Function Times(ByVal list As BGDataList) As String()
+        Return list.BGDataGridView1.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("MR_Time").Value.ToString).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub EditingANoteChangesItInTheDatabase()
+        Start()
+        AddUser(AddNewUser.FType.InitialApp, "ann")
+        TestDb.AddReading(PublicFunction.dr_Now_UserProfile("UserNo").ToString, PublicFunction.DateTime2String_Date(Date.Today), "12:30", "100")
+        Dim list As BGDataList = ShowGlucoseList()
+        Dim row As DataGridViewRow = list.BGDataGridView1.Rows(0)
+
+        Dim f As New BGResultEditForm(row)
+        f.Show()
+        Assert.Contains("12:30", f.lb_Reading.Text)
+        f.TB_Note.Text = "after lunch"
+        Click(f.PB_Save)
+
+        Assert.Equal("after lunch", PublicFunction.findData_MResult(" where AutoNo = " & row.Tag.ToString).Rows(0)("Note").ToString)
+        list.ParentForm.Dispose()
+    End Sub
+
+End Class
