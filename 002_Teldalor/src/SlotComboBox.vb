@@ -68,7 +68,7 @@ Public Class SlotComboBox
         Me.ComboBox1.DataSource = dt
         Me.ComboBox1.DisplayMember = "Display"
         Me.ComboBox1.ValueMember = "value"
-        Me.ComboBox1.SelectedValue = MeterSlotType.Gen
+        Me.ComboBox1.SelectedValue = CInt(MeterSlotType.Gen)
 
         'Set the width of the dropdown list of the combo box control.
         Dim g = Me.CreateGraphics()

@@ -99,6 +99,7 @@ Public Class ScreenTests
         Dim c As BGDataCondition = list.BgDataCondition1
 
         ' As it opens: last month, general slot, glucose.
+        Assert.Equal(CObj(0), c.SlotComboBox1.ComboBox1.SelectedValue)
         Assert.Equal(New String() {"12:30"}, Times(list))
 
         c.SlotComboBox1.ComboBox1.SelectedValue = 99
