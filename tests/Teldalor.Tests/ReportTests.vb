@@ -6,7 +6,7 @@ Imports Microsoft.Reporting.WinForms
 ''' statistics it computed and the readings in the chosen range. The viewer is the ReportViewer
 ''' stand-in, so the test reads what it shows: a "Name: value" line per report parameter, then per
 ''' data source its name in brackets, a header and one " | "-separated line per row.
-''' Fixture: TestDb.NewUser() creates the database next to Application.ExecutablePath, adds a user
+''' Fixture: NewUser() creates the database next to Application.ExecutablePath, adds a user
 ''' and makes it the current one (PublicFunction.dr_Now_UserProfile, MainForm.Default.rm, units
 ''' mg/dL, mmHg and degrees C, PublicFunction.dt_AllMeter with MeterInfo AutoNo 1), and returns its
 ''' UserNo.
@@ -21,7 +21,7 @@ Public Class ReportTests
 
     <Fact>
     Public Sub GlucoseReportShowsStatisticsAndReadingsInRange()
-        Dim userNo As String = TestDb.NewUser()
+        Dim userNo As String = NewUser()
         SetTargets(userNo, "TargetBG_L", 70, "TargetBG_U", 180, "TargetBG_AC_L", 70, "TargetBG_AC_U", 180, "TargetBG_PC_L", 70, "TargetBG_PC_U", 180)
         AddReading(userNo, 0, InRange(2), 100)
         AddReading(userNo, 0, InRange(1), 150)
@@ -50,7 +50,7 @@ Public Class ReportTests
 
     <Fact>
     Public Sub BloodPressureReportShowsStatisticsAndReadingsInRange()
-        Dim userNo As String = TestDb.NewUser()
+        Dim userNo As String = NewUser()
         SetTargets(userNo, "TargetSys_L", 90, "TargetSys_U", 140, "TargetDia_L", 60, "TargetDia_U", 90, "TargetHR_L", 60, "TargetHR_U", 100)
         AddReading(userNo, 1, InRange(2), 120, 80, 70)
         AddReading(userNo, 1, InRange(1), 130, 85, 72)
@@ -76,7 +76,7 @@ Public Class ReportTests
 
     <Fact>
     Public Sub ThermometerReportShowsStatisticsAndReadingsInRange()
-        Dim userNo As String = TestDb.NewUser()
+        Dim userNo As String = NewUser()
         ' Stored as tenths of a degree: 36.0 to 37.5 C.
         SetTargets(userNo, "TargetIRT_L", 360, "TargetIRT_U", 375)
         AddReading(userNo, 2, InRange(2), 360)
@@ -116,15 +116,22 @@ Public Class ReportTests
     End Sub
 
     ''' <summary>
+    ''' A new database with one current user, English strings and the units mg/dL, mmHg and C.
+    ''' </summary>
+    Private Shared Function NewUser() As String
+        TestDb.Fresh()
+        MainForm.Default.setLocalResource("1")
+        Global.Teldalor.My.MySettings.Default.GlucoseUnit = 1
+        Global.Teldalor.My.MySettings.Default.SBPUnit = 32
+        Global.Teldalor.My.MySettings.Default.SThermoUnit = 128
+        Return TestDb.AddUser("rita")("UserNo").ToString
+    End Function
+
+    ''' <summary>
     ''' Stores one normal reading at 08:00 in the general slot, as a download does.
     ''' </summary>
     Private Shared Sub AddReading(ByVal userNo As String, ByVal parasType As Integer, ByVal mDate As String, ByVal value1 As Integer, Optional ByVal value2 As Integer = 0, Optional ByVal value3 As Integer = 0)
-        Dim table As New DataTable
-        For Each column As String In New String() {"UserNo", "MDate", "MTime", "PParasType", "PParasSubType", "PValue1", "PValue2", "PValue3", "PMeterSlotType", "PAPSlot", "SMPType", "SValue1", "Note", "MeterNo", "SaveDTime", "PMeasuredStatus", "SMeasuredStatus"}
-            table.Columns.Add(column)
-        Next
-        table.Rows.Add(userNo, mDate, "08:00", parasType, 0, value1, value2, value3, 0, 0, 0, 0, "", 1, mDate & " 09:00:00", 0, 3)
-        Assert.True(New GetDBData().Insert2DB(table.Rows(0)))
+        TestDb.AddReading(userNo, mDate, "08:00", value1.ToString, parasType, value2.ToString, value3.ToString)
     End Sub
 
     ''' <summary>
