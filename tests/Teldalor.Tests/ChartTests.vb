@@ -9,7 +9,7 @@ Imports ZedGraph
 Public Class ChartTests
 
     Public Sub New()
-        If MainForm.Default.rm Is Nothing Then
+        If TestDb.Main.rm Is Nothing Then
             MainForm.Default.rm = New System.Resources.ResourceManager("Teldalor.LocalResource.Teldalor", GetType(MainForm).Assembly)
         End If
         If PublicFunction.dt_AllMeter Is Nothing Then PublicFunction.dt_AllMeter = New DataTable()

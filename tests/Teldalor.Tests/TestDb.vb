@@ -17,10 +17,21 @@ Friend Module TestDb
     End Property
 
     ''' <summary>
+    ''' The main window as the program makes it, through My.Forms, so that MainForm.Default,
+    ''' MainForm.rm and My.Forms.MainForm are one object as in the program. Reach it here first.
+    ''' </summary>
+    Friend ReadOnly Property Main As MainForm
+        Get
+            Return Global.Teldalor.My.MyProject.Forms.MainForm
+        End Get
+    End Property
+
+    ''' <summary>
     ''' Deletes the database file, then loads the shared tables as MainForm_Load does; that first
     ''' read makes GetDBData create the file again from TeldalorData\Result.sql. No user is current.
     ''' </summary>
     Friend Sub Fresh()
+        Dim unused As MainForm = Main
         If File.Exists(DbFile) Then File.Delete(DbFile)
         PublicFunction.dt_AllMeter = PublicFunction.getMeterInfo_ALL()
         PublicFunction.dt_Lang = PublicFunction.getLanguageName_ALL()
