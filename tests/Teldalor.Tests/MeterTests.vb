@@ -1,0 +1,48 @@
+Imports System.IO
+
+''' <summary>
+''' Meters (issue 4): the program's own connection code reads the meter stand-in over the wired
+''' (HID) path, folds its QC reading into the reading before it, sets its clock and clears it.
+''' </summary>
+Public Class MeterTests
+
+    <Fact>
+    Public Sub WiredMeterDownloadsSetsClockAndClears()
+        TestDb.Fresh()
+        TestDb.AddUser("dora")
+        TestDb.Main.setLocalResource("1")
+        Dim sDir As String = Path.Combine(Path.GetTempPath(), "teldalor-meter-" & Guid.NewGuid.ToString("N"))
+        Directory.CreateDirectory(sDir)
+        Dim sSocket As String = Path.Combine(sDir, "hid.sock")
+        Environment.SetEnvironmentVariable("TELDALOR_HID_SOCKET", sSocket)
+        Dim sStandIn As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "MeterStandIn", "bin", "Debug", "net10.0", "MeterStandIn.dll"))
+        Dim psi As New ProcessStartInfo("dotnet", """" & sStandIn & """ --model 4243 --com 97 --dir """ & sDir & """ --hid-socket """ & sSocket & """" &
+                                        " --bg 2024-05-01T08:00,130,1 --bg 2024-05-01T08:00,95,3 --bg 2024-05-02T12:30,250,0,2") With {.UseShellExecute = False}
+        Dim standIn As Process = Process.Start(psi)
+        Try
+            Dim waited As Integer = 0
+            While Not File.Exists(sSocket) AndAlso waited < 30000
+                Threading.Thread.Sleep(100) : waited += 100
+            End While
+
+            Dim pc As New PCLinkLib_Connect
+            Dim sPort As String = ""
+            Assert.True(pc.Connect2Meter("", "TD4243", True, sPort))
+            Dim dt As DataTable = Nothing
+            Assert.True(pc.DownLoad(0, 10, dt))
+            Assert.Equal(2, dt.Rows.Count)
+            Dim drHi As DataRow = dt.Select("MDate = '2024/05/02'")(0)
+            Assert.Equal("250", drHi("PValue1").ToString)
+            Assert.Equal("2", drHi("PMeasuredStatus").ToString)
+            Dim drAC As DataRow = dt.Select("MDate = '2024/05/01'")(0)
+            Assert.Equal({"08:00", "130", "1", "95"}, {drAC("MTime").ToString, drAC("PValue1").ToString, drAC("PMeterSlotType").ToString, drAC("SValue1").ToString})
+
+            Assert.True(pc.setTime(New DateTime(2025, 1, 2, 3, 4, 0), "TD4243"))
+            Assert.True(pc.ClearRecord(False))
+        Finally
+            ' SIGTERM, so the stand-in removes its port links.
+            Process.Start("kill", standIn.Id.ToString).WaitForExit()
+            standIn.WaitForExit()
+        End Try
+    End Sub
+End Class
