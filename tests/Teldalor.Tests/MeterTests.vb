@@ -2,7 +2,8 @@ Imports System.IO
 
 ''' <summary>
 ''' Meters (issue 4): the program's own connection code reads the meter stand-in over the wired
-''' (HID) path, folds its QC reading into the reading before it, sets its clock and clears it.
+''' (HID) path and the wireless (serial) one, folds its QC reading into the reading before it, sets
+''' its clock and clears it.
 ''' </summary>
 Public Class MeterTests
 
@@ -16,7 +17,7 @@ Public Class MeterTests
         Dim sSocket As String = Path.Combine(sDir, "hid.sock")
         Environment.SetEnvironmentVariable("TELDALOR_HID_SOCKET", sSocket)
         Dim sStandIn As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "MeterStandIn", "bin", "Debug", "net10.0", "MeterStandIn.dll"))
-        Dim psi As New ProcessStartInfo("dotnet", """" & sStandIn & """ --model 4243 --com 97 --dir """ & sDir & """ --hid-socket """ & sSocket & """" &
+        Dim psi As New ProcessStartInfo("dotnet", """" & sStandIn & """ --model 4243 --com 97 --dir """ & AppDomain.CurrentDomain.BaseDirectory & """ --hid-socket """ & sSocket & """" &
                                         " --bg 2024-05-01T08:00,130,1 --bg 2024-05-01T08:00,95,3 --bg 2024-05-02T12:30,250,0,2") With {.UseShellExecute = False}
         Dim standIn As Process = Process.Start(psi)
         Try
@@ -36,6 +37,13 @@ Public Class MeterTests
             Assert.Equal("2", drHi("PMeasuredStatus").ToString)
             Dim drAC As DataRow = dt.Select("MDate = '2024/05/01'")(0)
             Assert.Equal({"08:00", "130", "1", "95"}, {drAC("MTime").ToString, drAC("PValue1").ToString, drAC("PMeterSlotType").ToString, drAC("SValue1").ToString})
+
+            ' The wireless path opens COM97 in the current folder, as the program does from its own.
+            Directory.SetCurrentDirectory(AppDomain.CurrentDomain.BaseDirectory)
+            Dim pcSerial As New PCLinkLib_Connect
+            Assert.True(pcSerial.Connect2Meter("97", "TD4243", False, sPort))
+            Assert.True(pcSerial.DownLoad(0, 10, dt))
+            Assert.Equal(2, dt.Rows.Count)
 
             Assert.True(pc.setTime(New DateTime(2025, 1, 2, 3, 4, 0), "TD4243"))
             Assert.True(pc.ClearRecord(False))
