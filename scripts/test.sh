@@ -11,7 +11,7 @@ dotnet test tests/TeldaLor.PcLink.Tests --no-build -nologo --logger "trx;LogFile
 bin=tests/Teldalor.Tests/bin/Debug/net48
 cp ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/* "$bin/"
 # The pty helper lets Mono's SerialPort open the meter stand-in's port (stubs/native/ptyioctl.c).
-(cd "$bin" && LD_PRELOAD="$PWD/stubs/native/libptyioctl.so" xvfb-run -a mono xunit.console.exe Teldalor.Tests.dll -noshadow -xml "$out/app.xml") || true
+(export LD_PRELOAD="$PWD/stubs/native/libptyioctl.so"; cd "$bin" && xvfb-run -a mono xunit.console.exe Teldalor.Tests.dll -noshadow -xml "$out/app.xml") || true
 python3 - "$out" <<'PY'
 import sys, os, xml.etree.ElementTree as E
 d = sys.argv[1]; p = f = 0
