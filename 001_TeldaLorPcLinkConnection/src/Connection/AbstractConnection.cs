@@ -1,6 +1,8 @@
 using System;
 using System.Text;
 using System.Threading;
+using log4net;
+using TeldaLor.PcLink.Exceptions;
 using TeldaLor.PcLink.Meter;
 
 namespace TeldaLor.PcLink.Connection
@@ -11,6 +13,7 @@ namespace TeldaLor.PcLink.Connection
     /// </summary>
     public abstract class AbstractConnection
     {
+        static readonly ILog log = LogManager.GetLogger(typeof(AbstractConnection));
         int _rxTimeoutInMs = 1000;
         /// <summary>How long Receive(int) waits for the whole answer.</summary>
         public int RxTimeoutInMs { get { return _rxTimeoutInMs; } set { _rxTimeoutInMs = value; } }
@@ -76,6 +79,24 @@ namespace TeldaLor.PcLink.Connection
                     Thread.Sleep(20);
                 }
             }
+        }
+
+        /// <summary>
+        /// ConnectMeter of a transport that opens on demand: open (false when it throws
+        /// CreateConnectionException), then probe.
+        /// </summary>
+        protected bool OpenAndProbe(Action open)
+        {
+            try
+            {
+                open();
+            }
+            catch (CreateConnectionException e)
+            {
+                log.Debug(GetType().Name + ".ConnectMeter: " + e.Message);
+                return false;
+            }
+            return ProbeMeter();
         }
 
         /// <summary>The probe ConnectMeter uses: one model-code command, answered in a valid frame.</summary>

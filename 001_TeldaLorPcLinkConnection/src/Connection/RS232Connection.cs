@@ -1,7 +1,6 @@
 using System;
 using System.IO.Ports;
 using System.Threading;
-using log4net;
 using TeldaLor.PcLink.Exceptions;
 
 namespace TeldaLor.PcLink.Connection
@@ -12,7 +11,6 @@ namespace TeldaLor.PcLink.Connection
     /// </summary>
     public class RS232Connection : AbstractConnection
     {
-        static readonly ILog log = LogManager.GetLogger(typeof(RS232Connection));
         protected readonly SerialPort serialPort;
 
         /// <summary>Does not open the port; ConnectMeter does. BaudRate_Unknown throws ParameterException.</summary>
@@ -38,16 +36,7 @@ namespace TeldaLor.PcLink.Connection
 
         public override bool ConnectMeter()
         {
-            try
-            {
-                Open();
-            }
-            catch (CreateConnectionException e)
-            {
-                log.Debug("ConnectMeter: " + e.Message);
-                return false;
-            }
-            return ProbeMeter();
+            return OpenAndProbe(Open);
         }
 
         public override void DisconnectMeter()

@@ -1,6 +1,5 @@
 using System;
 using System.Runtime.InteropServices;
-using log4net;
 using TeldaLor.PcLink.Exceptions;
 
 namespace TeldaLor.PcLink.Connection
@@ -11,7 +10,6 @@ namespace TeldaLor.PcLink.Connection
     /// </summary>
     public class SiliconLabHIDConnection : AbstractConnection
     {
-        static readonly ILog log = LogManager.GetLogger(typeof(SiliconLabHIDConnection));
         const string Lib = "slabhidtouart";
         const int HID_UART_SUCCESS = 0x00, HID_UART_READ_TIMED_OUT = 0x12;
         const byte HID_UART_EIGHT_DATA_BITS = 0x03, HID_UART_NO_PARITY = 0x00, HID_UART_SHORT_STOP_BIT = 0x00, HID_UART_NO_FLOW_CONTROL = 0x00;
@@ -71,16 +69,7 @@ namespace TeldaLor.PcLink.Connection
 
         public override bool ConnectMeter()
         {
-            try
-            {
-                Open();
-            }
-            catch (CreateConnectionException e)
-            {
-                log.Debug("ConnectMeter: " + e.Message);
-                return false;
-            }
-            return ProbeMeter();
+            return OpenAndProbe(Open);
         }
 
         public override void DisconnectMeter()
