@@ -76,7 +76,11 @@ Namespace Global.PCLinkMSChart
 
         Protected Sub New(ByVal kind As AxisKind, ByVal sDateFormat As String, ByVal sTimeFormat As String, ByVal color As Chart_Color)
             Me.Kind = kind
-            ChartColor = If(color, New Chart_Color)
+            If color Is Nothing Then
+                ChartColor = New Chart_Color
+            Else
+                ChartColor = color
+            End If
             DateFormatNet = sDateFormat.ToLower().Replace("mm", "MM")
             TimeFormatNet = sTimeFormat.ToLower().Replace("hh", "HH")
             Size = New Size(684, 395)
@@ -135,6 +139,21 @@ Namespace Global.PCLinkMSChart
             End Select
         End Function
 
+        ''' <summary>The average's legend text; set, the by-time and by-week charts draw the average lines.</summary>
+        Public WriteOnly Property setShowAverage() As String
+            Set(ByVal value As String)
+                AverageName = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' The texts for Lo and Hi, in this order. Blood-pressure readings carry no Lo/Hi status, so
+        ''' those charts label none.
+        ''' </summary>
+        Public Sub setHiLoName(ByVal sHiLoName() As String)
+            HiLoNames = sHiLoName
+        End Sub
+
         ''' <summary>A target band between a and b (either order); none when both are equal.</summary>
         Protected Sub addBand(ByVal a As Single, ByVal b As Single, ByVal sName As String, ByVal color As Color, ByVal bY2 As Boolean)
             Dim band As New TargetBand()
@@ -160,7 +179,10 @@ Namespace Global.PCLinkMSChart
             pane.Legend.Border.IsVisible = False
             pane.Legend.FontSpec.Size = 9
 
-            Dim bY2 As Boolean = lstSeries.Exists(Function(s) s.IsY2)
+            Dim bY2 As Boolean = False
+            For Each s As ChartSeries In lstSeries
+                If s.IsY2 Then bY2 = True
+            Next
             setAxis(pane.YAxis, YTitle, ValueFormat)
             setAxis(pane.Y2Axis, Y2Title, "0")
             pane.Y2Axis.IsVisible = bY2
@@ -185,7 +207,11 @@ Namespace Global.PCLinkMSChart
                     x1 = XDate.DateTimeToXLDate(dFrom)
                     x2 = XDate.DateTimeToXLDate(dTo)
                     fStep = Math.Max(1, Math.Ceiling((x2 - x1) / 7.0))
-                    pane.XAxis.Scale.MinorStep = If(x2 - x1 <= 62, 1, fStep)
+                    If x2 - x1 <= 62 Then
+                        pane.XAxis.Scale.MinorStep = 1
+                    Else
+                        pane.XAxis.Scale.MinorStep = fStep
+                    End If
                 Case AxisKind.ByTime
                     x1 = 0
                     x2 = 24
@@ -201,7 +227,11 @@ Namespace Global.PCLinkMSChart
             pane.XAxis.Scale.MagAuto = False
             pane.XAxis.Scale.Mag = 0
             pane.XAxis.Scale.MajorStep = fStep
-            pane.XAxis.Scale.BaseTic = If(Kind = AxisKind.ByWeek, 1, x1)
+            If Kind = AxisKind.ByWeek Then
+                pane.XAxis.Scale.BaseTic = 1
+            Else
+                pane.XAxis.Scale.BaseTic = x1
+            End If
             RemoveHandler pane.XAxis.ScaleFormatEvent, AddressOf xLabel
             AddHandler pane.XAxis.ScaleFormatEvent, AddressOf xLabel
             pane.XAxis.Scale.Min = x1
@@ -216,7 +246,13 @@ Namespace Global.PCLinkMSChart
                 If hi <= lo Then Continue For
                 Dim box As New BoxObj(x1, hi, x2 - x1, hi - lo, Color.Empty, band.Color)
                 box.Border.IsVisible = False
-                box.Location.CoordinateFrame = If(band.IsY2, CoordType.AxisXY2Scale, CoordType.AxisXYScale)
+                If band.IsY2 Then
+                    box.Location.CoordinateFrame = CoordType.AxisXY2Scale
+                    y2Values.AddRange({lo, hi})
+                Else
+                    box.Location.CoordinateFrame = CoordType.AxisXYScale
+                    yValues.AddRange({lo, hi})
+                End If
                 box.ZOrder = ZOrder.E_BehindCurves
                 box.IsClippedToChartRect = True
                 pane.GraphObjList.Add(box)
@@ -226,13 +262,18 @@ Namespace Global.PCLinkMSChart
                 key.Symbol.Fill = New Fill(band.Color)
                 key.Symbol.Border.IsVisible = False
                 key.Symbol.Size = 10
-                If band.IsY2 Then y2Values.AddRange({lo, hi}) Else yValues.AddRange({lo, hi})
             Next
 
-            Dim fMark As Single = If(MaxPerDay > 6, 5.0F, 7.0F)
+            Dim fMark As Single = 7.0F
+            If MaxPerDay > 6 Then fMark = 5.0F
             For i As Integer = 0 To lstSeries.Count - 1
                 Dim s As ChartSeries = lstSeries(i)
-                Dim values As List(Of Double) = If(s.IsY2, y2Values, yValues)
+                Dim values As List(Of Double) = yValues
+                Dim coord As CoordType = CoordType.AxisXYScale
+                If s.IsY2 Then
+                    values = y2Values
+                    coord = CoordType.AxisXY2Scale
+                End If
                 ' On the weekday chart the series sit a little apart, so the slots stay readable.
                 Dim fShift As Double = (i - (lstSeries.Count - 1) / 2.0) * 0.08
 
@@ -244,7 +285,7 @@ Namespace Global.PCLinkMSChart
                         pts.Add(New PointPair(x, r.Value, r.Tip))
                         values.Add(r.Value)
                         If r.HiLo <> String.Empty Then
-                            Dim txt As New TextObj(r.HiLo, x, r.Value, If(s.IsY2, CoordType.AxisXY2Scale, CoordType.AxisXYScale), AlignH.Left, AlignV.Bottom)
+                            Dim txt As New TextObj(r.HiLo, x, r.Value, coord, AlignH.Left, AlignV.Bottom)
                             txt.FontSpec.Size = 8
                             txt.FontSpec.FontColor = ChartColor.Color_HiLo
                             txt.FontSpec.Border.IsVisible = False
@@ -257,15 +298,30 @@ Namespace Global.PCLinkMSChart
                     Dim curve As LineItem = pane.AddCurve(s.Name, pts, s.LineColor, toSymbol(s.Mark))
                     curve.Line.IsVisible = bJoined
                     curve.Symbol.Fill = New Fill(s.LineColor)
-                    curve.Symbol.Size = If(s.Mark = MSchart_MarkerStyle.None, fMark - 2, fMark)
+                    curve.Symbol.Size = fMark
+                    If s.Mark = MSchart_MarkerStyle.None Then curve.Symbol.Size = fMark - 2
                     curve.IsY2Axis = s.IsY2
                 End If
 
                 If s.ShowAverage AndAlso Kind <> AxisKind.ByDate Then
+                    ' Sum and count per hour (0-23) or weekday (1-7), in the readings' order.
+                    Dim fSum(23) As Double
+                    Dim iCount(23) As Integer
+                    For Each r As ChartReading In s.Readings
+                        Dim iBucket As Integer = bucketOf(r.At)
+                        fSum(iBucket) += r.Value
+                        iCount(iBucket) += 1
+                    Next
+                    Dim sAvgFormat As String = "0.0"
+                    If Not s.IsY2 Then
+                        sAvgFormat = ValueFormat & ".0"
+                        If ValueFormat.Contains(".") Then sAvgFormat = ValueFormat & "0"
+                    End If
                     Dim avg As New PointPairList()
-                    For Each g In s.Readings.GroupBy(Function(r) bucketOf(r.At)).OrderBy(Function(gr) gr.Key)
-                        Dim fAvg As Double = g.Average(Function(r) r.Value)
-                        avg.Add(New PointPair(bucketX(g.Key), fAvg, s.Name & " " & AverageName & ": " & fAvg.ToString(If(s.IsY2, "0.0", ValueFormat & If(ValueFormat.Contains("."), "0", ".0"))) & " (" & g.Count().ToString() & ")"))
+                    For iBucket As Integer = 0 To 23
+                        If iCount(iBucket) = 0 Then Continue For
+                        Dim fAvg As Double = fSum(iBucket) / iCount(iBucket)
+                        avg.Add(New PointPair(bucketX(iBucket), fAvg, s.Name & " " & AverageName & ": " & fAvg.ToString(sAvgFormat) & " (" & iCount(iBucket).ToString() & ")"))
                         values.Add(fAvg)
                     Next
                     Dim curve As LineItem = pane.AddCurve(s.Name & " " & AverageName, avg, s.AvgColor, SymbolType.Circle)
@@ -292,11 +348,19 @@ Namespace Global.PCLinkMSChart
         ''' <summary>Fixes the value axis over the readings, averages and bands, with a margin.</summary>
         Private Sub setYRange(ByVal sc As Scale, ByVal values As List(Of Double))
             If values.Count = 0 Then Return
-            Dim lo As Double = values.Min()
-            Dim hi As Double = values.Max()
+            Dim lo As Double = values(0)
+            Dim hi As Double = values(0)
+            For Each fValue As Double In values
+                If fValue < lo Then lo = fValue
+                If fValue > hi Then hi = fValue
+            Next
             Dim fPad As Double = Math.Max((hi - lo) * 0.1, Math.Abs(hi) * 0.05)
             If fPad <= 0 Then fPad = 1
-            sc.Min = If(YFromZero AndAlso lo >= 0, 0, lo - fPad)
+            If YFromZero AndAlso lo >= 0 Then
+                sc.Min = 0
+            Else
+                sc.Min = lo - fPad
+            End If
             sc.Max = hi + fPad
         End Sub
 

@@ -5,11 +5,12 @@ Namespace Global.PCLinkMSChart
     ''' (Para1DataList, from Record2CarolChart), one series per meal slot (setSeries), the target
     ''' band, the Hi/Lo texts and the axis titles.
     ''' </summary>
-    Public MustInherit Class MPChart(Of TSeries As Series_infomation)
+    Public MustInherit Class MPChart
         Inherits ChartBase
 
         Public Para1DataList As List(Of MPDataStruct)
-        Private lstInfo As List(Of TSeries)
+        ''' <summary>The list of setSeries: Series_infomation_Linear, _Time or _Week.</summary>
+        Protected lstInfo As IList
         Private sP1Para As String = String.Empty
         Private fTargetA As Single
         Private fTargetB As Single
@@ -17,16 +18,6 @@ Namespace Global.PCLinkMSChart
 
         Protected Sub New(ByVal kind As AxisKind, ByVal sDateFormat As String, ByVal sTimeFormat As String, ByVal color As Chart_Color)
             MyBase.New(kind, sDateFormat, sTimeFormat, color)
-        End Sub
-
-        ''' <summary>One series per entry; a reading belongs to the entry with its PSlot.</summary>
-        Public Sub setSeries(ByVal lstSeries_infomation As List(Of TSeries))
-            lstInfo = lstSeries_infomation
-        End Sub
-
-        ''' <summary>The texts for Lo and Hi, in this order.</summary>
-        Public Sub setHiLoName(ByVal sHiLoName() As String)
-            HiLoNames = sHiLoName
         End Sub
 
         ''' <summary>
@@ -67,7 +58,7 @@ Namespace Global.PCLinkMSChart
             addBand(fTargetA, fTargetB, sTargetName, ChartColor.Color_Target, False)
             If Not bShowPara1 OrElse lstInfo Is Nothing Then Return
 
-            For Each info As TSeries In lstInfo
+            For Each info As Series_infomation In lstInfo
                 Dim s As New ChartSeries()
                 s.Name = info.Name
                 s.LineColor = info.Color_Line
@@ -85,10 +76,16 @@ Namespace Global.PCLinkMSChart
                         r.HiLo = hiLoText(d.iSStatus)
                         Dim sSecond As String = String.Empty
                         If Not String.IsNullOrEmpty(d.sShowSName) Then
-                            sSecond = vbCrLf & d.sShowSName & ": " & If(r.HiLo <> String.Empty, r.HiLo, d.SValue.ToString()) & " " & d.sShowSUnit
-                            If r.HiLo <> String.Empty Then r.HiLo = d.sShowSName & " " & r.HiLo
+                            Dim sSValue As String = d.SValue.ToString()
+                            If r.HiLo <> String.Empty Then
+                                sSValue = r.HiLo
+                                r.HiLo = d.sShowSName & " " & r.HiLo
+                            End If
+                            sSecond = vbCrLf & d.sShowSName & ": " & sSValue & " " & d.sShowSUnit
                         End If
-                        r.Tip = If(String.IsNullOrEmpty(d.sShowPName), sP1Para, d.sShowPName) & ": " & d.PValue.ToString(ValueFormat) & " " & sUnitName &
+                        Dim sPName As String = d.sShowPName
+                        If String.IsNullOrEmpty(sPName) Then sPName = sP1Para
+                        r.Tip = sPName & ": " & d.PValue.ToString(ValueFormat) & " " & sUnitName &
                                 vbCrLf & d.mDate & " " & d.mTime & sSecond
                         s.Readings.Add(r)
                     Next
@@ -99,20 +96,13 @@ Namespace Global.PCLinkMSChart
 
     End Class
 
-    ''' <summary>The averages and legend setters of the by-time and by-week charts.</summary>
-    Public MustInherit Class MPGroupedChart(Of TSeries As Series_infomation)
-        Inherits MPChart(Of TSeries)
+    ''' <summary>The legend setter and ExeQuery of the by-time and by-week charts.</summary>
+    Public MustInherit Class MPGroupedChart
+        Inherits MPChart
 
         Protected Sub New(ByVal kind As AxisKind, ByVal sDateFormat As String, ByVal sTimeFormat As String, ByVal color As Chart_Color)
             MyBase.New(kind, sDateFormat, sTimeFormat, color)
         End Sub
-
-        ''' <summary>The average's legend text; set, it draws each slot's average line.</summary>
-        Public WriteOnly Property setShowAverage() As String
-            Set(ByVal value As String)
-                AverageName = value
-            End Set
-        End Property
 
         ''' <summary>
         ''' The screens' per-language legend offset and width change. ZedGraph sizes its legend
@@ -130,10 +120,15 @@ Namespace Global.PCLinkMSChart
 
     ''' <summary>Readings against date, from the screen's date range; one line per meal slot.</summary>
     Public Class LinearTrend
-        Inherits MPChart(Of Series_infomation_Linear)
+        Inherits MPChart
 
         Public Sub New(ByVal sDateFormat As String, ByVal sTimeFormat As String, ByVal color As Chart_Color)
             MyBase.New(AxisKind.ByDate, sDateFormat, sTimeFormat, color)
+        End Sub
+
+        ''' <summary>One series per entry; a reading belongs to the entry with its PSlot.</summary>
+        Public Sub setSeries(ByVal lstSeries_infomation As List(Of Series_infomation_Linear))
+            lstInfo = lstSeries_infomation
         End Sub
 
         Public WriteOnly Property Para1MaxRecordCountByDate() As Integer
@@ -152,10 +147,15 @@ Namespace Global.PCLinkMSChart
 
     ''' <summary>Readings against time of day, with each slot's average per hour.</summary>
     Public Class LinearTrendByTime
-        Inherits MPGroupedChart(Of Series_infomation_Time)
+        Inherits MPGroupedChart
 
         Public Sub New(ByVal sDateFormat As String, ByVal sTimeFormat As String, ByVal color As Chart_Color)
             MyBase.New(AxisKind.ByTime, sDateFormat, sTimeFormat, color)
+        End Sub
+
+        ''' <summary>One series per entry; a reading belongs to the entry with its PSlot.</summary>
+        Public Sub setSeries(ByVal lstSeries_infomation As List(Of Series_infomation_Time))
+            lstInfo = lstSeries_infomation
         End Sub
 
         Public Property TimeStyle() As MPTimeTrendEnum
@@ -171,10 +171,15 @@ Namespace Global.PCLinkMSChart
 
     ''' <summary>Readings against weekday, with each slot's average per weekday.</summary>
     Public Class LinearTrendByWeek
-        Inherits MPGroupedChart(Of Series_infomation_Week)
+        Inherits MPGroupedChart
 
         Public Sub New(ByVal sDateFormat As String, ByVal sTimeFormat As String, ByVal color As Chart_Color)
             MyBase.New(AxisKind.ByWeek, sDateFormat, sTimeFormat, color)
+        End Sub
+
+        ''' <summary>One series per entry; a reading belongs to the entry with its PSlot.</summary>
+        Public Sub setSeries(ByVal lstSeries_infomation As List(Of Series_infomation_Week))
+            lstInfo = lstSeries_infomation
         End Sub
 
         ''' <summary>The weekday names, Monday first.</summary>

@@ -116,18 +116,6 @@ Namespace Global.PCLinkMSChart
             sHRName = sSlotName(2)
         End Sub
 
-        ''' <summary>The Lo and Hi texts. Blood-pressure readings carry no Lo/Hi status, so none is labelled.</summary>
-        Public Sub setHiLoName(ByVal sHiLoName() As String)
-            HiLoNames = sHiLoName
-        End Sub
-
-        ''' <summary>The average's legend text; set, it draws the average lines.</summary>
-        Public WriteOnly Property setShowAverage() As String
-            Set(ByVal value As String)
-                AverageName = value
-            End Set
-        End Property
-
         Public Sub setPara1TargetRange_Sys(ByVal fTarget1 As Single, ByVal fTarget2 As Single, ByVal sName As String)
             setTarget(0, fTarget1, fTarget2, sName)
         End Sub
