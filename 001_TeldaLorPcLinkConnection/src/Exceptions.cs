@@ -8,18 +8,24 @@ namespace TeldaLor.PcLink.Exceptions
     /// </summary>
     public class NotSupportCommand : Exception
     {
-        public NotSupportCommand(string message) : base(message) { }
+        public NotSupportCommand(string message) : base(message)
+        {
+        }
     }
 
     /// <summary>A port or device could not be opened with the given settings.</summary>
     public class CreateConnectionException : Exception
     {
-        public CreateConnectionException(string message) : base(message) { }
+        public CreateConnectionException(string message) : base(message)
+        {
+        }
     }
 
     /// <summary>An argument could not be turned into a command.</summary>
     public class ParameterException : Exception
     {
-        public ParameterException(string message) : base(message) { }
+        public ParameterException(string message) : base(message)
+        {
+        }
     }
 }

@@ -13,8 +13,8 @@ namespace TeldaLor.PcLink.Connection
     /// </summary>
     public abstract class AbstractConnection
     {
-        static readonly ILog log = LogManager.GetLogger(typeof(AbstractConnection));
-        int _rxTimeoutInMs = 1000;
+        private static readonly ILog log = LogManager.GetLogger(typeof(AbstractConnection));
+        private int _rxTimeoutInMs = 1000;
         /// <summary>How long Receive(int) waits for the whole answer.</summary>
         public int RxTimeoutInMs { get { return _rxTimeoutInMs; } set { _rxTimeoutInMs = value; } }
 

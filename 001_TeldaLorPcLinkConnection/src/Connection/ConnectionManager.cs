@@ -9,7 +9,7 @@ namespace TeldaLor.PcLink.Connection
     /// <summary>Opens connections; each returns null when the port or device cannot be opened.</summary>
     public static class ConnectionManager
     {
-        static readonly ILog log = LogManager.GetLogger(typeof(ConnectionManager));
+        private static readonly ILog log = LogManager.GetLogger(typeof(ConnectionManager));
 
         public static SiliconLabHIDConnection CreateSiliconLabHIDConnection(ushort vid, ushort pid, BaudRateType baudRate)
         {
@@ -28,24 +28,27 @@ namespace TeldaLor.PcLink.Connection
 
         public static RS232Connection CreateRS232Connection(string portName, BaudRateType baudRate)
         {
-            return Open(() => new RS232Connection(portName, baudRate));
+            return Open(portName, baudRate, false);
         }
 
         public static RS232Connection_forBT CreateBTRS232Connection(string portName, BaudRateType baudRate)
         {
-            return Open(() => new RS232Connection_forBT(portName, baudRate));
+            return (RS232Connection_forBT)Open(portName, baudRate, true);
         }
 
-        static T Open<T>(Func<T> create) where T : RS232Connection
+        private static RS232Connection Open(string portName, BaudRateType baudRate, bool forBT)
         {
             try
             {
-                T c = create();
+                RS232Connection c;
+                if (forBT) c = new RS232Connection_forBT(portName, baudRate);
+                else c = new RS232Connection(portName, baudRate);
                 c.Open();
                 return c;
             }
-            catch (Exception e) when (e is CreateConnectionException || e is ParameterException)
+            catch (Exception e)
             {
+                if (!(e is CreateConnectionException || e is ParameterException)) throw;
                 log.Debug("CreateRS232Connection: " + e.Message);
                 return null;
             }
@@ -54,7 +57,7 @@ namespace TeldaLor.PcLink.Connection
 
     public static class ConnectionParamUtil
     {
-        static readonly BaudRateType[] StollmannRates = { BaudRateType.BaudRate_115200, BaudRateType.BaudRate_9600 };
+        private static readonly BaudRateType[] StollmannRates = { BaudRateType.BaudRate_115200, BaudRateType.BaudRate_9600 };
 
         /// <summary>
         /// Finds the serial port of a Stollmann Bluetooth module: the first port that answers "AT"

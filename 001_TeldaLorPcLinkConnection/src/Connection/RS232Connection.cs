@@ -79,7 +79,7 @@ namespace TeldaLor.PcLink.Connection
     /// </summary>
     public class RS232Connection_forBT : RS232Connection
     {
-        const int LinkSettleMs = 300;
+        private const int LinkSettleMs = 300;
 
         public RS232Connection_forBT(string portName, BaudRateType baudRate) : base(portName, baudRate)
         {

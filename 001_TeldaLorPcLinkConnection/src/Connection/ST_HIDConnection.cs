@@ -13,19 +13,19 @@ namespace TeldaLor.PcLink.Connection
     /// </summary>
     public class ST_HIDConnection : AbstractConnection
     {
-        static readonly ILog log = LogManager.GetLogger(typeof(ST_HIDConnection));
-        const string Lib = "libhidapi-hidraw.so.0";
-        const int ReportSize = 64;
+        private static readonly ILog log = LogManager.GetLogger(typeof(ST_HIDConnection));
+        private const string Lib = "libhidapi-hidraw.so.0";
+        private const int ReportSize = 64;
 
-        [DllImport(Lib)] static extern int hid_init();
-        [DllImport(Lib)] static extern IntPtr hid_open(ushort vendorId, ushort productId, IntPtr serialNumber);
-        [DllImport(Lib)] static extern void hid_close(IntPtr device);
-        [DllImport(Lib)] static extern int hid_write(IntPtr device, byte[] data, UIntPtr length);
-        [DllImport(Lib)] static extern int hid_read_timeout(IntPtr device, byte[] data, UIntPtr length, int milliseconds);
+        [DllImport(Lib)] private static extern int hid_init();
+        [DllImport(Lib)] private static extern IntPtr hid_open(ushort vendorId, ushort productId, IntPtr serialNumber);
+        [DllImport(Lib)] private static extern void hid_close(IntPtr device);
+        [DllImport(Lib)] private static extern int hid_write(IntPtr device, byte[] data, UIntPtr length);
+        [DllImport(Lib)] private static extern int hid_read_timeout(IntPtr device, byte[] data, UIntPtr length, int milliseconds);
 
-        readonly ushort vid, pid;
-        IntPtr device = IntPtr.Zero;
-        readonly List<byte> pending = new List<byte>();
+        private readonly ushort vid, pid;
+        private IntPtr device = IntPtr.Zero;
+        private readonly List<byte> pending = new List<byte>();
 
         public ST_HIDConnection(ushort vid, ushort pid)
         {
@@ -68,7 +68,9 @@ namespace TeldaLor.PcLink.Connection
         {
             pending.Clear();
             byte[] report = new byte[ReportSize];
-            while (hid_read_timeout(device, report, (UIntPtr)ReportSize, 0) > 0) { }
+            while (hid_read_timeout(device, report, (UIntPtr)ReportSize, 0) > 0)
+            {
+            }
         }
 
         public override void Send(byte[] txCmd)

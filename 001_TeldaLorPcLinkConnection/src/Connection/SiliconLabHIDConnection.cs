@@ -10,22 +10,22 @@ namespace TeldaLor.PcLink.Connection
     /// </summary>
     public class SiliconLabHIDConnection : AbstractConnection
     {
-        const string Lib = "slabhidtouart";
-        const int HID_UART_SUCCESS = 0x00, HID_UART_READ_TIMED_OUT = 0x12;
-        const byte HID_UART_EIGHT_DATA_BITS = 0x03, HID_UART_NO_PARITY = 0x00, HID_UART_SHORT_STOP_BIT = 0x00, HID_UART_NO_FLOW_CONTROL = 0x00;
+        private const string Lib = "slabhidtouart";
+        private const int HID_UART_SUCCESS = 0x00, HID_UART_READ_TIMED_OUT = 0x12;
+        private const byte HID_UART_EIGHT_DATA_BITS = 0x03, HID_UART_NO_PARITY = 0x00, HID_UART_SHORT_STOP_BIT = 0x00, HID_UART_NO_FLOW_CONTROL = 0x00;
 
-        [DllImport(Lib)] static extern int HidUart_GetNumDevices(ref uint numDevices, ushort vid, ushort pid);
-        [DllImport(Lib)] static extern int HidUart_Open(ref IntPtr device, uint deviceNum, ushort vid, ushort pid);
-        [DllImport(Lib)] static extern int HidUart_Close(IntPtr device);
-        [DllImport(Lib)] static extern int HidUart_SetUartConfig(IntPtr device, uint baudRate, byte dataBits, byte parity, byte stopBits, byte flowControl);
-        [DllImport(Lib)] static extern int HidUart_SetTimeouts(IntPtr device, uint readTimeout, uint writeTimeout);
-        [DllImport(Lib)] static extern int HidUart_FlushBuffers(IntPtr device, int flushTransmit, int flushReceive);
-        [DllImport(Lib)] static extern int HidUart_Write(IntPtr device, byte[] buffer, uint numBytesToWrite, ref uint numBytesWritten);
-        [DllImport(Lib)] static extern int HidUart_Read(IntPtr device, byte[] buffer, uint numBytesToRead, ref uint numBytesRead);
+        [DllImport(Lib)] private static extern int HidUart_GetNumDevices(ref uint numDevices, ushort vid, ushort pid);
+        [DllImport(Lib)] private static extern int HidUart_Open(ref IntPtr device, uint deviceNum, ushort vid, ushort pid);
+        [DllImport(Lib)] private static extern int HidUart_Close(IntPtr device);
+        [DllImport(Lib)] private static extern int HidUart_SetUartConfig(IntPtr device, uint baudRate, byte dataBits, byte parity, byte stopBits, byte flowControl);
+        [DllImport(Lib)] private static extern int HidUart_SetTimeouts(IntPtr device, uint readTimeout, uint writeTimeout);
+        [DllImport(Lib)] private static extern int HidUart_FlushBuffers(IntPtr device, int flushTransmit, int flushReceive);
+        [DllImport(Lib)] private static extern int HidUart_Write(IntPtr device, byte[] buffer, uint numBytesToWrite, ref uint numBytesWritten);
+        [DllImport(Lib)] private static extern int HidUart_Read(IntPtr device, byte[] buffer, uint numBytesToRead, ref uint numBytesRead);
 
-        readonly ushort vid, pid;
-        readonly BaudRateType baudRate;
-        IntPtr device = IntPtr.Zero;
+        private readonly ushort vid, pid;
+        private readonly BaudRateType baudRate;
+        private IntPtr device = IntPtr.Zero;
 
         /// <summary>Does not open the device; ConnectMeter does.</summary>
         public SiliconLabHIDConnection(ushort vid, ushort pid, BaudRateType baudRate)
@@ -62,7 +62,7 @@ namespace TeldaLor.PcLink.Connection
             }
         }
 
-        static void Check(int status, string what)
+        private static void Check(int status, string what)
         {
             if (status != HID_UART_SUCCESS) throw new CreateConnectionException("HidUart_" + what + " status " + status.ToString("X2"));
         }

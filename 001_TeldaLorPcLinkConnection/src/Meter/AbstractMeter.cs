@@ -14,10 +14,10 @@ namespace TeldaLor.PcLink.Meter
     /// </summary>
     public abstract class AbstractMeter
     {
-        static readonly ILog log = LogManager.GetLogger(typeof(AbstractMeter));
+        private static readonly ILog log = LogManager.GetLogger(typeof(AbstractMeter));
         protected readonly AbstractConnection connection;
-        readonly int wakeUpTimes, cmdIntervalMs, rxTimeoutMs, retryTimes;
-        MeterInfo meterInfo;
+        private readonly int wakeUpTimes, cmdIntervalMs, rxTimeoutMs, retryTimes;
+        private MeterInfo meterInfo;
 
         /// <param name="wakeUpTimes">model-code tries at Connect, for a meter that is still waking up</param>
         /// <param name="cmdIntervalMs">pause after each exchange</param>
@@ -52,8 +52,9 @@ namespace TeldaLor.PcLink.Meter
                         if (Accepts(ReadModelCode())) return true;
                         break;
                     }
-                    catch (Exception e) when (e is TimeoutException || e is InvalidDataException)
+                    catch (Exception e)
                     {
+                        if (!(e is TimeoutException || e is InvalidDataException)) throw;
                         log.Debug("Connect: " + e.Message);
                     }
                 }
@@ -211,10 +212,16 @@ namespace TeldaLor.PcLink.Meter
         }
 
         /// <summary>Any model, e.g. a thermometer found by GetConnectedMeter.</summary>
-        sealed class GenericMeter : AbstractMeter
+        private sealed class GenericMeter : AbstractMeter
         {
-            internal GenericMeter(AbstractConnection connection) : base(connection, 1, 20, connection.RxTimeoutInMs, 3) { }
-            protected override bool Accepts(string projectNo) { return true; }
+            internal GenericMeter(AbstractConnection connection) : base(connection, 1, 20, connection.RxTimeoutInMs, 3)
+            {
+            }
+
+            protected override bool Accepts(string projectNo)
+            {
+                return true;
+            }
         }
     }
 }

@@ -9,39 +9,69 @@ namespace TeldaLor.PcLink.Meter
     public class Td4243 : AbstractMeter
     {
         public Td4243(AbstractConnection connection, int wakeUpTimes, int cmdIntervalMs, int rxTimeoutMs, int retryTimes)
-            : base(connection, wakeUpTimes, cmdIntervalMs, rxTimeoutMs, retryTimes) { }
-        protected override bool Accepts(string projectNo) { return projectNo == "4243" || projectNo == "4231" || projectNo == "4223"; }
+            : base(connection, wakeUpTimes, cmdIntervalMs, rxTimeoutMs, retryTimes)
+        {
+        }
+
+        protected override bool Accepts(string projectNo)
+        {
+            return projectNo == "4243" || projectNo == "4231" || projectNo == "4223";
+        }
     }
 
     /// <summary>Glucose meter 4227.</summary>
     public class Td4227 : AbstractMeter
     {
         public Td4227(AbstractConnection connection, int wakeUpTimes, int cmdIntervalMs, int rxTimeoutMs, int retryTimes)
-            : base(connection, wakeUpTimes, cmdIntervalMs, rxTimeoutMs, retryTimes) { }
-        protected override bool Accepts(string projectNo) { return projectNo == "4227"; }
+            : base(connection, wakeUpTimes, cmdIntervalMs, rxTimeoutMs, retryTimes)
+        {
+        }
+
+        protected override bool Accepts(string projectNo)
+        {
+            return projectNo == "4227";
+        }
     }
 
     /// <summary>Glucose meters 4222, 4209, 4207 and 4225.</summary>
     public class Td4222 : AbstractMeter
     {
         public Td4222(AbstractConnection connection, int wakeUpTimes, int cmdIntervalMs, int rxTimeoutMs, int retryTimes)
-            : base(connection, wakeUpTimes, cmdIntervalMs, rxTimeoutMs, retryTimes) { }
-        protected override bool Accepts(string projectNo) { return projectNo == "4222" || projectNo == "4209" || projectNo == "4207" || projectNo == "4225"; }
+            : base(connection, wakeUpTimes, cmdIntervalMs, rxTimeoutMs, retryTimes)
+        {
+        }
+
+        protected override bool Accepts(string projectNo)
+        {
+            return projectNo == "4222" || projectNo == "4209" || projectNo == "4207" || projectNo == "4225";
+        }
     }
 
     /// <summary>Blood-pressure meters 3018, 3022 and 3026.</summary>
     public class Td3018_527 : AbstractMeter
     {
         public Td3018_527(AbstractConnection connection, int wakeUpTimes, int cmdIntervalMs, int rxTimeoutMs, int retryTimes)
-            : base(connection, wakeUpTimes, cmdIntervalMs, rxTimeoutMs, retryTimes) { }
-        protected override bool Accepts(string projectNo) { return projectNo == "3018" || projectNo == "3022" || projectNo == "3026"; }
+            : base(connection, wakeUpTimes, cmdIntervalMs, rxTimeoutMs, retryTimes)
+        {
+        }
+
+        protected override bool Accepts(string projectNo)
+        {
+            return projectNo == "3018" || projectNo == "3022" || projectNo == "3026";
+        }
     }
 
     /// <summary>Any blood-pressure meter (model code 3xxx).</summary>
     public class GenBpmMeter : AbstractMeter
     {
-        public GenBpmMeter(AbstractConnection connection) : base(connection, 1, 50, 500, 3) { }
-        protected override bool Accepts(string projectNo) { return projectNo.StartsWith("3"); }
+        public GenBpmMeter(AbstractConnection connection) : base(connection, 1, 50, 500, 3)
+        {
+        }
+
+        protected override bool Accepts(string projectNo)
+        {
+            return projectNo.StartsWith("3");
+        }
     }
 
     /// <summary>
@@ -51,25 +81,48 @@ namespace TeldaLor.PcLink.Meter
     /// </summary>
     public class GenBgmMeter : AbstractMeter
     {
-        public int SpecGlucoseLow { get; set; } = int.MinValue;
-        public int SpecGlucoseHigh { get; set; } = int.MaxValue;
-        public int SpecKetoneLow { get; set; } = int.MinValue;
-        public int SpecKetoneHigh { get; set; } = int.MaxValue;
-        public int SpecCHOLLow { get; set; } = int.MinValue;
-        public int SpecCHOLHigh { get; set; } = int.MaxValue;
-        public int SpecUALow { get; set; } = int.MinValue;
-        public int SpecUAHigh { get; set; } = int.MaxValue;
-        public int SpecLACLow { get; set; } = int.MinValue;
-        public int SpecLACHigh { get; set; } = int.MaxValue;
-        public int SpecHbLow { get; set; } = int.MinValue;
-        public int SpecHbHigh { get; set; } = int.MaxValue;
-        public int SpecHCTLow { get; set; } = int.MinValue;
-        public int SpecHCTHigh { get; set; } = int.MaxValue;
+        private int _specGlucoseLow = int.MinValue;
+        public int SpecGlucoseLow { get { return _specGlucoseLow; } set { _specGlucoseLow = value; } }
+        private int _specGlucoseHigh = int.MaxValue;
+        public int SpecGlucoseHigh { get { return _specGlucoseHigh; } set { _specGlucoseHigh = value; } }
+        private int _specKetoneLow = int.MinValue;
+        public int SpecKetoneLow { get { return _specKetoneLow; } set { _specKetoneLow = value; } }
+        private int _specKetoneHigh = int.MaxValue;
+        public int SpecKetoneHigh { get { return _specKetoneHigh; } set { _specKetoneHigh = value; } }
+        private int _specCHOLLow = int.MinValue;
+        public int SpecCHOLLow { get { return _specCHOLLow; } set { _specCHOLLow = value; } }
+        private int _specCHOLHigh = int.MaxValue;
+        public int SpecCHOLHigh { get { return _specCHOLHigh; } set { _specCHOLHigh = value; } }
+        private int _specUALow = int.MinValue;
+        public int SpecUALow { get { return _specUALow; } set { _specUALow = value; } }
+        private int _specUAHigh = int.MaxValue;
+        public int SpecUAHigh { get { return _specUAHigh; } set { _specUAHigh = value; } }
+        private int _specLACLow = int.MinValue;
+        public int SpecLACLow { get { return _specLACLow; } set { _specLACLow = value; } }
+        private int _specLACHigh = int.MaxValue;
+        public int SpecLACHigh { get { return _specLACHigh; } set { _specLACHigh = value; } }
+        private int _specHbLow = int.MinValue;
+        public int SpecHbLow { get { return _specHbLow; } set { _specHbLow = value; } }
+        private int _specHbHigh = int.MaxValue;
+        public int SpecHbHigh { get { return _specHbHigh; } set { _specHbHigh = value; } }
+        private int _specHCTLow = int.MinValue;
+        public int SpecHCTLow { get { return _specHCTLow; } set { _specHCTLow = value; } }
+        private int _specHCTHigh = int.MaxValue;
+        public int SpecHCTHigh { get { return _specHCTHigh; } set { _specHCTHigh = value; } }
 
-        public GenBgmMeter(AbstractConnection connection) : this(connection, 1, 50, 500, 3) { }
+        public GenBgmMeter(AbstractConnection connection) : this(connection, 1, 50, 500, 3)
+        {
+        }
+
         public GenBgmMeter(AbstractConnection connection, int wakeUpTimes, int cmdIntervalMs, int rxTimeoutMs, int retryTimes)
-            : base(connection, wakeUpTimes, cmdIntervalMs, rxTimeoutMs, retryTimes) { }
-        protected override bool Accepts(string projectNo) { return projectNo.StartsWith("4"); }
+            : base(connection, wakeUpTimes, cmdIntervalMs, rxTimeoutMs, retryTimes)
+        {
+        }
+
+        protected override bool Accepts(string projectNo)
+        {
+            return projectNo.StartsWith("4");
+        }
 
         public override AbstractRecord GetRecord(int index, MeterUserNo userNo)
         {
@@ -81,7 +134,7 @@ namespace TeldaLor.PcLink.Meter
             return rec;
         }
 
-        int SpecStatus(int analyte, int value, int status)
+        private int SpecStatus(int analyte, int value, int status)
         {
             int low, high;
             switch (analyte)
@@ -110,8 +163,9 @@ namespace TeldaLor.PcLink.Meter
                 high = rx[4] | rx[5] << 8;
                 return true;
             }
-            catch (Exception e) when (e is TimeoutException || e is InvalidDataException)
+            catch (Exception e)
             {
+                if (!(e is TimeoutException || e is InvalidDataException)) throw;
                 return false;
             }
         }
@@ -124,8 +178,9 @@ namespace TeldaLor.PcLink.Meter
                 Exchange(MeterCmdUtil.CmdWriteTargetHigh, (byte)para, (byte)high, (byte)(high >> 8), 0);
                 return true;
             }
-            catch (Exception e) when (e is TimeoutException || e is InvalidDataException)
+            catch (Exception e)
             {
+                if (!(e is TimeoutException || e is InvalidDataException)) throw;
                 return false;
             }
         }
@@ -138,7 +193,13 @@ namespace TeldaLor.PcLink.Meter.Record
     public class Td3213 : AbstractMeter
     {
         public Td3213(AbstractConnection connection, int wakeUpTimes, int cmdIntervalMs, int rxTimeoutMs, int retryTimes)
-            : base(connection, wakeUpTimes, cmdIntervalMs, rxTimeoutMs, retryTimes) { }
-        protected override bool Accepts(string projectNo) { return projectNo == "3213" || projectNo == "3215"; }
+            : base(connection, wakeUpTimes, cmdIntervalMs, rxTimeoutMs, retryTimes)
+        {
+        }
+
+        protected override bool Accepts(string projectNo)
+        {
+            return projectNo == "3213" || projectNo == "3215";
+        }
     }
 }

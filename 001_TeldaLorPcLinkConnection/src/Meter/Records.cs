@@ -8,7 +8,11 @@ namespace TeldaLor.PcLink.Meter.Record
         public string ProjectNo { get; private set; }
         /// <summary>A letter, e.g. "E", or empty.</summary>
         public string SubModel { get; private set; }
-        internal MeterInfo(string projectNo, string subModel) { ProjectNo = projectNo; SubModel = subModel; }
+        internal MeterInfo(string projectNo, string subModel)
+        {
+            ProjectNo = projectNo;
+            SubModel = subModel;
+        }
     }
 
     /// <summary>User memories of a two-user meter; single-user meters are passed 0.</summary>
@@ -32,7 +36,10 @@ namespace TeldaLor.PcLink.Meter.Record
     public abstract class AbstractRecord
     {
         public DateTime MeasureDateTime { get; private set; }
-        protected AbstractRecord(DateTime measureDateTime) { MeasureDateTime = measureDateTime; }
+        protected AbstractRecord(DateTime measureDateTime)
+        {
+            MeasureDateTime = measureDateTime;
+        }
     }
 
     /// <summary>
