@@ -42,7 +42,8 @@ namespace TeldaLor.PcLink.Meter
         public bool Connect()
         {
             meterInfo = null;
-            connection.RxTimeoutInMs = rxTimeoutMs;
+            // A Bluetooth serial link keeps its own, longer answer time.
+            if (!(connection is RS232Connection_forBT)) connection.RxTimeoutInMs = rxTimeoutMs;
             if (connection.ConnectMeter())
             {
                 for (int i = 0; i < wakeUpTimes; i++)
