@@ -153,6 +153,29 @@ namespace PcLinkLibraryTests
         }
 
         [Fact]
+        public void NamedMeterOverBluetoothKeepsTheLinksLongerAnswerTime()
+        {
+            Meter meter = NewMeter("4243");
+            Pty pty = new Pty();
+            cleanup.Add(pty);
+            Stream s = pty.Stream;
+            new Thread(() =>
+            {
+                List<byte> buf = new List<byte>();
+                byte[] chunk = new byte[8];
+                int n;
+                while ((n = s.Read(chunk, 0, chunk.Length)) > 0)  // the meter's answers come 1 s late, as over a slow radio link
+                {
+                    for (int i = 0; i < n; i++) buf.Add(chunk[i]);
+                    foreach (byte[] a in meter.Feed(buf)) { Thread.Sleep(1000); s.Write(a, 0, a.Length); }
+                }
+            }) { IsBackground = true }.Start();
+            RS232Connection_forBT c = new RS232Connection_forBT(pty.SlavePath, BaudRateType.BaudRate_9600);
+            cleanup.Add(new Closer(c));
+            Assert.True(new Td4243(c, 1, 0, 500, 1).Connect());
+        }
+
+        [Fact]
         public void ReadsAndWritesTargetRanges()
         {
             Meter meter = NewMeter("4255");
