@@ -24,6 +24,8 @@ namespace MeterStandIn
         public readonly byte[] Eeprom = new byte[0x200];
         string configuredMac = string.Empty;
         Device linked;
+        /// <summary>The device the open link reaches; null while no link is open.</summary>
+        public Device Linked { get { return linked; } }
         readonly List<byte> bypass = new List<byte>();
 
         public Dongle(string name)

@@ -236,11 +236,12 @@ namespace PcLinkLibraryTests
         }
 
         [Fact]
-        public void DongleDiscoversConnectsBypassesAndKeepsItsEeprom()
+        public void DongleDiscoversConnectsBypassesKeepsItsEepromDisconnectsAndReconnects()
         {
             Meter meter = NewMeter("4243");
             Dongle dongle = new Dongle("ISSC Dongle");
-            dongle.Devices.Add(new Dongle.Device { Mac = "001BDC0F1234", Name = "TD4243", Meter = meter });
+            Dongle.Device device = new Dongle.Device { Mac = "001BDC0F1234", Name = "TD4243", Meter = meter };
+            dongle.Devices.Add(device);
             Pty pty = new Pty();
             cleanup.Add(pty);
             new Thread(() => dongle.Serve(pty.Stream)) { IsBackground = true }.Start();
@@ -266,6 +267,13 @@ namespace PcLinkLibraryTests
             Assert.Equal("Teldalor", c.EEPResult.TrimEnd('\0'));
             Assert.True(c.readEEPROM(ModuleSettingEnum.BaudRate));
             Assert.Equal("BaudRate_115200", c.EEPResult);
+            c.DisconnectBluetooth();
+            Assert.Null(dongle.Linked);
+
+            c = new ISSCDongleConnection("COM91", "", 1);
+            c.connectMac = found.macAds;
+            Assert.True(c.ConnectMeter());
+            Assert.Same(device, dongle.Linked);
             c.DisconnectBluetooth();
             File.Delete(link);
         }
