@@ -2,7 +2,6 @@
 // model code. Usage: DongleExample COM8 (the dongle's port, opened relative to the current folder).
 using System;
 using TeldaLor.PcLink.Connection;
-using TeldaLor.PcLink.Meter;
 
 class DongleExample
 {

@@ -14,11 +14,11 @@ namespace MeterStandIn
 {
     static class Program
     {
-        const string Usage = @"usage: MeterStandIn --model CODE [--sub LETTER] [--users N] [--clock yyyy-MM-ddTHH:mm]
+        const string Usage = @"usage: MeterStandIn --model CODE [--sub LETTER] [--users N]
   [--com N] [--dir DIR] [--hid-socket PATH] [--target gen|ac|pc=LOW-HIGH]...
-  [--bg TIME,VALUE[,SLOT[,STATUS[,ANALYTE[,USER]]]]]... [--bg2in1 (same)]...
-  [--bp TIME,SYS,DIA,PULSE[,USER]]... [--temp TIME,OBJECT_C,AMBIENT_C[,TYPE[,USER]]]...
-  [--dongle-com N --mac HEX12 --name NAME]";
+  [--bg TIME,VALUE[,SLOT[,STATUS[,ANALYTE]]]]... [--bg2in1 (same)]...
+  [--bp TIME,SYS,DIA,PULSE[,USER]]... [--temp TIME,OBJECT_C,AMBIENT_C[,TYPE]]...
+  [--dongle-com N --mac HEX12]";
 
         static int Main(string[] args)
         {
@@ -34,7 +34,7 @@ namespace MeterStandIn
 
             string sub = one("--sub", "");
             Meter meter = new Meter(one("--model", ""), sub.Length > 0 ? char.ToUpper(sub[0]) : '\0',
-                int.Parse(one("--users", "1")), o.ContainsKey("--clock") ? Time(one("--clock", "")) : DateTime.Now);
+                int.Parse(one("--users", "1")), DateTime.Now);
             foreach (string t in all("--target"))
             {
                 if (meter.Targets == null) meter.Targets = new Dictionary<int, int[]>();
@@ -51,7 +51,7 @@ namespace MeterStandIn
             foreach (string r in all("--temp"))
             {
                 string[] f = r.Split(',');
-                meter.Add(new Reading { When = Time(f[0]), Kind = 2, Value = Tenths(f[1]), Ambient = Tenths(f[2]), ObjectType = f.Length > 3 ? int.Parse(f[3]) : 0, User = f.Length > 4 ? int.Parse(f[4]) : 1 });
+                meter.Add(new Reading { When = Time(f[0]), Kind = 2, Value = Tenths(f[1]), Ambient = Tenths(f[2]), ObjectType = f.Length > 3 ? int.Parse(f[3]) : 0 });
             }
 
             string dir = Path.GetFullPath(one("--dir", "."));
@@ -67,7 +67,7 @@ namespace MeterStandIn
             if (o.ContainsKey("--dongle-com"))
             {
                 Dongle dongle = new Dongle("ISSC Dongle");
-                dongle.Devices.Add(new Dongle.Device { Mac = one("--mac", "001BDC000001").ToUpper(), Name = one("--name", "TD" + meter.Model), Meter = meter });
+                dongle.Devices.Add(new Dongle.Device { Mac = one("--mac", "001BDC000001").ToUpper(), Name = "TD" + meter.Model, Meter = meter });
                 Pty dpty = new Pty();
                 Link(dpty.SlavePath, int.Parse(one("--dongle-com", "8")), dir, links);
                 new Thread(() => { while (true) dongle.Serve(dpty.Stream); }) { IsBackground = true }.Start();
@@ -113,8 +113,8 @@ namespace MeterStandIn
         static Reading Glucose(string s, int kind)
         {
             string[] f = s.Split(',');
-            Func<int, int> at = i => f.Length > i ? int.Parse(f[i]) : (i == 5 ? 1 : 0);
-            return new Reading { When = Time(f[0]), Kind = kind, Value = at(1), Slot = at(2), Status = at(3), Analyte = at(4), User = at(5) };
+            Func<int, int> at = i => f.Length > i ? int.Parse(f[i]) : 0;
+            return new Reading { When = Time(f[0]), Kind = kind, Value = at(1), Slot = at(2), Status = at(3), Analyte = at(4) };
         }
     }
 }
