@@ -132,6 +132,7 @@ namespace MeterStandIn
                         return Frame(cmd, r.Value, r.Value >> 8, r.Status << 4 | r.Slot, r.Analyte);
                     case 0x33:
                         SetClock(new DateTime(2000 + (d01 >> 9), (d01 >> 5) & 0x0F, d01 & 0x1F, f[4], f[5], 0));
+                        Console.WriteLine("meter " + Model + " clock set to " + clock.ToString("yyyy-MM-dd HH:mm"));
                         return Frame(cmd, f[2], f[3], f[4], f[5]);
                     case 0x52:
                         Memory(f[2]).Clear();

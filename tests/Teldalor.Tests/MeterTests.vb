@@ -3,7 +3,7 @@ Imports System.IO
 ''' <summary>
 ''' Meters (issue 4): the program's own connection code reads the meter stand-in over the wired
 ''' (HID) path and the wireless (serial) one, folds its QC reading into the reading before it, sets
-''' its clock and clears it.
+''' its clock (the library has no clock read, so the stand-in's report is checked) and clears it.
 ''' </summary>
 Public Class MeterTests
 
@@ -18,7 +18,7 @@ Public Class MeterTests
         Environment.SetEnvironmentVariable("TELDALOR_HID_SOCKET", sSocket)
         Dim sStandIn As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "MeterStandIn", "bin", "Debug", "net10.0", "MeterStandIn.dll"))
         Dim psi As New ProcessStartInfo("dotnet", """" & sStandIn & """ --model 4243 --com 97 --dir """ & AppDomain.CurrentDomain.BaseDirectory & """ --hid-socket """ & sSocket & """" &
-                                        " --bg 2024-05-01T08:00,130,1 --bg 2024-05-01T08:00,95,3 --bg 2024-05-02T12:30,250,0,2") With {.UseShellExecute = False}
+                                        " --bg 2024-05-01T08:00,130,1 --bg 2024-05-01T08:00,95,3 --bg 2024-05-02T12:30,250,0,2") With {.UseShellExecute = False, .RedirectStandardOutput = True}
         Dim standIn As Process = Process.Start(psi)
         Try
             Dim waited As Integer = 0
@@ -47,10 +47,26 @@ Public Class MeterTests
 
             Assert.True(pc.setTime(New DateTime(2025, 1, 2, 3, 4, 0), "TD4243"))
             Assert.True(pc.ClearRecord(False))
+
+            ' A download of the cleared meter finds nothing: it closes its "no data" message and
+            ' gives no table.
+            Dim closer As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler closer.Tick, AddressOf CloseMessageBox
+            closer.Start()
+            Assert.False(pc.DownLoad(0, 10, dt))
+            closer.Dispose()
+            Assert.Null(dt)
         Finally
             ' SIGTERM, so the stand-in removes its port links.
             Process.Start("kill", standIn.Id.ToString).WaitForExit()
             standIn.WaitForExit()
         End Try
+        Assert.Contains("meter 4243 clock set to 2025-01-02 03:04", standIn.StandardOutput.ReadToEnd())
+    End Sub
+
+    Private Shared Sub CloseMessageBox(ByVal sender As Object, ByVal e As EventArgs)
+        For i As Integer = Application.OpenForms.Count - 1 To 0 Step -1
+            If Application.OpenForms(i).Modal Then Application.OpenForms(i).Close()
+        Next
     End Sub
 End Class
