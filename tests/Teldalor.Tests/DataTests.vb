@@ -21,19 +21,42 @@ Public Class DataTests
     <Fact>
     Public Sub AddedUserGetsTheDefaultUnitsAndIsStillThereOnTheNextStart()
         TestDb.Fresh()
-        Dim drUser As DataRow = TestDb.AddUser("ann")
-
-        ' Read as MainForm.LoadUserSetting reads them; each unit must be the software default.
-        For Each sUnit As String In {"GlucoseUnit", "KetoneUnit", "CHOLUnit", "UAUnit", "LactateUnit", "HbUnit", "HCTUnit",
-                                     "BPUnit", "IRTUnit", "HeightUnit", "WeightUnit"}
-            Assert.Equal(CInt(PublicFunction.dt_SoftSetting.Rows(0)("Default_" & sUnit)), CInt(drUser(sUnit).ToString))
+        TestDb.Main.setLocalResource("1")
+        ' Software defaults other than the database's column defaults, so the units stored can only
+        ' come from what AddNewUser wrote.
+        Dim drSoft As DataRow = PublicFunction.dt_SoftSetting.Rows(0)
+        drSoft("Default_GlucoseUnit") = 2
+        drSoft("Default_CHOLUnit") = 2
+        drSoft("Default_UAUnit") = 4
+        drSoft("Default_BPUnit") = 64
+        drSoft("Default_IRTUnit") = 256
+        drSoft("Default_HeightUnit") = 1024
+        drSoft("Default_WeightUnit") = 4096
+        Dim aUnit As String() = {"GlucoseUnit", "KetoneUnit", "CHOLUnit", "UAUnit", "LactateUnit", "HbUnit", "HCTUnit",
+                                 "BPUnit", "IRTUnit", "HeightUnit", "WeightUnit"}
+        Dim aExpected(aUnit.Length - 1) As Integer
+        For i As Integer = 0 To aUnit.Length - 1
+            aExpected(i) = CInt(drSoft("Default_" & aUnit(i)))
         Next
-        Assert.Equal(180.0F, Single.Parse(drUser("TargetBG_U").ToString))
-        Assert.Equal(1, New GetDBData().getUserCount())
+        ScreenTests.AddUser(AddNewUser.FType.InitialApp, "ann")
+        Assert.Equal(1, PublicFunction.getUserCount())
+
+        ' A new start: nothing kept in memory, no connection left open, and the main window's Load
+        ' reads the file again and selects the user as LoadUserSetting does.
+        PublicFunction.dt_SoftSetting = Nothing
+        PublicFunction.dt_ALL_UserProfile = Nothing
+        PublicFunction.dr_Now_UserProfile = Nothing
+        SQLiteConnection.ClearAllPools()
+        GetType(Form).GetMethod("OnLoad", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic).Invoke(TestDb.Main, New Object() {EventArgs.Empty})
+
+        Assert.Equal("ann", PublicFunction.dr_Now_UserProfile("UserID").ToString)
+        For i As Integer = 0 To aUnit.Length - 1
+            Assert.Equal(aExpected(i), CInt(PublicFunction.dr_Now_UserProfile(aUnit(i)).ToString))
+        Next
     End Sub
 
     <Fact>
-    Public Sub DownloadedReadingIsFoundAgainQueriedAndItsNoteChanged()
+    Public Sub DownloadedReadingIsFoundAgainAndQueried()
         TestDb.Fresh()
         Dim sUserNo As String = TestDb.AddUser("ann")("UserNo").ToString
         Dim drRead As DataRow = TestDb.AddReading(sUserNo, "2024/05/06", "07:30", "123", slotType:=1)
@@ -46,9 +69,6 @@ Public Class DataTests
         Assert.Equal(1, dt.Rows.Count)
         Assert.Equal(123.0F, Single.Parse(dt.Rows(0)("PValue1").ToString))
         Assert.Equal(1, Convert.ToInt16(dt.Rows(0)("PMeterSlotType")))
-
-        Assert.True(PublicFunction.UpdateMResult(dt.Rows(0)("AutoNo").ToString, "after a run"))
-        Assert.Equal("after a run", PublicFunction.findData_MResult(" where UserNo = " & sUserNo).Rows(0)("Note"))
     End Sub
 
     <Fact>

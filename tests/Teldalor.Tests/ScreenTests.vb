@@ -19,7 +19,7 @@ Public Class ScreenTests
     End Sub
 
     ''' <summary>Fills in the dialog as a user would and presses OK.</summary>
-    Private Shared Function AddUser(ByVal type As AddNewUser.FType, ByVal userId As String) As AddNewUser
+    Friend Shared Function AddUser(ByVal type As AddNewUser.FType, ByVal userId As String) As AddNewUser
         Dim f As New AddNewUser(type)
         f.Show()
         f.TB_UserID.Text = userId
