@@ -153,6 +153,29 @@ namespace PcLinkLibraryTests
         }
 
         [Fact]
+        public void NamedMeterOverBluetoothKeepsTheLinksLongerAnswerTime()
+        {
+            Meter meter = NewMeter("4243");
+            Pty pty = new Pty();
+            cleanup.Add(pty);
+            Stream s = pty.Stream;
+            new Thread(() =>
+            {
+                List<byte> buf = new List<byte>();
+                byte[] chunk = new byte[8];
+                int n;
+                while ((n = s.Read(chunk, 0, chunk.Length)) > 0)  // the meter's answers come 1 s late, as over a slow radio link
+                {
+                    for (int i = 0; i < n; i++) buf.Add(chunk[i]);
+                    foreach (byte[] a in meter.Feed(buf)) { Thread.Sleep(1000); s.Write(a, 0, a.Length); }
+                }
+            }) { IsBackground = true }.Start();
+            RS232Connection_forBT c = new RS232Connection_forBT(pty.SlavePath, BaudRateType.BaudRate_9600);
+            cleanup.Add(new Closer(c));
+            Assert.True(new Td4243(c, 1, 0, 500, 1).Connect());
+        }
+
+        [Fact]
         public void ReadsAndWritesTargetRanges()
         {
             Meter meter = NewMeter("4255");
@@ -213,11 +236,12 @@ namespace PcLinkLibraryTests
         }
 
         [Fact]
-        public void DongleDiscoversConnectsBypassesAndKeepsItsEeprom()
+        public void DongleDiscoversConnectsBypassesKeepsItsEepromDisconnectsAndReconnects()
         {
             Meter meter = NewMeter("4243");
             Dongle dongle = new Dongle("ISSC Dongle");
-            dongle.Devices.Add(new Dongle.Device { Mac = "001BDC0F1234", Name = "TD4243", Meter = meter });
+            Dongle.Device device = new Dongle.Device { Mac = "001BDC0F1234", Name = "TD4243", Meter = meter };
+            dongle.Devices.Add(device);
             Pty pty = new Pty();
             cleanup.Add(pty);
             new Thread(() => dongle.Serve(pty.Stream)) { IsBackground = true }.Start();
@@ -243,6 +267,13 @@ namespace PcLinkLibraryTests
             Assert.Equal("Teldalor", c.EEPResult.TrimEnd('\0'));
             Assert.True(c.readEEPROM(ModuleSettingEnum.BaudRate));
             Assert.Equal("BaudRate_115200", c.EEPResult);
+            c.DisconnectBluetooth();
+            Assert.Null(dongle.Linked);
+
+            c = new ISSCDongleConnection("COM91", "", 1);
+            c.connectMac = found.macAds;
+            Assert.True(c.ConnectMeter());
+            Assert.Same(device, dongle.Linked);
             c.DisconnectBluetooth();
             File.Delete(link);
         }
