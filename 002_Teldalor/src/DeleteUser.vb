@@ -70,6 +70,7 @@ Public Class DeleteUser
 
         Next
 
+        gvUserID.AutoGenerateColumns = True
         gvUserID.DataSource = dt
 
         gvUserID.AutoGenerateColumns = False

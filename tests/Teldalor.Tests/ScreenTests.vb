@@ -139,4 +139,29 @@ Public Class ScreenTests
         list.ParentForm.Dispose()
     End Sub
 
+    <Fact>
+    Public Sub DeleteDialogDeletesTwiceAndTheMainWindowFollows()
+        Start()
+        AddUser(AddNewUser.FType.InitialApp, "ann")
+        AddUser(AddNewUser.FType.AddNewUser, "bob")
+        AddUser(AddNewUser.FType.AddNewUser, "cid")      ' the current user
+        Dim sCid As String = PublicFunction.dr_Now_UserProfile("UserNo").ToString
+        TestDb.AddReading(sCid, "2024/05/06", "07:30", "123")
+        Dim f As New DeleteUser
+        f.Show()
+
+        For Each sUserID As String In {"cid", "ann"}
+            Dim row As DataGridViewRow = f.gvUserID.Rows.Cast(Of DataGridViewRow).First(Function(r) r.Cells("UserID").Value.ToString = sUserID)
+            GetType(DataGridView).GetMethod("OnCellContentClick", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(f.gvUserID, New Object() {New DataGridViewCellEventArgs(0, row.Index)})
+            Click(f.PB_Delete)
+        Next
+
+        Assert.Equal({"bob"}, f.gvUserID.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells("UserID").Value.ToString).ToArray())
+        Assert.Equal(1, PublicFunction.getUserCount())
+        Assert.Equal(0, PublicFunction.findData_MResult(" where UserNo = " & sCid).Rows.Count)
+        Assert.Equal({"bob"}, MainForm.Default.CBox_UserName.Items.Cast(Of Object).Select(Function(o) MainForm.Default.CBox_UserName.GetItemText(o)).ToArray())
+        Assert.Equal("bob", PublicFunction.dr_Now_UserProfile("UserID").ToString)
+        f.Dispose()
+    End Sub
+
 End Class
