@@ -353,11 +353,11 @@ Public Class SoftwareSet
         dt_Profile_save.Rows.Add(New Object() {"UserNo", PublicFunction.dr_Now_UserProfile("UserNo")})
         ' Rows are read by fixed index, in the order getComboData adds them: 0 language, 1 height,
         ' 2 weight, 3 date format.
-        dt_Profile_save.Rows.Add(New Object() {"LanguageNo", DGV_personal.Rows(0).Cells(1).Value.ToString()})
-        dt_Profile_save.Rows.Add(New Object() {"HeightUnit", DGV_personal.Rows(1).Cells(1).Value.ToString()})
-        dt_Profile_save.Rows.Add(New Object() {"WeightUnit", DGV_personal.Rows(2).Cells(1).Value.ToString()})
+        dt_Profile_save.Rows.Add(New Object() {"LanguageNo", findUnit(DGV_personal.Rows(0).Cells(1), DGV_personal.Rows(0).Cells(1).Value, False).ToString()})
+        dt_Profile_save.Rows.Add(New Object() {"HeightUnit", findUnit(DGV_personal.Rows(1).Cells(1), DGV_personal.Rows(1).Cells(1).Value, False).ToString()})
+        dt_Profile_save.Rows.Add(New Object() {"WeightUnit", findUnit(DGV_personal.Rows(2).Cells(1), DGV_personal.Rows(2).Cells(1).Value, False).ToString()})
         If Convert.ToInt32(PublicFunction.dt_SoftSetting.Rows(0)("DBVersion")) >= 108 Then
-            dt_Profile_save.Rows.Add(New Object() {"Date_Format", DGV_personal.Rows(3).Cells(1).Value.ToString()})
+            dt_Profile_save.Rows.Add(New Object() {"Date_Format", findUnit(DGV_personal.Rows(3).Cells(1), DGV_personal.Rows(3).Cells(1).Value, False).ToString()})
         End If
         ' findNowUnit matches i against the measure-type numbers stored in the row Tags, so this
         ' list of names must follow the order of those numbers from 0 to 8.
@@ -403,12 +403,33 @@ Public Class SoftwareSet
         Dim returnStr As String = "-1"
         For count As Integer = 0 To dataGridView1.Rows.Count - 1
             If dataGridView1.Rows(count).Cells(0).Tag.ToString() = p.ToString() Then
-                returnStr = dataGridView1.Rows(count).Cells(1).Value.ToString()
+                returnStr = findUnit(dataGridView1.Rows(count).Cells(1), dataGridView1.Rows(count).Cells(1).Value, False).ToString()
                 Exit For
             End If
         Next
         Return returnStr
     End Function
+
+    ''' <summary>
+    ''' Under Mono a combo cell shows its Value as it is and, once changed, holds the chosen name: so
+    ''' a code is shown as its name (toName) and a name is read back as its code. Anything else, as
+    ''' everything on .NET, is returned as it is.
+    ''' </summary>
+    Private Function findUnit(ByVal cell As DataGridViewCell, ByVal value As Object, ByVal toName As Boolean) As Object
+        Dim cmbCell As DataGridViewComboBoxCell = TryCast(cell, DataGridViewComboBoxCell)
+        If cmbCell Is Nothing OrElse cmbCell.DataSource Is Nothing Then Return value
+        For Each dr As DataRow In CType(cmbCell.DataSource, DataTable).Rows
+            If toName AndAlso dr(cmbCell.ValueMember).ToString() = Convert.ToString(value) Then Return dr(cmbCell.DisplayMember)
+            If Not toName AndAlso dr(cmbCell.DisplayMember).ToString() = Convert.ToString(value) Then Return dr(cmbCell.ValueMember)
+        Next
+        Return value
+    End Function
+
+    Private Sub Unit_CellFormatting(ByVal sender As Object, ByVal e As DataGridViewCellFormattingEventArgs) Handles DGV_personal.CellFormatting, dataGridView1.CellFormatting
+        If e.RowIndex >= 0 AndAlso e.ColumnIndex = 1 Then
+            e.Value = findUnit(CType(sender, DataGridView).Rows(e.RowIndex).Cells(1), e.Value, True)
+        End If
+    End Sub
 #End Region
 
 #Region "Save"

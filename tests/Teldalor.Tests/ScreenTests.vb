@@ -139,6 +139,19 @@ Public Class ScreenTests
         list.ParentForm.Dispose()
     End Sub
 
+    ''' <summary>Clicks c and closes the message box the click opens (Mono's modal box pumps the timer).</summary>
+    Private Shared Sub ClickAndCloseMessage(ByVal c As Control)
+        Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms
+                                   If f.Modal Then f.Close() : Exit For
+                               Next
+                           End Sub
+        t.Start()
+        Click(c)
+        t.Dispose()
+    End Sub
+
     <Fact>
     Public Sub DeleteDialogDeletesTwiceAndTheMainWindowFollows()
         Start()
@@ -162,6 +175,29 @@ Public Class ScreenTests
         Assert.Equal({"bob"}, MainForm.Default.CBox_UserName.Items.Cast(Of Object).Select(Function(o) MainForm.Default.CBox_UserName.GetItemText(o)).ToArray())
         Assert.Equal("bob", PublicFunction.dr_Now_UserProfile("UserID").ToString)
         f.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub SettingsScreenSavesAChosenUnitAsItsCode()
+        Start()
+        AddUser(AddNewUser.FType.InitialApp, "ann")
+        Dim host As New Form With {.Width = 800, .Height = 600}
+        Dim s As New SoftwareSet
+        host.Controls.Add(s)
+        host.Show()
+        Dim grid As DataGridView = CType(s.Controls.Find("dataGridView1", True)(0), DataGridView)
+        Assert.Equal(" mg/dL", grid.Rows(0).Cells(1).FormattedValue.ToString)      ' glucose, code 1
+
+        ' Chosen as a user does, through the cell's drop-down.
+        grid.CurrentCell = grid.Rows(0).Cells(1)
+        grid.BeginEdit(False)
+        CType(grid.EditingControl, ComboBox).SelectedIndex = 1                   ' mmol/L
+        grid.EndEdit()
+        ClickAndCloseMessage(s.PB_Save)
+
+        Assert.Equal("2", PublicFunction.dr_Now_UserProfile("GlucoseUnit").ToString)
+        Assert.Equal(2, Global.Teldalor.My.MySettings.Default.GlucoseUnit)
+        host.Dispose()
     End Sub
 
 End Class
