@@ -2904,21 +2904,26 @@ NotInheritable Class PublicFunction
 
 
         'SELECT * FROM Win32_SerialPort ->不支援虛擬COM Port
-        For i = 0 To PC_All_PORT_List.Length - 1
-            ' Each keyword runs its own query. A device whose caption matches more than one
-            ' keyword is added more than once.
-            Dim _moSearcher As System.Management.ManagementObjectSearcher = New System.Management.ManagementObjectSearcher("root\CIMV2", "SELECT * FROM Win32_PnPEntity  WHERE Caption LIKE '%" & PC_All_PORT_List(i).Trim & "%'    AND Caption LIKE '%(COM%'")
-            If _moSearcher.Get().Count >= 1 Then
-                For Each _mo As System.Management.ManagementObject In _moSearcher.Get()
-                    Dim sName As String = _mo("Caption").ToString.Trim
-                    Dim idx As Int32 = sName.IndexOf("(COM")
-                    ' The query guarantees "(COM" is in the caption. The result keeps the "COM"
-                    ' prefix, e.g. "COM3", unlike getPC_All_COM_Port_List.
-                    COM_Port_List.Add(sName.Substring(idx).Replace("(", "").Replace(")", ""))
-                Next
-            End If
+        ' Without WMI (Mono) the query throws, and the list stays empty.
+        Try
+            For i = 0 To PC_All_PORT_List.Length - 1
+                ' Each keyword runs its own query. A device whose caption matches more than one
+                ' keyword is added more than once.
+                Dim _moSearcher As System.Management.ManagementObjectSearcher = New System.Management.ManagementObjectSearcher("root\CIMV2", "SELECT * FROM Win32_PnPEntity  WHERE Caption LIKE '%" & PC_All_PORT_List(i).Trim & "%'    AND Caption LIKE '%(COM%'")
+                If _moSearcher.Get().Count >= 1 Then
+                    For Each _mo As System.Management.ManagementObject In _moSearcher.Get()
+                        Dim sName As String = _mo("Caption").ToString.Trim
+                        Dim idx As Int32 = sName.IndexOf("(COM")
+                        ' The query guarantees "(COM" is in the caption. The result keeps the "COM"
+                        ' prefix, e.g. "COM3", unlike getPC_All_COM_Port_List.
+                        COM_Port_List.Add(sName.Substring(idx).Replace("(", "").Replace(")", ""))
+                    Next
+                End If
 
-        Next
+            Next
+        Catch
+
+        End Try
 
         Return COM_Port_List
 

@@ -53,4 +53,12 @@ Public Class MeterTests
             standIn.WaitForExit()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub WiredConnectWithNoMeterAttachedFails()
+        ' No HID bridge answers (no stand-in on this socket), and Mono lists no cable port.
+        Environment.SetEnvironmentVariable("TELDALOR_HID_SOCKET", Path.Combine(Path.GetTempPath(), "teldalor-no-meter-" & Guid.NewGuid.ToString("N") & ".sock"))
+        Dim sPort As String = ""
+        Assert.False(New PCLinkLib_Connect().Connect2Meter("", "TD4243", True, sPort))
+    End Sub
 End Class
