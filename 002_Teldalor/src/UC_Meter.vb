@@ -221,9 +221,9 @@ Partial Public Class UC_Meter
             Me.cb_comport.DisplayMember = "Display"
             Me.cb_comport.ValueMember = "Value"
             If def_comport <> 0 Then
-                Me.cb_comport.SelectedValue = def_comport.ToString
+                Me.cb_comport.SelectedValue = def_comport
             ElseIf dt.Rows.Count >= 1 Then
-                Me.cb_comport.SelectedValue = dt.Rows(0).Item("Value").ToString
+                Me.cb_comport.SelectedValue = dt.Rows(0).Item("Value")
             End If
 
             Return True

@@ -61,4 +61,30 @@ Public Class MeterTests
         Dim sPort As String = ""
         Assert.False(New PCLinkLib_Connect().Connect2Meter("", "TD4243", True, sPort))
     End Sub
+
+    <Fact>
+    Public Sub ChoosingWirelessSelectsTheSavedPortForTheConnect()
+        TestDb.Fresh()
+        Dim sUserNo As String = TestDb.AddUser("dora")("UserNo").ToString
+        TestDb.Main.setLocalResource("1")
+        ' A port this machine lists (Mono: /dev/ttyS*), saved as the user's wireless port.
+        Dim ports As List(Of String) = PublicFunction.getBluetooth_COM_Port_List()
+        Dim iPort As Integer = CInt(ports(ports.Count - 1))
+        Dim dt As New DataTable
+        dt.Columns.Add("Name") : dt.Columns.Add("Value")
+        dt.Rows.Add("UserNo", sUserNo) : dt.Rows.Add("MeterComPort", iPort.ToString)
+        Assert.True(PublicFunction.SaveUserProfile(dt))
+        Dim host As New Form With {.Width = 800, .Height = 600}
+        Dim step12 As New UC_Step12(UC_Step12.setMode.download)
+        host.Controls.Add(step12)
+        host.Show()
+        Dim uc As UC_Meter = CType(GetType(UC_Step12).GetField("uc_Meter", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(step12), UC_Meter)
+
+        uc.cb_Conway.SelectedValue = 2      ' wireless
+
+        Assert.Equal(CObj(iPort), uc.cb_comport.SelectedValue)
+        Assert.False(step12.getConnectInfo().bisCable)
+        Assert.Equal(iPort, step12.getConnectInfo().iCOM_Port)
+        host.Dispose()
+    End Sub
 End Class
