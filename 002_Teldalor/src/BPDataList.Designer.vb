@@ -110,7 +110,7 @@ Partial Class BPDataList
         '
         'BPDataList
         '
-        Me.AutoScaleDimensions = New System.Drawing.SizeF(8.0!, 17.0!)
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(7.0!, 15.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.Controls.Add(Me.PB_OK)
         Me.Controls.Add(Me.l_ExportStatus)

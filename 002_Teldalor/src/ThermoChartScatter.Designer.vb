@@ -70,7 +70,7 @@ Partial Class ThermoChartScatter
         '
         'ThermoChartScatter
         '
-        Me.AutoScaleDimensions = New System.Drawing.SizeF(8.0!, 17.0!)
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(7.0!, 15.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.AutoScroll = True
         Me.Controls.Add(Me.panel1)
