@@ -32,7 +32,8 @@ Public Class ResultEditForm
     End Sub
 
     Private Sub PB_Save_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PB_Save.Click
-        If PublicFunction.UpdateMResult(mRow.Tag.ToString, TB_Note.Text.Trim) Then
+        ' Saved with Windows line breaks, the ones the lists' exports replace; Mono's TextBox gives bare line feeds.
+        If PublicFunction.UpdateMResult(mRow.Tag.ToString, TB_Note.Text.Trim.Replace(vbCrLf, vbLf).Replace(vbLf, vbCrLf)) Then
             Me.DialogResult = Windows.Forms.DialogResult.OK
             Me.Close()
         Else
