@@ -50,9 +50,7 @@ Public Class MeterTests
 
             ' A download of the cleared meter finds nothing: it closes its "no data" message and
             ' gives no table.
-            Dim closer As New System.Windows.Forms.Timer With {.Interval = 100}
-            AddHandler closer.Tick, AddressOf CloseMessageBox
-            closer.Start()
+            Dim closer As System.Windows.Forms.Timer = TestDb.MessageBoxCloser()
             Assert.False(pc.DownLoad(0, 10, dt))
             closer.Dispose()
             Assert.Null(dt)
@@ -62,12 +60,6 @@ Public Class MeterTests
             standIn.WaitForExit()
         End Try
         Assert.Contains("meter 4243 clock set to 2025-01-02 03:04", standIn.StandardOutput.ReadToEnd())
-    End Sub
-
-    Private Shared Sub CloseMessageBox(ByVal sender As Object, ByVal e As EventArgs)
-        For i As Integer = Application.OpenForms.Count - 1 To 0 Step -1
-            If Application.OpenForms(i).Modal Then Application.OpenForms(i).Close()
-        Next
     End Sub
 
     <Fact>

@@ -139,19 +139,6 @@ Public Class ScreenTests
         list.ParentForm.Dispose()
     End Sub
 
-    ''' <summary>Clicks c and closes the message box the click opens (Mono's modal box pumps the timer).</summary>
-    Private Shared Sub ClickAndCloseMessage(ByVal c As Control)
-        Dim t As New System.Windows.Forms.Timer With {.Interval = 100}
-        AddHandler t.Tick, Sub()
-                               For Each f As Form In Application.OpenForms
-                                   If f.Modal Then f.Close() : Exit For
-                               Next
-                           End Sub
-        t.Start()
-        Click(c)
-        t.Dispose()
-    End Sub
-
     <Fact>
     Public Sub DeleteDialogDeletesTwiceAndTheMainWindowFollows()
         Start()
@@ -193,7 +180,9 @@ Public Class ScreenTests
         grid.BeginEdit(False)
         CType(grid.EditingControl, ComboBox).SelectedIndex = 1                   ' mmol/L
         grid.EndEdit()
-        ClickAndCloseMessage(s.PB_Save)
+        Dim closer As System.Windows.Forms.Timer = TestDb.MessageBoxCloser()
+        Click(s.PB_Save)
+        closer.Dispose()
 
         Assert.Equal("2", PublicFunction.dr_Now_UserProfile("GlucoseUnit").ToString)
         Assert.Equal(2, Global.Teldalor.My.MySettings.Default.GlucoseUnit)

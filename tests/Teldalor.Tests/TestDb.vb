@@ -83,4 +83,18 @@ Friend Module TestDb
         Return dr
     End Function
 
+    ''' <summary>A started timer that closes the message box the next call opens (Mono's modal box pumps it); dispose it after the call.</summary>
+    Friend Function MessageBoxCloser() As Windows.Forms.Timer
+        Dim closer As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler closer.Tick, AddressOf CloseMessageBox
+        closer.Start()
+        Return closer
+    End Function
+
+    Private Sub CloseMessageBox(ByVal sender As Object, ByVal e As EventArgs)
+        For i As Integer = Application.OpenForms.Count - 1 To 0 Step -1
+            If Application.OpenForms(i).Modal Then Application.OpenForms(i).Close()
+        Next
+    End Sub
+
 End Module
