@@ -35,8 +35,8 @@ Public Class AddNewUser
     End Sub
 
     ''' <summary>
-    ''' Name/Value rows for InsertUserProfile: text pre-quoted with inner quotes doubled, numbers
-    ''' bare. Units, language and date format are SoftwareSetting's defaults, slot times the
+    ''' Name/Value rows for InsertUserProfile, each value as it is (it goes in as a parameter).
+    ''' Units, language and date format are SoftwareSetting's defaults, slot times the
     ''' settings' built-in defaults; every other column keeps its database default.
     ''' </summary>
     Private Function getUserProfileParameters(ByVal sUserID As String) As DataTable
@@ -45,8 +45,8 @@ Public Class AddNewUser
         dt.Columns.Add("Name", GetType(System.String))
         dt.Columns.Add("Value", GetType(System.String))
 
-        dt.Rows.Add(New Object() {"UserID", "'" & sUserID.Replace("'", "''") & "'"})
-        dt.Rows.Add(New Object() {"UserName", "'" & TB_UserName.Text.Trim.Replace("'", "''") & "'"})
+        dt.Rows.Add(New Object() {"UserID", sUserID})
+        dt.Rows.Add(New Object() {"UserName", TB_UserName.Text.Trim})
         dt.Rows.Add(New Object() {"LanguageNo", CInt(drSoft.Item("InitialLang")).ToString})
         For Each sUnit As String In New String() {"Height", "Weight", "Glucose", "Ketone", "CHOL", "UA", "Lactate", "Hb", "HCT", "BP", "IRT"}
             dt.Rows.Add(New Object() {sUnit & "Unit", CInt(drSoft.Item("Default_" & sUnit & "Unit")).ToString})
@@ -55,7 +55,7 @@ Public Class AddNewUser
             dt.Rows.Add(New Object() {"Date_Format", CInt(drSoft.Item("Default_DateFormat")).ToString})
         End If
         For i As Integer = 1 To 7
-            dt.Rows.Add(New Object() {"SlotTime" & i, "'" & My.Settings.Default.Properties("SlotTime" & i).DefaultValue.ToString & "'"})
+            dt.Rows.Add(New Object() {"SlotTime" & i, My.Settings.Default.Properties("SlotTime" & i).DefaultValue.ToString})
         Next
         Return dt
     End Function

@@ -262,6 +262,7 @@ Public Class GetDBData
     Friend Function EditUserProfile(ByVal DT As DataTable) As Boolean
         Dim sUserNo As String = ""
         Dim sCMD As String = "Update UserProfile set "
+        Dim params As New List(Of SQLiteParameter)
 
         For iLoop As Integer = 0 To DT.Rows.Count - 1
             Dim dr As DataRow = DT.Rows(iLoop)
@@ -270,7 +271,8 @@ Public Class GetDBData
             Else
                 sCMD &= dr("Name").ToString & " = "
 
-                sCMD &= dr("Value").ToString
+                sCMD &= "@Value" & iLoop
+                params.Add(New SQLiteParameter("@Value" & iLoop, dr("Value").ToString))
 
                 If iLoop <> DT.Rows.Count - 1 Then
                     sCMD &= ","
@@ -278,8 +280,9 @@ Public Class GetDBData
             End If
         Next
         sCMD &= " where UserNo = @UserNo"
+        params.Add(New SQLiteParameter("@UserNo", sUserNo))
 
-        Return Execute2DB(sCMD, New SQLiteParameter("@UserNo", sUserNo))
+        Return Execute2DB(sCMD, params.ToArray())
     End Function
 
     Friend Function getUserProfile_Parameter_Range(ByVal sUserID As String, ByVal iType As Integer, ByVal loORup As Boolean) As String
@@ -306,11 +309,13 @@ Public Class GetDBData
 
         Dim sName As String = "("
         Dim sValue As String = "values("
+        Dim params As New List(Of SQLiteParameter)
         For iLoop As Integer = 0 To DT.Rows.Count - 1
             Dim dr As DataRow = DT.Rows(iLoop)
 
             sName &= dr("Name").ToString
-            sValue &= dr("Value").ToString
+            sValue &= "@Value" & iLoop
+            params.Add(New SQLiteParameter("@Value" & iLoop, dr("Value").ToString))
 
             If iLoop = DT.Rows.Count - 1 Then
                 sName &= ")"
@@ -322,7 +327,7 @@ Public Class GetDBData
         Next
         sCMD &= sName & sValue
 
-        Return Execute2DB(sCMD)
+        Return Execute2DB(sCMD, params.ToArray())
     End Function
 
 

@@ -363,9 +363,8 @@ Partial Public Class UC_Meter
         meterNo_arr = CB_Meter.Tag
         tmp_sql_dt.Rows.Add("MeterNo", meterNo_arr(CB_Meter.SelectedIndex))
         If bMultiUser Then
-            ' SelectedIndex + 1 equals the slot value because slots are listed 1..N in order. Only
-            ' this value is wrapped in single quotes.
-            tmp_sql_dt.Rows.Add("MeterUserNo", "'" & (cb_UserNo.SelectedIndex + 1).ToString & "'")
+            ' SelectedIndex + 1 equals the slot value because slots are listed 1..N in order.
+            tmp_sql_dt.Rows.Add("MeterUserNo", (cb_UserNo.SelectedIndex + 1).ToString)
         End If
         tmp_sql_dt.Rows.Add("ConWay", cb_Conway.SelectedValue.ToString)
         If cb_Conway.SelectedValue.ToString = 1.ToString Then

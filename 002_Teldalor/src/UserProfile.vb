@@ -212,12 +212,11 @@ Public Class UserProfile
 
         dt_UpdateUserProfile.Rows.Add(New Object() {"UserNo", PublicFunction.dr_Now_UserProfile("UserNo").ToString()})
 
-        ' Text values are stored already wrapped in single quotes, with inner quotes doubled.
-        ' UserNo and the numeric values go in bare.
-        dt_UpdateUserProfile.Rows.Add(New Object() {"UserID", "'" & Me.TB_UserID.Text.Trim.Replace("'", "''") & "'"})
-        dt_UpdateUserProfile.Rows.Add(New Object() {"UserName", "'" & Me.TB_UserName.Text.Trim.Replace("'", "''") & "'"})
-        dt_UpdateUserProfile.Rows.Add(New Object() {"Birthday", "'" & PublicFunction.DateTime2String_Date(Me.DTP_Birthday.Value) & "'"})
-        dt_UpdateUserProfile.Rows.Add(New Object() {"Gender", IIf(Me.RB_Male.Checked = True, "'0'", "'1'")})
+        ' Every value goes in as it is: EditUserProfile passes each one as a parameter.
+        dt_UpdateUserProfile.Rows.Add(New Object() {"UserID", Me.TB_UserID.Text.Trim})
+        dt_UpdateUserProfile.Rows.Add(New Object() {"UserName", Me.TB_UserName.Text.Trim})
+        dt_UpdateUserProfile.Rows.Add(New Object() {"Birthday", PublicFunction.DateTime2String_Date(Me.DTP_Birthday.Value)})
+        dt_UpdateUserProfile.Rows.Add(New Object() {"Gender", IIf(Me.RB_Male.Checked = True, "0", "1")})
 
         Dim fValue As Double = 0
         fValue = PublicFunction.chDBValue_Height(Convert.ToSingle(Me.TB_Height.Text), Convert.ToSingle(Me.TB_Height1.Text))

@@ -56,6 +56,25 @@ Public Class DataTests
     End Sub
 
     <Fact>
+    Public Sub NamesAreStoredAsTypedWhenAUserIsAddedAndEdited()
+        TestDb.Fresh()
+        Dim dt As New DataTable
+        dt.Columns.Add("Name", GetType(String))
+        dt.Columns.Add("Value", GetType(String))
+        dt.Rows.Add("UserID", "o'neil")
+        dt.Rows.Add("UserName", "Mary O'Neil")
+        Assert.True(PublicFunction.addUserProfile(dt))
+        Dim sUserNo As String = PublicFunction.getUserProfile_ALL().Rows(0)("UserNo").ToString
+        Assert.True(PublicFunction.update_Now_UserProfile(sUserNo))
+        Assert.Equal("o'neil", PublicFunction.dr_Now_UserProfile("UserID").ToString)
+
+        dt.Rows(0).ItemArray = New Object() {"UserNo", sUserNo}
+        dt.Rows(1)("Value") = "Mary O'Neil-Smith"
+        Assert.True(PublicFunction.SaveUserProfile(dt))
+        Assert.Equal("Mary O'Neil-Smith", PublicFunction.dr_Now_UserProfile("UserName").ToString)
+    End Sub
+
+    <Fact>
     Public Sub DownloadedReadingIsFoundAgainAndQueried()
         TestDb.Fresh()
         Dim sUserNo As String = TestDb.AddUser("ann")("UserNo").ToString

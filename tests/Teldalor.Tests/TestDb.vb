@@ -49,8 +49,8 @@ Friend Module TestDb
         Dim dt As New DataTable
         dt.Columns.Add("Name", GetType(String))
         dt.Columns.Add("Value", GetType(String))
-        dt.Rows.Add("UserID", "'" & userId & "'")
-        dt.Rows.Add("UserName", "'" & userId & "'")
+        dt.Rows.Add("UserID", userId)
+        dt.Rows.Add("UserName", userId)
         Assert.True(PublicFunction.addUserProfile(dt))
 
         Dim sUserNo As String = PublicFunction.getUserProfile_ALL().Select("UserID = '" & userId & "'")(0)("UserNo").ToString
