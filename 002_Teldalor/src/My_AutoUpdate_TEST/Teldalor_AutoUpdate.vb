@@ -17,14 +17,14 @@ Class Teldalor_AutoUpdate
     Public Function AutoUpdate(ByVal sRemotePath As String, ByVal sProductName As String) As Integer
         myWebClient = New System.Net.WebClient()
 
-        sRemotePath.ToLower()
+        sRemotePath = sRemotePath.ToLower()
         sRemotePath = sRemotePath.Replace("http://", "")
         sRemoteUri = "http://" + sRemotePath + "/" + sProductName + "/"
 
         Try
             HT.Clear()
             ' -- 下載檔案 -- 
-            myWebClient.DownloadFile(sRemoteUri + sfile, sfile)
+            myWebClient.DownloadFile(sRemoteUri + sfile, Application.StartupPath + "/" + sfile)
             doc_Update.Load(Application.StartupPath + "/" + sfile)
             For Each xn As XmlNode In doc_Update.DocumentElement.ChildNodes
                 HT.Add(xn.Name, xn.InnerText)
@@ -75,16 +75,16 @@ Class Teldalor_AutoUpdate
 
 
             Dim tempMoveFile As String = ""
-            tempMoveFile = ("Teldalor_AutoUpdate_EXE.exe_" + DateTime.Now.Year.ToString + DateTime.Now.Month.ToString + DateTime.Now.Day.ToString)
+            tempMoveFile = (Application.StartupPath + "\Teldalor_AutoUpdate_EXE.exe_" + DateTime.Now.Year.ToString + DateTime.Now.Month.ToString + DateTime.Now.Day.ToString)
             tempMoveFile = tempMoveFile + DateTime.Now.Hour.ToString + DateTime.Now.Minute.ToString + DateTime.Now.Second.ToString
             Try
 
                 IO.File.Move(Application.StartupPath + "\Teldalor_AutoUpdate_EXE.exe", tempMoveFile)
 
-                myWebClient.DownloadFile(sRemoteUri + "\Teldalor_AutoUpdate_EXE.exe", "Teldalor_AutoUpdate_EXE.exe")
+                myWebClient.DownloadFile(sRemoteUri + "\Teldalor_AutoUpdate_EXE.exe", Application.StartupPath + "\Teldalor_AutoUpdate_EXE.exe")
 
             Catch ex As Exception
-                IO.File.Move(tempMoveFile, Application.StartupPath + "\Teldalor_AutoUpdate_EXE.exe")
+                If Not IO.File.Exists(Application.StartupPath + "\Teldalor_AutoUpdate_EXE.exe") Then IO.File.Move(tempMoveFile, Application.StartupPath + "\Teldalor_AutoUpdate_EXE.exe")
                 MessageBox.Show("AutoUpdate 程式下載失敗")
                 Return False
 
@@ -93,7 +93,7 @@ Class Teldalor_AutoUpdate
             IO.File.Delete(tempMoveFile)
         Else
             Try
-                myWebClient.DownloadFile(sRemoteUri + "\Teldalor_AutoUpdate_EXE.exe", "Teldalor_AutoUpdate_EXE.exe")
+                myWebClient.DownloadFile(sRemoteUri + "\Teldalor_AutoUpdate_EXE.exe", Application.StartupPath + "\Teldalor_AutoUpdate_EXE.exe")
             Catch ex As Exception
                 MessageBox.Show("AutoUpdate 程式下載失敗")
                 Return False
