@@ -10,9 +10,10 @@ Public Class GetDBData
     Private Function Connect2DB(ByVal sCMD As String, ByVal ParamArray params() As SQLiteParameter) As DataTable
 
         Dim dt As New DataTable
+        Dim SQL_CONN As SQLiteConnection = Nothing
 
         Try
-            Dim SQL_CONN As SQLiteConnection = OpenConn(DB_Path)
+            SQL_CONN = OpenConn(DB_Path)
 
             Dim SQL_ADT As SQLiteDataAdapter = New SQLiteDataAdapter(sCMD, SQL_CONN)
             SQL_ADT.SelectCommand.Parameters.AddRange(params)
@@ -26,6 +27,7 @@ Public Class GetDBData
 
         Catch ex As Exception
             dt = Nothing
+            If SQL_CONN IsNot Nothing Then SQL_CONN.Close()
         End Try
 
         Return dt
