@@ -1073,9 +1073,11 @@ Public Class PCLinkLib_Connect
             If bMultiUser Then
                 iMax1 = myMeter.GetRecordAmount(TeldaLor.PcLink.Meter.Record.MeterUserNo.UserNo1)
                 iMax2 = myMeter.GetRecordAmount(TeldaLor.PcLink.Meter.Record.MeterUserNo.UserNo2)
+                ' 0 and 65535 both mean no records: a user reporting 65535 counts as 0, and the
+                ' test is then made on the sum of both users.
+                If iMax1 = 65535 Then iMax1 = 0
+                If iMax2 = 65535 Then iMax2 = 0
                 iMax = iMax1 + iMax2
-                ' 0 and 65535 both mean no records; here the test is made on the sum of both
-                ' users.
                 If iMax = 0 OrElse iMax = 65535 Then
                     System.Windows.Forms.MessageBox.Show(My.Forms.MainForm.rm.GetString("Msg_NoDataInMeter"), My.Forms.MainForm.APP_Title)
                     Return Nothing

@@ -27,6 +27,8 @@ namespace MeterStandIn
         /// <summary>Target ranges by slot (0 Gen, 1 AC, 2 PC); null when the model lacks them.</summary>
         public Dictionary<int, int[]> Targets;
         readonly List<Reading>[] memories = { null, new List<Reading>(), new List<Reading>() };
+        /// <summary>Memories never written nor cleared: their record count reads 0xFFFF (65535), the "no records" value.</summary>
+        readonly HashSet<List<Reading>> erased = new HashSet<List<Reading>>();
         readonly byte[] memory = new byte[256];
         DateTime clock, clockSetAt;
         readonly object gate = new object();
@@ -35,6 +37,7 @@ namespace MeterStandIn
         {
             if (model.Length != 4 || !model.All(char.IsDigit)) throw new ArgumentException("model code must be 4 digits: " + model);
             Model = model; SubModel = subModel; Users = Math.Max(1, users);
+            erased.Add(memories[1]); erased.Add(memories[2]);
             SetClock(clock);
             byte[] id = System.Text.Encoding.ASCII.GetBytes("TD" + model + subModel);
             Array.Copy(id, memory, id.Length);
@@ -50,6 +53,7 @@ namespace MeterStandIn
             {
                 List<Reading> m = Memory(r.User);
                 m.Add(r);
+                erased.Remove(m);
                 List<Reading> sorted = m.OrderByDescending(x => x.When).ToList();
                 m.Clear();
                 m.AddRange(sorted);
@@ -120,7 +124,8 @@ namespace MeterStandIn
                     case 0x25:
                         return Frame(cmd, SubModel, Users, 0, 0);
                     case 0x2B:
-                        return Frame(cmd, Memory(f[2]).Count, Memory(f[2]).Count >> 8, 0, 0);
+                        int n = erased.Contains(Memory(f[2])) ? 0xFFFF : Memory(f[2]).Count;
+                        return Frame(cmd, n, n >> 8, 0, 0);
                     case 0x26:
                     case 0x27:
                         List<Reading> m = Memory(f[4]);
@@ -136,6 +141,7 @@ namespace MeterStandIn
                         return Frame(cmd, f[2], f[3], f[4], f[5]);
                     case 0x52:
                         Memory(f[2]).Clear();
+                        erased.Remove(Memory(f[2]));
                         return Frame(cmd, 0, 0, 0, 0);
                     case 0x4A:
                     case 0x4B:

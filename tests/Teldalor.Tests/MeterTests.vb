@@ -71,6 +71,51 @@ Public Class MeterTests
     End Sub
 
     <Fact>
+    Public Sub TwoUserMeterWithAnEmptyUserDownloadsTheOtherWithNoError()
+        ' User 2 has never measured, so the meter reports 65535 records for that user.
+        Dim standIn As Process = StartStandIn("--model 3261 --sub E --users 2 --bp 2024-05-07T08:00,120,80,60,1 --bp 2024-05-06T08:00,121,81,61,1")
+        Try
+            Dim pc As New PCLinkLib_Connect
+            Dim sPort As String = ""
+            Assert.True(pc.Connect2Meter("", "TD3261", True, sPort))
+            Dim dt As DataTable = Nothing
+            Dim iClosed As Integer = TestDb.MessageBoxesClosed
+            Dim closer As System.Windows.Forms.Timer = TestDb.MessageBoxCloser()
+            Assert.True(pc.DownLoad(1, 10, dt))
+            closer.Dispose()
+            Assert.Equal(iClosed, TestDb.MessageBoxesClosed)
+            Assert.Equal(2, dt.Rows.Count)
+        Finally
+            StopStandIn(standIn)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Starts the meter stand-in with the given arguments as COM97 beside the tests and on its own
+    ''' HID socket, which the wired path then reaches; on a fresh database with English strings.
+    ''' </summary>
+    Private Shared Function StartStandIn(ByVal sArgs As String) As Process
+        TestDb.Fresh()
+        TestDb.Main.setLocalResource("1")
+        Dim sSocket As String = Path.Combine(Path.GetTempPath(), "teldalor-meter-" & Guid.NewGuid.ToString("N") & ".sock")
+        Environment.SetEnvironmentVariable("TELDALOR_HID_SOCKET", sSocket)
+        Dim sStandIn As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "MeterStandIn", "bin", "Debug", "net10.0", "MeterStandIn.dll"))
+        Dim psi As New ProcessStartInfo("dotnet", """" & sStandIn & """ --com 97 --dir """ & AppDomain.CurrentDomain.BaseDirectory & """ --hid-socket """ & sSocket & """ " & sArgs) With {.UseShellExecute = False, .RedirectStandardOutput = True}
+        Dim standIn As Process = Process.Start(psi)
+        Dim waited As Integer = 0
+        While Not File.Exists(sSocket) AndAlso waited < 30000
+            Threading.Thread.Sleep(100) : waited += 100
+        End While
+        Return standIn
+    End Function
+
+    ''' <summary>Stops the stand-in with SIGTERM, so it removes its port links.</summary>
+    Private Shared Sub StopStandIn(ByVal standIn As Process)
+        Process.Start("kill", standIn.Id.ToString).WaitForExit()
+        standIn.WaitForExit()
+    End Sub
+
+    <Fact>
     Public Sub ChoosingWirelessSelectsTheSavedPortForTheConnect()
         TestDb.Fresh()
         Dim sUserNo As String = TestDb.AddUser("dora")("UserNo").ToString

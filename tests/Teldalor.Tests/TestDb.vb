@@ -83,6 +83,9 @@ Friend Module TestDb
         Return dr
     End Function
 
+    ''' <summary>How many modal boxes the closers have closed.</summary>
+    Friend MessageBoxesClosed As Integer
+
     ''' <summary>A started timer that closes the message box the next call opens (Mono's modal box pumps it); dispose it after the call.</summary>
     Friend Function MessageBoxCloser() As Windows.Forms.Timer
         Dim closer As New Windows.Forms.Timer With {.Interval = 100}
@@ -93,7 +96,10 @@ Friend Module TestDb
 
     Private Sub CloseMessageBox(ByVal sender As Object, ByVal e As EventArgs)
         For i As Integer = Application.OpenForms.Count - 1 To 0 Step -1
-            If Application.OpenForms(i).Modal Then Application.OpenForms(i).Close()
+            If Application.OpenForms(i).Modal Then
+                Application.OpenForms(i).Close()
+                MessageBoxesClosed += 1
+            End If
         Next
     End Sub
 
