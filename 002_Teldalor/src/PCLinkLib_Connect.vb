@@ -1223,7 +1223,9 @@ Public Class PCLinkLib_Connect
                 df.ProgressBar1.Maximum = iMax 'totalrecord
 
                 df.Show()
-                For i = 0 To iMax - 1
+                ' A folded pair below raises iMax, at most to this bound; the loop stops at iMax.
+                For i = 0 To Math.Min(iMax_original, N * 2) - 1
+                    If i >= iMax Then Exit For
 
                     df.setContent(My.Forms.MainForm.rm.GetString("Download") & "...")
                     dRow = DT.NewRow
@@ -1322,6 +1324,7 @@ Public Class PCLinkLib_Connect
                                         Else
                                             iMax = Math.Min(iMax_original, N) * 2
                                         End If
+                                        df.ProgressBar1.Maximum = iMax
                                     End If
                                 End If
                             End If

@@ -71,6 +71,25 @@ Public Class MeterTests
     End Sub
 
     <Fact>
+    Public Sub DownloadOfNWithAFoldedPairReadsOnToNRows()
+        ' Six records, the newest two a reading and its QC reading: five requested give five rows.
+        Dim standIn As Process = StartStandIn("--model 4243 --bg 2024-05-07T08:00,130,1 --bg 2024-05-07T08:00,95,3 --bg 2024-05-06T08:00,120,1" &
+                                              " --bg 2024-05-05T08:00,121,1 --bg 2024-05-04T08:00,122,1 --bg 2024-05-03T08:00,123,1")
+        Try
+            Dim pc As New PCLinkLib_Connect
+            Dim sPort As String = ""
+            Assert.True(pc.Connect2Meter("", "TD4243", True, sPort))
+            Dim dt As DataTable = Nothing
+            Assert.True(pc.DownLoad(0, 5, dt))
+            Assert.Equal(5, dt.Rows.Count)
+            Assert.Equal("95", dt.Rows(0)("SValue1").ToString)
+            Assert.Equal("2024/05/03", dt.Rows(4)("MDate").ToString)
+        Finally
+            StopStandIn(standIn)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TwoUserMeterWithAnEmptyUserDownloadsTheOtherWithNoError()
         ' User 2 has never measured, so the meter reports 65535 records for that user.
         Dim standIn As Process = StartStandIn("--model 3261 --sub E --users 2 --bp 2024-05-07T08:00,120,80,60,1 --bp 2024-05-06T08:00,121,81,61,1")
