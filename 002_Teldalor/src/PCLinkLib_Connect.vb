@@ -697,6 +697,7 @@ Public Class PCLinkLib_Connect
     ''' </summary>
     Private Function connectRS232(ByVal portName As String, ByVal sMeterID As String, ByVal bIsCable As Connectby) As Boolean
         Dim bConnect As Boolean = False
+        Dim bCached As Boolean = connectBaudRateType <> TeldaLor.PcLink.Connection.BaudRateType.BaudRate_Unknown
         Try
             ' While no rate is cached, 19200 is tried first and then 9600. The first rate at which
             ' ConnectMeter answers is kept in connectBaudRateType.
@@ -775,8 +776,8 @@ Public Class PCLinkLib_Connect
                     Else
                         bConnect = myRSConn.ConnectMeter
                         If Not bConnect Then
-                            ' A failed attempt at the cached rate clears the cache. The next call,
-                            ' even on the next port of a scan, then searches 19200 and 9600 again.
+                            ' A failed attempt at the cached rate clears the cache, and 19200 and
+                            ' 9600 are then searched again on this port (see the end).
                             connectBaudRateType = TeldaLor.PcLink.Connection.BaudRateType.BaudRate_Unknown
                         End If
                     End If
@@ -813,6 +814,9 @@ Public Class PCLinkLib_Connect
         Else
             If myRSConn_BT IsNot Nothing Then myRSConn_BT.DisconnectMeter()
             myRSConn_BT = Nothing
+        End If
+        If Not bConnect AndAlso bCached AndAlso connectBaudRateType = TeldaLor.PcLink.Connection.BaudRateType.BaudRate_Unknown Then
+            bConnect = connectRS232(portName, sMeterID, bIsCable)
         End If
         Return bConnect
     End Function
