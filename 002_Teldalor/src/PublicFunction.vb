@@ -2017,8 +2017,8 @@ NotInheritable Class PublicFunction
                         hiStr = "TargetUA_AC_U"
                         loStr = "TargetUA_AC_L"
                     Case DB_MPType.Lactate
-                        hiStr = "TargetLAC_U"
-                        loStr = "TargetLAC_L"
+                        hiStr = "TargetLAC_AC_U"
+                        loStr = "TargetLAC_AC_L"
                     Case DB_MPType.HB
                         hiStr = "TargetHb_AC_U"
                         loStr = "TargetHb_AC_L"

@@ -72,6 +72,29 @@ Public Class DataTests
     End Sub
 
     <Fact>
+    Public Sub TargetForTheACSlotIsReadFromTheUsersACColumns()
+        TestDb.Fresh()
+        Dim sUserNo As String = TestDb.AddUser("ann")("UserNo").ToString
+        ' The same AC and PC lactate targets, other than the general one.
+        Dim dt As New DataTable
+        dt.Columns.Add("Name") : dt.Columns.Add("Value")
+        dt.Rows.Add("UserNo", sUserNo)
+        dt.Rows.Add("TargetLAC_AC_L", 9) : dt.Rows.Add("TargetLAC_PC_L", 9)
+        Assert.True(PublicFunction.SaveUserProfile(dt))
+        Dim dtSlot As New DataTable
+        dtSlot.Columns.Add("value", GetType(Integer))
+        dtSlot.Rows.Add(PublicFunction.MeterSlotType.AC) : dtSlot.Rows.Add(PublicFunction.MeterSlotType.PC)
+        Dim cb As New ComboBox With {.BindingContext = New BindingContext, .DataSource = dtSlot, .ValueMember = "value"}
+        Dim fUpper As Single, fLowerAC As Single, fLowerPC As Single
+
+        PublicFunction.getTarget(fUpper, fLowerAC, PublicFunction.DB_MPType.Lactate, cb)
+        cb.SelectedIndex = 1
+        PublicFunction.getTarget(fUpper, fLowerPC, PublicFunction.DB_MPType.Lactate, cb)
+
+        Assert.Equal(fLowerPC, fLowerAC)
+    End Sub
+
+    <Fact>
     Public Sub DeletingAUserRemovesItsReadingsOnly()
         TestDb.Fresh()
         Dim sAnn As String = TestDb.AddUser("ann")("UserNo").ToString
