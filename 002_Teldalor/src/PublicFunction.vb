@@ -1335,7 +1335,8 @@ NotInheritable Class PublicFunction
         If Not sarr1.Length = 2 Then
             Return 0
         End If
-        Dim recoedTime As DateTime = New DateTime(2000, 1, 1, Convert.ToInt32(sarr1(0)), Convert.ToInt32(sarr1(1)), 0)
+        ' Today's date, as Convert.ToDateTime gives the bounds below, so only the time of day counts.
+        Dim recoedTime As DateTime = New DateTime(DateTime.Today.Year, DateTime.Today.Month, DateTime.Today.Day, Convert.ToInt32(sarr1(0)), Convert.ToInt32(sarr1(1)), 0)
         ' SlotTime1 to SlotTime7 must be ascending for the checks below to give one slot per time.
         Dim sSourceArray(8) As DateTime
         sSourceArray(0) = Convert.ToDateTime("00:00")

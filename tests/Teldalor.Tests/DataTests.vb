@@ -69,6 +69,8 @@ Public Class DataTests
         Assert.Equal(1, dt.Rows.Count)
         Assert.Equal(123.0F, Single.Parse(dt.Rows(0)("PValue1").ToString))
         Assert.Equal(1, Convert.ToInt16(dt.Rows(0)("PMeterSlotType")))
+        ' 07:30 lies between the default slot times 06:00 and 08:00.
+        Assert.Equal(CInt(PublicFunction.SlotRange.Before_breakfast), Convert.ToInt32(dt.Rows(0)("PAPSlot")))
     End Sub
 
     <Fact>
