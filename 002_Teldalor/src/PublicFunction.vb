@@ -2911,8 +2911,9 @@ NotInheritable Class PublicFunction
                 ' Each keyword runs its own query. A device whose caption matches more than one
                 ' keyword is added more than once.
                 Dim _moSearcher As System.Management.ManagementObjectSearcher = New System.Management.ManagementObjectSearcher("root\CIMV2", "SELECT * FROM Win32_PnPEntity  WHERE Caption LIKE '%" & PC_All_PORT_List(i).Trim & "%'    AND Caption LIKE '%(COM%'")
-                If _moSearcher.Get().Count >= 1 Then
-                    For Each _mo As System.Management.ManagementObject In _moSearcher.Get()
+                Dim _moResults As System.Management.ManagementObjectCollection = _moSearcher.Get()
+                If _moResults.Count >= 1 Then
+                    For Each _mo As System.Management.ManagementObject In _moResults
                         Dim sName As String = _mo("Caption").ToString.Trim
                         Dim idx As Int32 = sName.IndexOf("(COM")
                         ' The query guarantees "(COM" is in the caption. The result keeps the "COM"
@@ -2920,6 +2921,8 @@ NotInheritable Class PublicFunction
                         COM_Port_List.Add(sName.Substring(idx).Replace("(", "").Replace(")", ""))
                     Next
                 End If
+                _moResults.Dispose()
+                _moSearcher.Dispose()
 
             Next
         Catch
