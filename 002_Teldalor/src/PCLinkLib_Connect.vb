@@ -957,7 +957,8 @@ Public Class PCLinkLib_Connect
     ''' <param name="N">DataNum</param>
     ''' <param name="userNo">UserNum, 0 or 1 (MultiUser)</param>
     Public Function getLastNRecord(ByVal N As Short, ByVal userNo As Short) As DataTable
-        ' Needs an open myMeter; callers connect first. Reads at most N records per meter user
+        ' Needs an open myMeter; callers connect first. Reads at most N records per meter user (a
+        ' single user's up to 2 × N once a paired reading has been folded into the row before it)
         ' into a table whose columns are all strings. Returns Nothing after a message when the
         ' meter is empty, the library reports a negative count, or an exception occurs. A record
         ' that comes back Nothing or of unknown type shows Msg_ReadMeterData and ends reading, but
