@@ -697,6 +697,7 @@ Public Class PCLinkLib_Connect
     ''' </summary>
     Private Function connectRS232(ByVal portName As String, ByVal sMeterID As String, ByVal bIsCable As Connectby) As Boolean
         Dim bConnect As Boolean = False
+        Dim bCached As Boolean = connectBaudRateType <> TeldaLor.PcLink.Connection.BaudRateType.BaudRate_Unknown
         Try
             ' While no rate is cached, 19200 is tried first and then 9600. The first rate at which
             ' ConnectMeter answers is kept in connectBaudRateType.
@@ -775,8 +776,8 @@ Public Class PCLinkLib_Connect
                     Else
                         bConnect = myRSConn.ConnectMeter
                         If Not bConnect Then
-                            ' A failed attempt at the cached rate clears the cache. The next call,
-                            ' even on the next port of a scan, then searches 19200 and 9600 again.
+                            ' A failed attempt at the cached rate clears the cache, and 19200 and
+                            ' 9600 are then searched again on this port (see the end).
                             connectBaudRateType = TeldaLor.PcLink.Connection.BaudRateType.BaudRate_Unknown
                         End If
                     End If
@@ -813,6 +814,9 @@ Public Class PCLinkLib_Connect
         Else
             If myRSConn_BT IsNot Nothing Then myRSConn_BT.DisconnectMeter()
             myRSConn_BT = Nothing
+        End If
+        If Not bConnect AndAlso bCached AndAlso connectBaudRateType = TeldaLor.PcLink.Connection.BaudRateType.BaudRate_Unknown Then
+            bConnect = connectRS232(portName, sMeterID, bIsCable)
         End If
         Return bConnect
     End Function
@@ -953,7 +957,8 @@ Public Class PCLinkLib_Connect
     ''' <param name="N">DataNum</param>
     ''' <param name="userNo">UserNum, 0 or 1 (MultiUser)</param>
     Public Function getLastNRecord(ByVal N As Short, ByVal userNo As Short) As DataTable
-        ' Needs an open myMeter; callers connect first. Reads at most N records per meter user
+        ' Needs an open myMeter; callers connect first. Reads at most N records per meter user (a
+        ' single user's up to 2 × N once a paired reading has been folded into the row before it)
         ' into a table whose columns are all strings. Returns Nothing after a message when the
         ' meter is empty, the library reports a negative count, or an exception occurs. A record
         ' that comes back Nothing or of unknown type shows Msg_ReadMeterData and ends reading, but
@@ -1073,9 +1078,11 @@ Public Class PCLinkLib_Connect
             If bMultiUser Then
                 iMax1 = myMeter.GetRecordAmount(TeldaLor.PcLink.Meter.Record.MeterUserNo.UserNo1)
                 iMax2 = myMeter.GetRecordAmount(TeldaLor.PcLink.Meter.Record.MeterUserNo.UserNo2)
+                ' 0 and 65535 both mean no records: a user reporting 65535 counts as 0, and the
+                ' test is then made on the sum of both users.
+                If iMax1 = 65535 Then iMax1 = 0
+                If iMax2 = 65535 Then iMax2 = 0
                 iMax = iMax1 + iMax2
-                ' 0 and 65535 both mean no records; here the test is made on the sum of both
-                ' users.
                 If iMax = 0 OrElse iMax = 65535 Then
                     System.Windows.Forms.MessageBox.Show(My.Forms.MainForm.rm.GetString("Msg_NoDataInMeter"), My.Forms.MainForm.APP_Title)
                     Return Nothing
@@ -1221,7 +1228,9 @@ Public Class PCLinkLib_Connect
                 df.ProgressBar1.Maximum = iMax 'totalrecord
 
                 df.Show()
-                For i = 0 To iMax - 1
+                ' A folded pair below raises iMax, at most to this bound; the loop stops at iMax.
+                For i = 0 To Math.Min(iMax_original, N * 2) - 1
+                    If i >= iMax Then Exit For
 
                     df.setContent(My.Forms.MainForm.rm.GetString("Download") & "...")
                     dRow = DT.NewRow
@@ -1320,6 +1329,7 @@ Public Class PCLinkLib_Connect
                                         Else
                                             iMax = Math.Min(iMax_original, N) * 2
                                         End If
+                                        df.ProgressBar1.Maximum = iMax
                                     End If
                                 End If
                             End If

@@ -1335,7 +1335,8 @@ NotInheritable Class PublicFunction
         If Not sarr1.Length = 2 Then
             Return 0
         End If
-        Dim recoedTime As DateTime = New DateTime(2000, 1, 1, Convert.ToInt32(sarr1(0)), Convert.ToInt32(sarr1(1)), 0)
+        ' Today's date, as Convert.ToDateTime gives the bounds below, so only the time of day counts.
+        Dim recoedTime As DateTime = New DateTime(DateTime.Today.Year, DateTime.Today.Month, DateTime.Today.Day, Convert.ToInt32(sarr1(0)), Convert.ToInt32(sarr1(1)), 0)
         ' SlotTime1 to SlotTime7 must be ascending for the checks below to give one slot per time.
         Dim sSourceArray(8) As DateTime
         sSourceArray(0) = Convert.ToDateTime("00:00")
@@ -2017,8 +2018,8 @@ NotInheritable Class PublicFunction
                         hiStr = "TargetUA_AC_U"
                         loStr = "TargetUA_AC_L"
                     Case DB_MPType.Lactate
-                        hiStr = "TargetLAC_U"
-                        loStr = "TargetLAC_L"
+                        hiStr = "TargetLAC_AC_U"
+                        loStr = "TargetLAC_AC_L"
                     Case DB_MPType.HB
                         hiStr = "TargetHb_AC_U"
                         loStr = "TargetHb_AC_L"
@@ -2910,8 +2911,9 @@ NotInheritable Class PublicFunction
                 ' Each keyword runs its own query. A device whose caption matches more than one
                 ' keyword is added more than once.
                 Dim _moSearcher As System.Management.ManagementObjectSearcher = New System.Management.ManagementObjectSearcher("root\CIMV2", "SELECT * FROM Win32_PnPEntity  WHERE Caption LIKE '%" & PC_All_PORT_List(i).Trim & "%'    AND Caption LIKE '%(COM%'")
-                If _moSearcher.Get().Count >= 1 Then
-                    For Each _mo As System.Management.ManagementObject In _moSearcher.Get()
+                Dim _moResults As System.Management.ManagementObjectCollection = _moSearcher.Get()
+                If _moResults.Count >= 1 Then
+                    For Each _mo As System.Management.ManagementObject In _moResults
                         Dim sName As String = _mo("Caption").ToString.Trim
                         Dim idx As Int32 = sName.IndexOf("(COM")
                         ' The query guarantees "(COM" is in the caption. The result keeps the "COM"
@@ -2919,6 +2921,8 @@ NotInheritable Class PublicFunction
                         COM_Port_List.Add(sName.Substring(idx).Replace("(", "").Replace(")", ""))
                     Next
                 End If
+                _moResults.Dispose()
+                _moSearcher.Dispose()
 
             Next
         Catch
