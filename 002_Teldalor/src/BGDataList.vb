@@ -300,7 +300,7 @@ Public Class BGDataList
                 sExFName = Exdlg.tb_Path.Text
                 Dim bTxt As Boolean
 
-                bTxt = sExFName.Contains(".csv")
+                bTxt = sExFName.EndsWith(".csv")
                 ' AndAlso binds tighter than OrElse: the name must end in ".csv" or ".txt",
                 ' compared case-sensitively. A name under 4 characters throws in Substring and
                 ' ends up in the outer Catch.
@@ -332,8 +332,11 @@ Public Class BGDataList
                         sData &= BGDataGridView1.Rows(i).Cells("slot").Value.ToString.Trim & sDelimiter
 
                         ' Only CRLF is replaced, so a lone CR or LF would still split the record.
-                        ' The note is the last field and has no delimiter after it.
+                        ' The note is the last field and has no delimiter after it. In the
+                        ' comma-delimited .txt it is quoted, its quotes doubled, so a comma in it
+                        ' stays in the one field.
                         Dim tmp As String = BGDataGridView1.Rows(i).Cells("MR_Note").Value.ToString.Trim.Replace(vbCrLf, " ")
+                        If Not bTxt Then tmp = Chr(34) & tmp.Replace(Chr(34), Chr(34) & Chr(34)) & Chr(34)
                         If tmp <> String.Empty Then
                             sData &= tmp
                         End If

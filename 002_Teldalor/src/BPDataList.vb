@@ -238,10 +238,10 @@ Public Class BPDataList
             If exdialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
                 sExFName = exdialog.tb_Path.Text
-                ' True whenever ".csv" appears anywhere in the path. The .csv branch writes
+                ' True when the path ends in ".csv". The .csv branch writes
                 ' tab-separated cells in the form ="value" so a spreadsheet keeps them as text,
                 ' and the .txt branch writes plain comma-separated cells.
-                bIsExcel = sExFName.Contains(".csv")
+                bIsExcel = sExFName.EndsWith(".csv")
 
                 ' AndAlso binds tighter than OrElse, so each side checks for an empty path first.
                 ' A non-empty path shorter than 4 characters makes Substring throw, which ends in
@@ -274,8 +274,9 @@ Public Class BPDataList
                             str &= BPDataGridView1.Rows(iRec).Cells("MR_Value2").Value.ToString & sDelimiter
                             str &= BPDataGridView1.Rows(iRec).Cells("MR_Value3").Value.ToString & sDelimiter
                             ' Line breaks in the note become spaces so that each reading stays on
-                            ' one line of the file.
-                            str &= BPDataGridView1.Rows(iRec).Cells("MR_Note").Value.ToString.Trim.Replace(vbCrLf, " ")
+                            ' one line of the file. The note is quoted, its quotes doubled, so a
+                            ' comma in it stays in the one field.
+                            str &= Chr(34) & BPDataGridView1.Rows(iRec).Cells("MR_Note").Value.ToString.Trim.Replace(vbCrLf, " ").Replace(Chr(34), Chr(34) & Chr(34)) & Chr(34)
                             sExportData &= str & Environment.NewLine
                         Next
                     Else

@@ -188,10 +188,10 @@ Public Class ThermoDataList
             Dim ExportDialog As New Export
             If ExportDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 sExFName = ExportDialog.tb_Path.Text
-                ' IsTextFile is True for any name containing ".csv", so .csv files take the
+                ' IsTextFile is True for a name ending in ".csv", so .csv files take the
                 ' tab-delimited branch below with each cell wrapped as ="...", while .txt files
                 ' take the comma branch.
-                IsTextFile = sExFName.Contains(".csv")
+                IsTextFile = sExFName.EndsWith(".csv")
                 ' The extension test is case-sensitive, so ".CSV" ends in Export_Fail. A non-empty
                 ' name shorter than four characters makes Substring throw, and the outer Catch
                 ' reports Export_Fail.
@@ -214,8 +214,9 @@ Public Class ThermoDataList
                             sExportLine = sExportLine & BPDataGridView1.Rows(i).Cells("MR_Time").Value.ToString & sDelimiter
                             sExportLine = sExportLine & BPDataGridView1.Rows(i).Cells("MR_Value1").Value.ToString & sDelimiter
                             ' Notes are trimmed and CRLF pairs become spaces so each record stays
-                            ' on one line.
-                            sExportLine = sExportLine & BPDataGridView1.Rows(i).Cells("MR_Note").Value.ToString.Trim.Replace(vbCrLf, " ")
+                            ' on one line. The note is quoted, its quotes doubled, so a comma in it
+                            ' stays in the one field.
+                            sExportLine = sExportLine & """" & BPDataGridView1.Rows(i).Cells("MR_Note").Value.ToString.Trim.Replace(vbCrLf, " ").Replace("""", """""") & """"
 
                             sExportString += sExportLine & System.Environment.NewLine
 
