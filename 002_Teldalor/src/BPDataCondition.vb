@@ -110,6 +110,9 @@ Public Class BPDataCondition
         CB_TimeRange.DisplayMember = "name"
         CB_TimeRange.ValueMember = "value"
         CB_TimeRange.SelectedIndex = 0
+        ' Setting the index raises no SelectionChangeCommitted either, so the time pickers are set
+        ' here to the first row's full day.
+        CB_TimeRange_SelectionChangeCommitted(CB_TimeRange, EventArgs.Empty)
 
         If DCType = DataConditionType.Chart Then
             BpChartGroupComboBox1.addBPChartGroupData()
@@ -120,6 +123,7 @@ Public Class BPDataCondition
         AdjustObject()
         CB_DataRange.DropDownWidth = PublicFunction.getComboboxDropDownWidth(dt, CB_DataRange, g, CB_DataRange.DisplayMember)
         CB_TimeRange.DropDownWidth = PublicFunction.getComboboxDropDownWidth(dt_Time, CB_TimeRange, g, CB_TimeRange.DisplayMember)
+        g.Dispose()
     End Sub
 
     Private Sub CB_DataRange_SelectionChangeCommitted(ByVal sender As System.Object, ByVal e As System.EventArgs)
@@ -152,10 +156,11 @@ Public Class BPDataCondition
         ' stay in the order 0, 1, 2, 3 as added in addComboBoxData.
         Select Case CB_TimeRange.SelectedIndex
             ' Only the time of day matters here, because both pickers show just the time format.
-            ' The date part is never displayed.
-            Case 0 : DateTimePicker1.Value = Convert.ToDateTime("2006/10/20 00:00") : DateTimePicker2.Value = Convert.ToDateTime("2006/10/20 23:59")
-            Case 1 : DateTimePicker1.Value = Convert.ToDateTime("2006/10/20 00:00") : DateTimePicker2.Value = Convert.ToDateTime("2006/10/20 11:59")
-            Case 2 : DateTimePicker1.Value = Convert.ToDateTime("2006/10/20 12:00") : DateTimePicker2.Value = Convert.ToDateTime("2006/10/20 23:59")
+            ' The date part is never displayed; it is read in the invariant culture, since a
+            ' culture with another calendar would give a year the pickers refuse.
+            Case 0 : DateTimePicker1.Value = Convert.ToDateTime("2006/10/20 00:00", Globalization.CultureInfo.InvariantCulture) : DateTimePicker2.Value = Convert.ToDateTime("2006/10/20 23:59", Globalization.CultureInfo.InvariantCulture)
+            Case 1 : DateTimePicker1.Value = Convert.ToDateTime("2006/10/20 00:00", Globalization.CultureInfo.InvariantCulture) : DateTimePicker2.Value = Convert.ToDateTime("2006/10/20 11:59", Globalization.CultureInfo.InvariantCulture)
+            Case 2 : DateTimePicker1.Value = Convert.ToDateTime("2006/10/20 12:00", Globalization.CultureInfo.InvariantCulture) : DateTimePicker2.Value = Convert.ToDateTime("2006/10/20 23:59", Globalization.CultureInfo.InvariantCulture)
             Case 3 : DateTimePicker1.Enabled = True : DateTimePicker2.Enabled = True
         End Select
     End Sub
