@@ -34,10 +34,9 @@ Public Class UC_SetMeterTime
             getTime = DateTime.Now
         Else
             ' This rebuilds the value from the date part of DTP_Date and the time part of
-            ' DTP_Time. It forms unpadded text in the order year/month/day hour:minute:second and
-            ' parses it with the current culture.
-            getTime = Convert.ToDateTime(DTP_Date.Value.Year.ToString + "/" + DTP_Date.Value.Month.ToString + "/" + DTP_Date.Value.Day.ToString + " " _
-                                         + DTP_Time.Value.Hour.ToString + ":" + DTP_Time.Value.Minute.ToString + ":" + DTP_Time.Value.Second.ToString)
+            ' DTP_Time, to the second, whatever calendar the current culture uses.
+            getTime = New DateTime(DTP_Date.Value.Year, DTP_Date.Value.Month, DTP_Date.Value.Day, _
+                                   DTP_Time.Value.Hour, DTP_Time.Value.Minute, DTP_Time.Value.Second)
         End If
     End Function
 
