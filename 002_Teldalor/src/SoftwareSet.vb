@@ -18,11 +18,12 @@ Public Class SoftwareSet
 
 #Region "Item"
     ''' <summary>
-    ''' The old meter control is removed before a new one is added, so reloads do not stack
-    ''' controls.
+    ''' The old meter control is removed and disposed before a new one is added, so reloads do not
+    ''' stack controls.
     ''' </summary>
     Private Sub reload_UCMeter()
         Me.Controls.Remove(uc_Meter)
+        If uc_Meter IsNot Nothing Then uc_Meter.Dispose()
         uc_Meter = New UC_Meter(True, Color.White, UC_Step12.setMode.softsetting)
         uc_Meter.Location = New Point(14, 4)
         uc_Meter.Size = New Size(358, 555)
@@ -50,9 +51,8 @@ Public Class SoftwareSet
         Dim arr_RowHeight As Integer = 0
         For Each dr As DataRow In DT_tmp.Rows
             Dim DT_Unit As DataTable = PublicFunction.getSoftwareSettingSupportUnit(Convert.ToInt32(dr("Value").ToString()))
-            ' Exit For stops the whole loop at the first type with no supported units, so the rows
-            ' after it are not added either.
-            If DT_Unit.Rows.Count = 0 Then Exit For
+            ' A type with no supported units gets no row; the loop goes on with the next type.
+            If DT_Unit.Rows.Count = 0 Then Continue For
             For i As Integer = 0 To DT_Unit.Rows.Count - 1
                 ' Each unit name gets a leading space before it is bound as the display text.
                 DT_Unit.Rows(i)("Display") = " " & DT_Unit.Rows(i)("Display")
@@ -107,6 +107,7 @@ Public Class SoftwareSet
         ' The grid is sized to fit its rows so it needs no scroll bar. Example: a 25-pixel header
         ' and three 24-pixel rows give 25 + 72 + 2 = 99.
         dataGridView1.Height = dataGridView1.ColumnHeadersHeight + arr_RowHeight + 2
+        myGraphics.Dispose()
 
     End Sub
 
@@ -308,6 +309,7 @@ Public Class SoftwareSet
             End If
         Next
         AddItems(dt_Unit)
+        myGraphics.Dispose()
 
     End Sub
     ''' <summary>
