@@ -178,6 +178,7 @@ Partial Public Class UC_Meter
         Dim g = Me.CreateGraphics
         cb_Conway.DropDownWidth = PublicFunction.getComboboxDropDownWidth(cb_Conway_dt, Me.cb_Conway, g)
         CB_Meter.DropDownWidth = PublicFunction.getComboboxDropDownWidth_1(CB_Meter, g)
+        g.Dispose()
 
         bIsSetDataSource_Conway = False
 
@@ -330,6 +331,8 @@ Partial Public Class UC_Meter
             showUserNo(False)
         End If
 
+        ' The old meter's image is disposed once the new one is shown, which releases its file.
+        Dim imgOld As Image = Me.PB_MeterPicture.Image
         Try
             ' The path is relative to the current directory. A missing or unreadable file leaves
             ' the picture empty on a LightSteelBlue background.
@@ -338,6 +341,7 @@ Partial Public Class UC_Meter
             Me.PB_MeterPicture.Image = Nothing
             Me.PB_MeterPicture.BackColor = System.Drawing.Color.LightSteelBlue
         End Try
+        If imgOld IsNot Nothing Then imgOld.Dispose()
         RaiseEvent rtEvent_MeterID(dr_Select("MeterID").ToString, bMultiUser, dr_Select("AutoNo").ToString)
 
         ' Any meter change resets the link to wired, once the link list has been filled.
@@ -374,7 +378,8 @@ Partial Public Class UC_Meter
         Else
 
             '要檢查comport
-            If cb_comport.Text.ToString = MainForm.Default.rm.GetString("ComPort_Non") Then
+            ' With no port found the list stays empty and only lb_NoComMsg shows ComPort_Non.
+            If cb_comport.Items.Count = 0 Then
                 MessageBox.Show(MainForm.Default.rm.GetString("Msg_ComError"), MainForm.APP_Title)
                 Return Nothing
             Else
