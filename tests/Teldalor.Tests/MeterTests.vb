@@ -95,4 +95,19 @@ Public Class MeterTests
         Assert.Equal(iPort, step12.getConnectInfo().iCOM_Port)
         host.Dispose()
     End Sub
+    <Fact>
+    Public Sub ManualMeterTimeIsTheChosenDateInAnyCalendar()
+        Dim page As New UC_SetMeterTime
+        page.RB_SetTime.Checked = True
+        page.DTP_Date.Value = New DateTime(2024, 5, 1)
+        page.DTP_Time.Value = New DateTime(2024, 5, 1, 8, 30, 15)
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("th-TH")      ' Buddhist calendar
+        Try
+            Assert.Equal(New DateTime(2024, 5, 1, 8, 30, 15), page.getTime())
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+        page.Dispose()
+    End Sub
 End Class

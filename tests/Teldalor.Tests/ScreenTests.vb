@@ -1,3 +1,4 @@
+Imports System.IO
 Imports System.Reflection
 
 ''' <summary>
@@ -122,6 +123,66 @@ Public Class ScreenTests
     End Function
 
     <Fact>
+    Public Sub BloodPressureFilterOpensWithTheFullDayItsTimeChoiceShows()
+        Start()
+        AddUser(AddNewUser.FType.InitialApp, "ann")
+        Dim host As New Form With {.Width = 800, .Height = 600}
+        Dim list As New BPDataList
+        host.Controls.Add(list)
+        host.Show()
+        Dim c As BPDataCondition = list.BpDataCondition1
+
+        Assert.Equal(0, c.CB_TimeRange.SelectedIndex)       ' all day
+        Assert.Equal("00:00", c.DateTimePicker1.Value.ToString("HH:mm"))
+        Assert.Equal("23:59", c.DateTimePicker2.Value.ToString("HH:mm"))
+        host.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub TemperatureTextExportKeepsANoteWithACommaInOneField()
+        Start()
+        AddUser(AddNewUser.FType.InitialApp, "ann")
+        TestDb.AddReading(PublicFunction.dr_Now_UserProfile("UserNo").ToString, PublicFunction.DateTime2String_Date(Date.Today), "07:30", "365", parasType:=2)
+        Dim sAutoNo As String = PublicFunction.findData_MResult(" where PParasType = 2").Rows(0)("AutoNo").ToString
+        Assert.True(PublicFunction.UpdateMResult(sAutoNo, "after a run, then rest"))
+        Dim host As New Form With {.Width = 800, .Height = 600}
+        Dim list As New ThermoDataList
+        host.Controls.Add(list)
+        host.Show()
+        sExportFile = Path.Combine(Path.GetTempPath(), "teldalor-export-" & Guid.NewGuid.ToString("N") & ".txt")
+
+        ' The export dialog is answered as a user does: the .txt name, then OK.
+        Dim answer As New Windows.Forms.Timer With {.Interval = 100}
+        AddHandler answer.Tick, AddressOf AnswerExportDialog
+        answer.Start()
+        Click(list.PB_Export)
+        answer.Dispose()
+
+        Using parser As New FileIO.TextFieldParser(sExportFile, Text.Encoding.Unicode)
+            parser.SetDelimiters(",")
+            parser.HasFieldsEnclosedInQuotes = True
+            parser.ReadFields()                             ' title row
+            Dim fields As String() = parser.ReadFields()
+            Assert.Equal(6, fields.Length)
+            Assert.Equal("after a run, then rest", fields(5))
+        End Using
+        File.Delete(sExportFile)
+        host.Dispose()
+    End Sub
+
+    Private Shared sExportFile As String
+
+    Private Shared Sub AnswerExportDialog(ByVal sender As Object, ByVal e As EventArgs)
+        For Each f As Form In Application.OpenForms
+            If TypeOf f Is Export Then
+                CType(f, Export).tb_Path.Text = sExportFile
+                f.DialogResult = DialogResult.OK
+                Return
+            End If
+        Next
+    End Sub
+
+    <Fact>
     Public Sub EditingANoteChangesItInTheDatabase()
         Start()
         AddUser(AddNewUser.FType.InitialApp, "ann")
@@ -186,6 +247,24 @@ Public Class ScreenTests
 
         Assert.Equal("2", PublicFunction.dr_Now_UserProfile("GlucoseUnit").ToString)
         Assert.Equal(2, Global.Teldalor.My.MySettings.Default.GlucoseUnit)
+        host.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub SettingsScreenListsTheTypesAfterOneWithNoUnits()
+        Start()
+        AddUser(AddNewUser.FType.InitialApp, "ann")
+        ' Ketone, the second type, offers no unit.
+        Dim exec As MethodInfo = GetType(GetDBData).GetMethod("Execute2DB", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Assert.True(CBool(exec.Invoke(New GetDBData, New Object() {"UPDATE SoftwareSetting SET KetoneUnit = 0", New System.Data.SQLite.SQLiteParameter() {}})))
+        Dim host As New Form With {.Width = 800, .Height = 600}
+        Dim s As New SoftwareSet
+        host.Controls.Add(s)
+        host.Show()
+        Dim grid As DataGridView = CType(s.Controls.Find("dataGridView1", True)(0), DataGridView)
+
+        Assert.Equal(8, grid.Rows.Count)
+        Assert.Equal(MainForm.Default.rm.GetString("Thermo"), grid.Rows(7).Cells(0).Value.ToString)
         host.Dispose()
     End Sub
 
