@@ -584,74 +584,82 @@ namespace TeldaLor.PcLink.Connection
         /// </summary>
         void serialPort_DataReceived(object obj, SerialDataReceivedEventArgs e)
         {
-            if (_isBeParse)
+            try
             {
-                byte packetType = (byte)serialPort.ReadByte();
-                Console.WriteLine("packetType::" + packetType);
-                switch (packetType)
+                if (_isBeParse)
                 {
-                    // The event layout is code, then one length byte, then that many data bytes.
-                    // ReadByte blocks up to ReadTimeout (5000 ms) for each byte and throws if the
-                    // byte never comes.
-                    case 0x04:
-                        byte eventCode = (byte)serialPort.ReadByte();
-                        Thread.Sleep(1);
-                        Console.WriteLine("eventCode::" + eventCode.ToString("X2"));
-                        int dataLength = (byte)serialPort.ReadByte();
-                        Thread.Sleep(1);
-                        byte[] data = new byte[dataLength];
-                        for (int i = 0; i < dataLength; i++)
-                        {
-                            data[i] = (byte)serialPort.ReadByte();
+                    byte packetType = (byte)serialPort.ReadByte();
+                    Console.WriteLine("packetType::" + packetType);
+                    switch (packetType)
+                    {
+                        // The event layout is code, then one length byte, then that many data bytes.
+                        // ReadByte blocks up to ReadTimeout (5000 ms) for each byte and throws if the
+                        // byte never comes.
+                        case 0x04:
+                            byte eventCode = (byte)serialPort.ReadByte();
                             Thread.Sleep(1);
-                        }
-                        switch (eventCode)
-                        {
-                            case 0xc0:                                
-                                CmdCompleteParse_0xC0(data);
-                                break;
-                            case 0xc1:
-                                CmdLinkNotificationParse_0xC1(data);
-                                break;
-                            case 0xc2:
-                                List<byte> data2 = new List<byte>();                                
-                                // For a discovery report the handler keeps reading raw bytes until
-                                // 200 ms before the discovery deadline. With the default 45000 ms,
-                                // it collects until 44800 ms after discovery() started. The event
-                                // thread is held that whole time. The first event's header and
-                                // data were already read above, so only the records that follow
-                                // reach the list parser.
-                                while ((DateTime.Now - _discovery_beginTime).TotalMilliseconds <= (_discoveryTimeOut - 200))
-                                {
-                                    if (serialPort.BytesToRead > 0)
-                                        data2.Add((byte)serialPort.ReadByte());
-                                    Thread.Sleep(1);
-                                }
-                                if (data2 != null && data2.Count > 0)
-                                    CmdDiscoveryParse_0xC2(data2);
-                                break;
-                        }
-                        break;
-                    case 0x02:
-                        // In bypass mode the reply is binary. It is read byte by byte, with
-                        // _TDBusWaitTime ms between reads, so slow-arriving bytes still land in
-                        // the same buffer. Otherwise the reply is taken as text.
-                        if (!isByPassCmd)
-                        {
-                            ATCmdParse(serialPort.ReadExisting());
-                        }
-                        else
-                        {
-                            List<byte> rxData = new List<byte>();
-                            while (serialPort.BytesToRead > 0)
+                            Console.WriteLine("eventCode::" + eventCode.ToString("X2"));
+                            int dataLength = (byte)serialPort.ReadByte();
+                            Thread.Sleep(1);
+                            byte[] data = new byte[dataLength];
+                            for (int i = 0; i < dataLength; i++)
                             {
-                                rxData.Add((byte)serialPort.ReadByte());
-                                Thread.Sleep(_TDBusWaitTime);
+                                data[i] = (byte)serialPort.ReadByte();
+                                Thread.Sleep(1);
                             }
-                            ATCmdParse(rxData);
-                        }
-                        break;
+                            switch (eventCode)
+                            {
+                                case 0xc0:                                
+                                    CmdCompleteParse_0xC0(data);
+                                    break;
+                                case 0xc1:
+                                    CmdLinkNotificationParse_0xC1(data);
+                                    break;
+                                case 0xc2:
+                                    List<byte> data2 = new List<byte>();                                
+                                    // For a discovery report the handler keeps reading raw bytes until
+                                    // 200 ms before the discovery deadline. With the default 45000 ms,
+                                    // it collects until 44800 ms after discovery() started. The event
+                                    // thread is held that whole time. The first event's header and
+                                    // data were already read above, so only the records that follow
+                                    // reach the list parser.
+                                    while ((DateTime.Now - _discovery_beginTime).TotalMilliseconds <= (_discoveryTimeOut - 200))
+                                    {
+                                        if (serialPort.BytesToRead > 0)
+                                            data2.Add((byte)serialPort.ReadByte());
+                                        Thread.Sleep(1);
+                                    }
+                                    if (data2 != null && data2.Count > 0)
+                                        CmdDiscoveryParse_0xC2(data2);
+                                    break;
+                            }
+                            break;
+                        case 0x02:
+                            // In bypass mode the reply is binary. It is read byte by byte, with
+                            // _TDBusWaitTime ms between reads, so slow-arriving bytes still land in
+                            // the same buffer. Otherwise the reply is taken as text.
+                            if (!isByPassCmd)
+                            {
+                                ATCmdParse(serialPort.ReadExisting());
+                            }
+                            else
+                            {
+                                List<byte> rxData = new List<byte>();
+                                while (serialPort.BytesToRead > 0)
+                                {
+                                    rxData.Add((byte)serialPort.ReadByte());
+                                    Thread.Sleep(_TDBusWaitTime);
+                                }
+                                ATCmdParse(rxData);
+                            }
+                            break;
+                    }
                 }
+            }
+            catch (Exception)
+            {
+                // A short or broken frame leaves isscStatus as it was, so the waiting command
+                // times out and fails.
             }
         }
 

@@ -278,6 +278,30 @@ namespace PcLinkLibraryTests
             File.Delete(link);
         }
 
+        /// <summary>Serves a dongle on a new pty, linked as COM91 in the current folder; returns a connection to it.</summary>
+        ISSCDongleConnection OnDongle(Action<Stream> serve)
+        {
+            Pty pty = new Pty();
+            cleanup.Add(pty);
+            new Thread(() => serve(pty.Stream)) { IsBackground = true }.Start();
+            string link = Path.GetFullPath("COM91");
+            File.Delete(link);
+            File.CreateSymbolicLink(link, pty.SlavePath);
+            return new ISSCDongleConnection("COM91", "", 1);
+        }
+
+        [Fact]
+        public void ShortDongleEventFailsTheCommand()
+        {
+            ISSCDongleConnection c = OnDongle(s =>
+            {
+                byte[] f = new byte[8];
+                while (s.Read(f, 0, 8) > 0)  // answers with a command-complete event one byte short
+                    s.Write(new byte[] { 0x04, 0xC0, 0x01, 0x00 }, 0, 4);
+            });
+            Assert.False(c.preDiscovery());
+        }
+
         [Fact]
         public void NoAnswerGivesFalseOrMinusOne()
         {
