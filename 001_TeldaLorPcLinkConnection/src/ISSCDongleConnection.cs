@@ -1165,7 +1165,7 @@ namespace TeldaLor.PcLink.Connection
         /// Wraps a meter command in a "+ISSC_BYPASS:" frame. The 13 text bytes sit at 7–19, the
         /// data starts at 20, and CR LF follows it. Byte 3 is 0x11 + data length, so an 8-byte
         /// command gives 0x19. A command longer than 238 bytes overflows Convert.ToByte; that is
-        /// caught, and the call then returns whatever RXCmd holds.
+        /// caught, and the call then returns null, as it does when no reply comes in time.
         /// </summary>
         public byte[] ByPassSend(byte[] txData, int bytesToRead)
         {            
@@ -1176,6 +1176,7 @@ namespace TeldaLor.PcLink.Connection
                 // again, so later EEPROM replies go back through the text parser.
                 isByPassCmd = true;
                 _bytesToRead = bytesToRead;
+                RXCmd = null;
                 isscStatus = ISSCStatusEnum.Non;
                 byte[] retByte;
                 string makeString = "+ISSC_BYPASS:";
@@ -1238,6 +1239,7 @@ namespace TeldaLor.PcLink.Connection
             {
                 isByPassCmd = true;
                 _bytesToRead = bytesToRead;
+                RXCmd = null;
                 isscStatus = ISSCStatusEnum.Non;
                 byte[] retByte;
                 string makeString = "+ISSC_BYPASS:";

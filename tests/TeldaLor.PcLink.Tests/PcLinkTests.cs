@@ -291,6 +291,18 @@ namespace PcLinkLibraryTests
         }
 
         [Fact]
+        public void DongleBypassWithoutAnswerGivesNullNotTheLastReply()
+        {
+            Dongle dongle = new Dongle("ISSC Dongle");
+            dongle.Devices.Add(new Dongle.Device { Mac = "001BDC0F1234", Name = "TD4243", Meter = NewMeter("4243") });
+            ISSCDongleConnection c = OnDongle(dongle.Serve);
+            c.connectMac = "001BDC0F1234";
+            Assert.True(c.ConnectMeter());
+            Assert.NotNull(c.SendAndReceive(new byte[] { 0x51, 0x24, 0, 0, 0, 0, 0xA3 }, 8, 1));
+            Assert.Null(c.ByPassSend(new byte[] { 0x51, 0x24, 0, 0, 0, 0, 0xA3, 0x00 }, 8));  // bad checksum: the meter stays silent
+        }
+
+        [Fact]
         public void ShortDongleEventFailsTheCommand()
         {
             ISSCDongleConnection c = OnDongle(s =>
