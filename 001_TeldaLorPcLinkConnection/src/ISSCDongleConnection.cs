@@ -932,18 +932,17 @@ namespace TeldaLor.PcLink.Connection
                     value += "00";
             }
             else { 
-                // Text is written as ASCII hex and padded with "00" up to the field size. For
-                // example, "AB" in the 16-byte name field becomes "4142" followed by 14 "00"
-                // pairs. Padding counts content.Length, so it only matches the byte count when
-                // every character is one ASCII byte. Content longer than the field is not cut.
+                // Text is written as ASCII hex, cut at the field size and padded with "00" up to
+                // it. For example, "AB" in the 16-byte name field becomes "4142" followed by 14
+                // "00" pairs.
                 int strLength;
                 byte[] schars = System.Text.Encoding.ASCII.GetBytes(content);
                 strLength = Convert.ToInt16(length, 16);
 
-                for (int i = 0; i < schars.Length; i++)
+                for (int i = 0; i < schars.Length && i < strLength; i++)
                     value += schars[i].ToString("X2");
 
-                for (int i = content.Length; i < strLength; i++)
+                for (int i = schars.Length; i < strLength; i++)
                     value += "00";
             }
 

@@ -303,6 +303,18 @@ namespace PcLinkLibraryTests
         }
 
         [Fact]
+        public void DongleNameLongerThanItsFieldIsCutAtSixteenBytes()
+        {
+            Dongle dongle = new Dongle("ISSC Dongle");
+            ISSCDongleConnection c = OnDongle(dongle.Serve);
+            Assert.True(c.preDiscovery());
+            Assert.True(c.writeEEPROM(ModuleSettingEnum.BTDeviceName, "Teldalor meter 12345"));
+            Assert.True(c.readEEPROM(ModuleSettingEnum.BTDeviceName));
+            Assert.Equal("Teldalor meter 1", c.EEPResult);
+            Assert.Equal(0, dongle.Eeprom[0x0B + 16]);  // the byte after the name field is kept
+        }
+
+        [Fact]
         public void ShortDongleEventFailsTheCommand()
         {
             ISSCDongleConnection c = OnDongle(s =>
