@@ -616,13 +616,14 @@ namespace TeldaLor.PcLink.Connection
                                     CmdLinkNotificationParse_0xC1(data);
                                     break;
                                 case 0xc2:
-                                    List<byte> data2 = new List<byte>();                                
+                                    List<byte> data2 = new List<byte>(new byte[] { 0x04, eventCode, (byte)dataLength });
+                                    data2.AddRange(data);
                                     // For a discovery report the handler keeps reading raw bytes until
                                     // 200 ms before the discovery deadline. With the default 45000 ms,
                                     // it collects until 44800 ms after discovery() started. The event
                                     // thread is held that whole time. The first event's header and
-                                    // data were already read above, so only the records that follow
-                                    // reach the list parser.
+                                    // data, already read above, lead the list, so a device in the first
+                                    // event reaches the list parser too.
                                     while ((DateTime.Now - _discovery_beginTime).TotalMilliseconds <= (_discoveryTimeOut - 200))
                                     {
                                         if (serialPort.BytesToRead > 0)

@@ -22,6 +22,7 @@ namespace MeterStandIn
 
         public readonly List<Device> Devices = new List<Device>();
         public readonly byte[] Eeprom = new byte[0x200];
+        public bool EmptyFirstReport = true;   // discovery opens with an empty 04 C2 event before the device reports
         string configuredMac = string.Empty;
         Device linked;
         /// <summary>The device the open link reaches; null while no link is open.</summary>
@@ -107,7 +108,7 @@ namespace MeterStandIn
                 case 0xFD12: // discovery: mode 02 reports, 00 stops
                     if (p.Length > 0 && p[0] == 0x02)
                     {
-                        Event(s, 0xC2, 0x00);
+                        if (EmptyFirstReport) Event(s, 0xC2, 0x00);
                         Thread.Sleep(100);
                         foreach (Device d in Devices)
                         {

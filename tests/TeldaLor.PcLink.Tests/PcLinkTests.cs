@@ -291,6 +291,18 @@ namespace PcLinkLibraryTests
         }
 
         [Fact]
+        public void DongleDiscoveryKeepsADeviceReportedInTheFirstEvent()
+        {
+            Dongle dongle = new Dongle("ISSC Dongle") { EmptyFirstReport = false };
+            dongle.Devices.Add(new Dongle.Device { Mac = "001BDC0F1234", Name = "TD4243" });
+            ISSCDongleConnection c = OnDongle(dongle.Serve);
+            c.DiscoveryTimeOut = 1500;
+            Assert.True(c.preDiscovery());
+            Assert.True(c.discovery());
+            Assert.Equal("001BDC0F1234", Assert.Single(c.getMacList).macAds);
+        }
+
+        [Fact]
         public void DongleBypassWithoutAnswerGivesNullNotTheLastReply()
         {
             Dongle dongle = new Dongle("ISSC Dongle");
