@@ -804,10 +804,10 @@ namespace TeldaLor.PcLink.Connection
                         }
                         if (byteCounter == _bytesToRead)
                         {
-                            isscStatus = ISSCStatusEnum.ATCmdSuccess;
                             RXCmd = new byte[_bytesToRead];
                             for (int i = 0; i < retCmd.Count; i++)
                                 RXCmd[i] = retCmd[i];
+                            isscStatus = ISSCStatusEnum.ATCmdSuccess;
                         }
                         else {
                             RXCmd = null;
