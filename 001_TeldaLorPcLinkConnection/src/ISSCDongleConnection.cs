@@ -1229,8 +1229,8 @@ namespace TeldaLor.PcLink.Connection
 
         /// <summary>
         /// Sends each command byte in its own bypass frame (length byte 0x12 = 0x11 + 1), pausing
-        /// byteDelay ms between frames. Parsing is switched on only after the last frame has been
-        /// sent, so any reply that arrives while sending is not parsed.
+        /// byteDelay ms between frames. Parsing is switched on before the first frame is sent, so a
+        /// reply that arrives within byteDelay of the last frame is parsed too.
         /// </summary>
         public byte[] ByPassSendOneByte(byte[] txData, int bytesToRead, int byteDelay)
         {
@@ -1244,6 +1244,7 @@ namespace TeldaLor.PcLink.Connection
                 byte[] retByte;
                 string makeString = "+ISSC_BYPASS:";
                 byte[] chars = System.Text.Encoding.ASCII.GetBytes(makeString);
+                _isBeParse = true;
                 for (int k = 0; k < txData.Length; k++)
                 {
                     retByte = new byte[chars.Length + 9 + 1];
@@ -1263,9 +1264,7 @@ namespace TeldaLor.PcLink.Connection
                     Send(retByte);
                     Thread.Sleep(byteDelay);
                 }
-                isscStatus = ISSCStatusEnum.Non;
                 DateTime beginTime = DateTime.Now;
-                _isBeParse = true;
                 while (true)
                 {
                     if (isscStatus == ISSCStatusEnum.ATCmdSuccess)
