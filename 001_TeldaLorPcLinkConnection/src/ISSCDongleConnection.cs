@@ -584,74 +584,83 @@ namespace TeldaLor.PcLink.Connection
         /// </summary>
         void serialPort_DataReceived(object obj, SerialDataReceivedEventArgs e)
         {
-            if (_isBeParse)
+            try
             {
-                byte packetType = (byte)serialPort.ReadByte();
-                Console.WriteLine("packetType::" + packetType);
-                switch (packetType)
+                if (_isBeParse)
                 {
-                    // The event layout is code, then one length byte, then that many data bytes.
-                    // ReadByte blocks up to ReadTimeout (5000 ms) for each byte and throws if the
-                    // byte never comes.
-                    case 0x04:
-                        byte eventCode = (byte)serialPort.ReadByte();
-                        Thread.Sleep(1);
-                        Console.WriteLine("eventCode::" + eventCode.ToString("X2"));
-                        int dataLength = (byte)serialPort.ReadByte();
-                        Thread.Sleep(1);
-                        byte[] data = new byte[dataLength];
-                        for (int i = 0; i < dataLength; i++)
-                        {
-                            data[i] = (byte)serialPort.ReadByte();
+                    byte packetType = (byte)serialPort.ReadByte();
+                    Console.WriteLine("packetType::" + packetType);
+                    switch (packetType)
+                    {
+                        // The event layout is code, then one length byte, then that many data bytes.
+                        // ReadByte blocks up to ReadTimeout (5000 ms) for each byte and throws if the
+                        // byte never comes.
+                        case 0x04:
+                            byte eventCode = (byte)serialPort.ReadByte();
                             Thread.Sleep(1);
-                        }
-                        switch (eventCode)
-                        {
-                            case 0xc0:                                
-                                CmdCompleteParse_0xC0(data);
-                                break;
-                            case 0xc1:
-                                CmdLinkNotificationParse_0xC1(data);
-                                break;
-                            case 0xc2:
-                                List<byte> data2 = new List<byte>();                                
-                                // For a discovery report the handler keeps reading raw bytes until
-                                // 200 ms before the discovery deadline. With the default 45000 ms,
-                                // it collects until 44800 ms after discovery() started. The event
-                                // thread is held that whole time. The first event's header and
-                                // data were already read above, so only the records that follow
-                                // reach the list parser.
-                                while ((DateTime.Now - _discovery_beginTime).TotalMilliseconds <= (_discoveryTimeOut - 200))
-                                {
-                                    if (serialPort.BytesToRead > 0)
-                                        data2.Add((byte)serialPort.ReadByte());
-                                    Thread.Sleep(1);
-                                }
-                                if (data2 != null && data2.Count > 0)
-                                    CmdDiscoveryParse_0xC2(data2);
-                                break;
-                        }
-                        break;
-                    case 0x02:
-                        // In bypass mode the reply is binary. It is read byte by byte, with
-                        // _TDBusWaitTime ms between reads, so slow-arriving bytes still land in
-                        // the same buffer. Otherwise the reply is taken as text.
-                        if (!isByPassCmd)
-                        {
-                            ATCmdParse(serialPort.ReadExisting());
-                        }
-                        else
-                        {
-                            List<byte> rxData = new List<byte>();
-                            while (serialPort.BytesToRead > 0)
+                            Console.WriteLine("eventCode::" + eventCode.ToString("X2"));
+                            int dataLength = (byte)serialPort.ReadByte();
+                            Thread.Sleep(1);
+                            byte[] data = new byte[dataLength];
+                            for (int i = 0; i < dataLength; i++)
                             {
-                                rxData.Add((byte)serialPort.ReadByte());
-                                Thread.Sleep(_TDBusWaitTime);
+                                data[i] = (byte)serialPort.ReadByte();
+                                Thread.Sleep(1);
                             }
-                            ATCmdParse(rxData);
-                        }
-                        break;
+                            switch (eventCode)
+                            {
+                                case 0xc0:                                
+                                    CmdCompleteParse_0xC0(data);
+                                    break;
+                                case 0xc1:
+                                    CmdLinkNotificationParse_0xC1(data);
+                                    break;
+                                case 0xc2:
+                                    List<byte> data2 = new List<byte>(new byte[] { 0x04, eventCode, (byte)dataLength });
+                                    data2.AddRange(data);
+                                    // For a discovery report the handler keeps reading raw bytes until
+                                    // 200 ms before the discovery deadline. With the default 45000 ms,
+                                    // it collects until 44800 ms after discovery() started. The event
+                                    // thread is held that whole time. The first event's header and
+                                    // data, already read above, lead the list, so a device in the first
+                                    // event reaches the list parser too.
+                                    while ((DateTime.Now - _discovery_beginTime).TotalMilliseconds <= (_discoveryTimeOut - 200))
+                                    {
+                                        if (serialPort.BytesToRead > 0)
+                                            data2.Add((byte)serialPort.ReadByte());
+                                        Thread.Sleep(1);
+                                    }
+                                    if (data2 != null && data2.Count > 0)
+                                        CmdDiscoveryParse_0xC2(data2);
+                                    break;
+                            }
+                            break;
+                        case 0x02:
+                            // In bypass mode the reply is binary. It is read byte by byte, with
+                            // _TDBusWaitTime ms between reads, so slow-arriving bytes still land in
+                            // the same buffer. Otherwise the reply is taken as text.
+                            if (!isByPassCmd)
+                            {
+                                ATCmdParse(serialPort.ReadExisting());
+                            }
+                            else
+                            {
+                                List<byte> rxData = new List<byte>();
+                                while (serialPort.BytesToRead > 0)
+                                {
+                                    rxData.Add((byte)serialPort.ReadByte());
+                                    Thread.Sleep(_TDBusWaitTime);
+                                }
+                                ATCmdParse(rxData);
+                            }
+                            break;
+                    }
                 }
+            }
+            catch (Exception)
+            {
+                // A short or broken frame leaves isscStatus as it was, so the waiting command
+                // times out and fails.
             }
         }
 
@@ -795,10 +804,10 @@ namespace TeldaLor.PcLink.Connection
                         }
                         if (byteCounter == _bytesToRead)
                         {
-                            isscStatus = ISSCStatusEnum.ATCmdSuccess;
                             RXCmd = new byte[_bytesToRead];
                             for (int i = 0; i < retCmd.Count; i++)
                                 RXCmd[i] = retCmd[i];
+                            isscStatus = ISSCStatusEnum.ATCmdSuccess;
                         }
                         else {
                             RXCmd = null;
@@ -924,18 +933,17 @@ namespace TeldaLor.PcLink.Connection
                     value += "00";
             }
             else { 
-                // Text is written as ASCII hex and padded with "00" up to the field size. For
-                // example, "AB" in the 16-byte name field becomes "4142" followed by 14 "00"
-                // pairs. Padding counts content.Length, so it only matches the byte count when
-                // every character is one ASCII byte. Content longer than the field is not cut.
+                // Text is written as ASCII hex, cut at the field size and padded with "00" up to
+                // it. For example, "AB" in the 16-byte name field becomes "4142" followed by 14
+                // "00" pairs.
                 int strLength;
                 byte[] schars = System.Text.Encoding.ASCII.GetBytes(content);
                 strLength = Convert.ToInt16(length, 16);
 
-                for (int i = 0; i < schars.Length; i++)
+                for (int i = 0; i < schars.Length && i < strLength; i++)
                     value += schars[i].ToString("X2");
 
-                for (int i = content.Length; i < strLength; i++)
+                for (int i = schars.Length; i < strLength; i++)
                     value += "00";
             }
 
@@ -1157,7 +1165,7 @@ namespace TeldaLor.PcLink.Connection
         /// Wraps a meter command in a "+ISSC_BYPASS:" frame. The 13 text bytes sit at 7–19, the
         /// data starts at 20, and CR LF follows it. Byte 3 is 0x11 + data length, so an 8-byte
         /// command gives 0x19. A command longer than 238 bytes overflows Convert.ToByte; that is
-        /// caught, and the call then returns whatever RXCmd holds.
+        /// caught, and the call then returns null, as it does when no reply comes in time.
         /// </summary>
         public byte[] ByPassSend(byte[] txData, int bytesToRead)
         {            
@@ -1168,6 +1176,7 @@ namespace TeldaLor.PcLink.Connection
                 // again, so later EEPROM replies go back through the text parser.
                 isByPassCmd = true;
                 _bytesToRead = bytesToRead;
+                RXCmd = null;
                 isscStatus = ISSCStatusEnum.Non;
                 byte[] retByte;
                 string makeString = "+ISSC_BYPASS:";
@@ -1220,8 +1229,8 @@ namespace TeldaLor.PcLink.Connection
 
         /// <summary>
         /// Sends each command byte in its own bypass frame (length byte 0x12 = 0x11 + 1), pausing
-        /// byteDelay ms between frames. Parsing is switched on only after the last frame has been
-        /// sent, so any reply that arrives while sending is not parsed.
+        /// byteDelay ms between frames. Parsing is switched on before the first frame is sent, so a
+        /// reply that arrives within byteDelay of the last frame is parsed too.
         /// </summary>
         public byte[] ByPassSendOneByte(byte[] txData, int bytesToRead, int byteDelay)
         {
@@ -1230,10 +1239,12 @@ namespace TeldaLor.PcLink.Connection
             {
                 isByPassCmd = true;
                 _bytesToRead = bytesToRead;
+                RXCmd = null;
                 isscStatus = ISSCStatusEnum.Non;
                 byte[] retByte;
                 string makeString = "+ISSC_BYPASS:";
                 byte[] chars = System.Text.Encoding.ASCII.GetBytes(makeString);
+                _isBeParse = true;
                 for (int k = 0; k < txData.Length; k++)
                 {
                     retByte = new byte[chars.Length + 9 + 1];
@@ -1253,9 +1264,7 @@ namespace TeldaLor.PcLink.Connection
                     Send(retByte);
                     Thread.Sleep(byteDelay);
                 }
-                isscStatus = ISSCStatusEnum.Non;
                 DateTime beginTime = DateTime.Now;
-                _isBeParse = true;
                 while (true)
                 {
                     if (isscStatus == ISSCStatusEnum.ATCmdSuccess)

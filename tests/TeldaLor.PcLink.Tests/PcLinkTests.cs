@@ -278,6 +278,66 @@ namespace PcLinkLibraryTests
             File.Delete(link);
         }
 
+        /// <summary>Serves a dongle on a new pty, linked as COM91 in the current folder; returns a connection to it.</summary>
+        ISSCDongleConnection OnDongle(Action<Stream> serve)
+        {
+            Pty pty = new Pty();
+            cleanup.Add(pty);
+            new Thread(() => serve(pty.Stream)) { IsBackground = true }.Start();
+            string link = Path.GetFullPath("COM91");
+            File.Delete(link);
+            File.CreateSymbolicLink(link, pty.SlavePath);
+            return new ISSCDongleConnection("COM91", "", 1);
+        }
+
+        [Fact]
+        public void DongleDiscoveryKeepsADeviceReportedInTheFirstEvent()
+        {
+            Dongle dongle = new Dongle("ISSC Dongle") { EmptyFirstReport = false };
+            dongle.Devices.Add(new Dongle.Device { Mac = "001BDC0F1234", Name = "TD4243" });
+            ISSCDongleConnection c = OnDongle(dongle.Serve);
+            c.DiscoveryTimeOut = 1500;
+            Assert.True(c.preDiscovery());
+            Assert.True(c.discovery());
+            Assert.Equal("001BDC0F1234", Assert.Single(c.getMacList).macAds);
+        }
+
+        [Fact]
+        public void DongleBypassWithoutAnswerGivesNullNotTheLastReply()
+        {
+            Dongle dongle = new Dongle("ISSC Dongle");
+            dongle.Devices.Add(new Dongle.Device { Mac = "001BDC0F1234", Name = "TD4243", Meter = NewMeter("4243") });
+            ISSCDongleConnection c = OnDongle(dongle.Serve);
+            c.connectMac = "001BDC0F1234";
+            Assert.True(c.ConnectMeter());
+            Assert.NotNull(c.SendAndReceive(new byte[] { 0x51, 0x24, 0, 0, 0, 0, 0xA3 }, 8, 1));
+            Assert.Null(c.ByPassSend(new byte[] { 0x51, 0x24, 0, 0, 0, 0, 0xA3, 0x00 }, 8));  // bad checksum: the meter stays silent
+        }
+
+        [Fact]
+        public void DongleNameLongerThanItsFieldIsCutAtSixteenBytes()
+        {
+            Dongle dongle = new Dongle("ISSC Dongle");
+            ISSCDongleConnection c = OnDongle(dongle.Serve);
+            Assert.True(c.preDiscovery());
+            Assert.True(c.writeEEPROM(ModuleSettingEnum.BTDeviceName, "Teldalor meter 12345"));
+            Assert.True(c.readEEPROM(ModuleSettingEnum.BTDeviceName));
+            Assert.Equal("Teldalor meter 1", c.EEPResult);
+            Assert.Equal(0, dongle.Eeprom[0x0B + 16]);  // the byte after the name field is kept
+        }
+
+        [Fact]
+        public void ShortDongleEventFailsTheCommand()
+        {
+            ISSCDongleConnection c = OnDongle(s =>
+            {
+                byte[] f = new byte[8];
+                while (s.Read(f, 0, 8) > 0)  // answers with a command-complete event one byte short
+                    s.Write(new byte[] { 0x04, 0xC0, 0x01, 0x00 }, 0, 4);
+            });
+            Assert.False(c.preDiscovery());
+        }
+
         [Fact]
         public void NoAnswerGivesFalseOrMinusOne()
         {
