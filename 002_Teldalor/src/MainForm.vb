@@ -360,9 +360,10 @@ Public Class MainForm
     End Sub
     ''' <summary>
     ''' Codes 1 to 13 each build one content control sized to Panel2 and record the code in P_Panel.
-    ''' Any other value only clears Panel2.
+    ''' Any other value only clears Panel2. The control it held is disposed, as each is built anew.
     ''' </summary>
     Public Sub OpenPanel(ByVal IType As Short)
+        If Panel2.Controls.Count > 0 Then Panel2.Controls(0).Dispose()
         Panel2.Controls.Clear()
         Select Case IType
             Case 1
@@ -569,6 +570,7 @@ Public Class MainForm
         ' the UI culture.
         setLocalResource(My.Settings.Default.SLang.ToString)
 
+        If Panel2.Controls.Count > 0 Then Panel2.Controls(0).Dispose()
         Panel2.Controls.Clear()
         ' 0 is not an OpenPanel case, so this only empties the content area and leaves P_Panel
         ' unchanged.

@@ -86,6 +86,21 @@ Public Class ScreenTests
     End Sub
 
     <Fact>
+    Public Sub SwitchingScreenOrUserDisposesTheScreenLeft()
+        Start()
+        AddUser(AddNewUser.FType.InitialApp, "ann")
+        Dim m As MainForm = MainForm.Default
+        Click(m.MI2_2)      ' blood-pressure list
+        Dim left As Control = m.Panel2.Controls(0)
+
+        Click(m.MI2_3)      ' temperature list
+        Assert.True(left.IsDisposed)
+        left = m.Panel2.Controls(0)
+        AddUser(AddNewUser.FType.AddNewUser, "bob")      ' the main window reloads under bob
+        Assert.True(left.IsDisposed)
+    End Sub
+
+    <Fact>
     Public Sub GlucoseFilterChoicesGiveTheQueryTheListRuns()
         Start()
         AddUser(AddNewUser.FType.InitialApp, "ann")
