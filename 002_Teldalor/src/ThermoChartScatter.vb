@@ -99,7 +99,8 @@ Public Class ThermoChartScatter
         stBGTOchartBefore = R2CC.setSource2IRT(dtThermoChartData)
         Dim sUnit As String = getUserSetting_Unit_Name(8)
 
-        ' Removes the previous chart so panel1 holds only the one built below.
+        ' Removes and disposes the previous chart so panel1 holds only the one built below.
+        If panel1.Controls.Count > 0 Then panel1.Controls(0).Dispose()
         panel1.Controls.Clear()
         Dim sFucName As String = MainForm.Default.rm.GetString("Thermo")
         Dim fP1Target1 As Single = 0

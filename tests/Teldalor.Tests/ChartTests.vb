@@ -160,4 +160,22 @@ Public Class ChartTests
         Assert.True(paneOf(newChart).CurveList("Pulse").IsY2Axis)
     End Sub
 
+    <Fact>
+    Public Sub ThermoChartScatter_QueryAgainDisposesTheOldChart()
+        TestDb.Fresh()
+        TestDb.AddUser("ann")
+        Dim host As New Form With {.Width = 800, .Height = 600}
+        Dim screen As New Teldalor.ThermoChartScatter
+        host.Controls.Add(screen)
+        host.Show()
+        Dim panel As Control = screen.Controls.Find("panel1", True)(0)
+        Dim oldChart As Control = panel.Controls(0)
+
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(screen.PB_OK, New Object() {EventArgs.Empty})
+
+        Assert.NotSame(oldChart, panel.Controls(0))
+        Assert.True(oldChart.IsDisposed)
+        host.Dispose()
+    End Sub
+
 End Class
