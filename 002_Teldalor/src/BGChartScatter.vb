@@ -41,8 +41,9 @@ Public Class BGChartScatter
         ' then clears it.
         bIsShowMessageBox = False
         Me.Focus()
-        ' The old chart is removed before validation, so a failed range check leaves the panel
-        ' empty.
+        ' The old chart is removed and disposed before validation, so a failed range check leaves
+        ' the panel empty.
+        If panel1.Controls.Count > 0 Then panel1.Controls(0).Dispose()
         panel1.Controls.Clear()
 
         If Convert.ToInt16(BgDataCondition1.CB_Date_Range.SelectedValue) <> 99 Then

@@ -106,7 +106,8 @@ Public Class BPChartScatter
         Dim Legend_y As Single = 0
         Call PublicFunction.Legend_Convert_BP(Legend_x, Legend_y)
 
-        ' Each run replaces the chart, so panel1 never holds more than one.
+        ' Each run replaces and disposes the chart, so panel1 never holds more than one.
+        If panel1.Controls.Count > 0 Then panel1.Controls(0).Dispose()
         panel1.Controls.Clear()
         ' SelectedIndex is matched against ChartTypeEnum, so the combo items must stay in the
         ' order Day, Time, Week. Any other index, including -1, leaves panel1 empty.
