@@ -104,6 +104,8 @@ Public Class DeleteUser
             If col.Index <> 0 Then col.ReadOnly = True
         Next
         Dim userno As String
+        ' Deleted users leave the dictionary too, so a later delete does not repeat theirs.
+        myCheck.Clear()
         For Each row As DataGridViewRow In gvUserID.Rows
 
             Try
