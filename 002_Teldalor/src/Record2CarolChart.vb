@@ -220,6 +220,8 @@ Public Class Record2CarolChart
                     _TOchart.iSStatus = Convert.ToInt16(dr("SMeasuredStatus"))
                     _TOchart.SValue = ThermoValueTransfer(Convert.ToSingle(dr("SValue1")), getMeterRound(dr("MeterNo").ToString(), Convert.ToInt16(dr("SMPType").ToString())))
                     Dim s_Unit As String = getUnitString(My.Settings.Default.SThermoUnit)
+                    _TOchart.sShowSName = getParasTypeName(2, Convert.ToInt16(dr("SMPType")))
+                    _TOchart.sShowSUnit = s_Unit
 
                 Else
 
