@@ -40,6 +40,7 @@ Public Class BPChartGroupComboBox
         ComboBox1.SelectedIndex = 0
 
         ComboBox1.DropDownWidth = PublicFunction.getComboboxDropDownWidth(dtGroup, ComboBox1, grap, ComboBox1.DisplayMember)
+        grap.Dispose()
 
     End Sub
 

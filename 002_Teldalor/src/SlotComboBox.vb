@@ -73,6 +73,7 @@ Public Class SlotComboBox
         'Set the width of the dropdown list of the combo box control.
         Dim g = Me.CreateGraphics()
         Me.ComboBox1.DropDownWidth = getComboboxDropDownWidth(dt, Me.ComboBox1, g)
+        g.Dispose()
     End Sub
 
 End Class

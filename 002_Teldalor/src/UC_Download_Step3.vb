@@ -37,6 +37,7 @@ Partial Public Class UC_Download_Step3
         DGView1.Visible = False
         Dim g As Graphics = Me.CreateGraphics
         CBox1.DropDownWidth = getComboboxDropDownWidth_1(CBox1, g)
+        g.Dispose()
     End Sub
     ''' <summary>
     ''' Returns 2000 for the localized All entry, the chosen or typed number otherwise, and 0 for

@@ -91,6 +91,7 @@ Public Class UC_MeterSet
         ' full white-to-blue band inside that area.
         Dim brush As New LinearGradientBrush(e.ClipRectangle, Color.White, Color.SteelBlue, LinearGradientMode.Vertical)
         e.Graphics.FillRectangle(brush, e.ClipRectangle)
+        brush.Dispose()
 
     End Sub
 

@@ -458,6 +458,7 @@ Public Class UserProfile
         'set the background brush for the tab page
         Dim backBrush As Drawing2D.LinearGradientBrush = New Drawing2D.LinearGradientBrush(e.ClipRectangle, Color.White, Color.SteelBlue, Drawing2D.LinearGradientMode.Vertical)
         e.Graphics.FillRectangle(backBrush, e.ClipRectangle)
+        backBrush.Dispose()
     End Sub
 
     ''' <summary>
