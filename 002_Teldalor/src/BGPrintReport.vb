@@ -701,6 +701,7 @@ Public Class BGPrintReport
 
         bGReportViewerForm.StartPosition = FormStartPosition.CenterParent
         bGReportViewerForm.ShowDialog()
+        bGReportViewerForm.Dispose()
         ' Focus comes back to the button after the dialog closes, since it was moved away before
         ' the queries.
         PB_OK.Focus()

@@ -655,6 +655,7 @@ Public Class BPPrintReport
         ' ShowDialog blocks until the report is closed, and focus returns to the query button only
         ' after that.
         DisplayReport.ShowDialog()
+        DisplayReport.Dispose()
         PB_OK.Focus()
     End Sub
     Private Sub PB_OK_MouseEnter(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PB_OK.MouseEnter

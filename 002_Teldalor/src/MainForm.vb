@@ -208,6 +208,7 @@ Public Class MainForm
         Dim ObjGraphics As Graphics = Me.CreateGraphics()
         Dim iWidth As Integer = PublicFunction.getComboboxDropDownWidth_1(CBox_UserName, ObjGraphics)
         CBox_UserName.DropDownWidth = iWidth
+        ObjGraphics.Dispose()
     End Sub
     Private Function FindUserNamebyNo(ByVal No As String) As String
         Dim UserName As String = String.Empty
@@ -504,6 +505,7 @@ Public Class MainForm
         If PublicFunction.getUserCount() < PublicFunction.MAX_User Then
             Dim f As New AddNewUser(AddNewUser.FType.AddNewUser)
             f.ShowDialog()
+            f.Dispose()
         Else
             MsgBox(rm.GetString("Msg_CantAddNew"), MsgBoxStyle.OkOnly, APP_Title)
         End If
@@ -519,6 +521,7 @@ Public Class MainForm
     Private Sub Label3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Label3.Click
         Dim f As New DeleteUser
         f.ShowDialog()
+        f.Dispose()
     End Sub
 
 

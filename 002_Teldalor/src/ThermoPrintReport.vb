@@ -477,6 +477,7 @@ Public Class ThermoPrintReport
         ' ShowDialog blocks until the preview closes, and only then does focus return to the
         ' button.
         dgf2.ShowDialog()
+        dgf2.Dispose()
 
         PB_OK.Focus()
     End Sub
