@@ -212,7 +212,8 @@ Public Class BPPrintReport
             End Select
 
             Return imageByte
-        Catch
+        Catch ex As Exception
+            MessageBox.Show(ex.Message)
             Return Nothing
         End Try
 
