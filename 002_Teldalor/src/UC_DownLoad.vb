@@ -60,7 +60,7 @@ Partial Public Class UC_DownLoad
                 PB_Next.Image = My.Resources.Button_Next_Enter
             Case 2
                 PB_Next.Image = My.Resources.Button_Next_Enter
-            Case 4
+            Case 3, 4
                 PB_Next.Image = My.Resources.Button_Down_Enter
         End Select
     End Sub
@@ -96,9 +96,9 @@ Partial Public Class UC_DownLoad
     '滑鼠點下Pb_Next後回到滑鼠移動到Pb_Next的狀況
     Private Sub PB_Next_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         Select Case iStep
-            Case 2
+            Case 1, 2
                 PB_Next.Image = My.Resources.Button_Next_Select
-            Case 5
+            Case 3, 5
                 PB_Next.Image = My.Resources.Button_Down_Select
         End Select
 
@@ -173,6 +173,7 @@ Partial Public Class UC_DownLoad
                     update_Now_UserProfile_MeterConnectInfo(Minfo)
                     MessageBox.Show(MainForm.Default.rm.GetString("Msg_ComOK"), MainForm.APP_Title)
 
+                    If download_step3 IsNot Nothing Then download_step3.Dispose()
                     download_step3 = New UC_Download_Step3
 
                     panel1.Controls.Remove(Tab1_uc_Step12)
