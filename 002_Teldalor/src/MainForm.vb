@@ -208,6 +208,7 @@ Public Class MainForm
         Dim ObjGraphics As Graphics = Me.CreateGraphics()
         Dim iWidth As Integer = PublicFunction.getComboboxDropDownWidth_1(CBox_UserName, ObjGraphics)
         CBox_UserName.DropDownWidth = iWidth
+        ObjGraphics.Dispose()
     End Sub
     Private Function FindUserNamebyNo(ByVal No As String) As String
         Dim UserName As String = String.Empty
@@ -360,9 +361,10 @@ Public Class MainForm
     End Sub
     ''' <summary>
     ''' Codes 1 to 13 each build one content control sized to Panel2 and record the code in P_Panel.
-    ''' Any other value only clears Panel2.
+    ''' Any other value only clears Panel2. The control it held is disposed, as each is built anew.
     ''' </summary>
     Public Sub OpenPanel(ByVal IType As Short)
+        If Panel2.Controls.Count > 0 Then Panel2.Controls(0).Dispose()
         Panel2.Controls.Clear()
         Select Case IType
             Case 1
@@ -503,6 +505,7 @@ Public Class MainForm
         If PublicFunction.getUserCount() < PublicFunction.MAX_User Then
             Dim f As New AddNewUser(AddNewUser.FType.AddNewUser)
             f.ShowDialog()
+            f.Dispose()
         Else
             MsgBox(rm.GetString("Msg_CantAddNew"), MsgBoxStyle.OkOnly, APP_Title)
         End If
@@ -518,6 +521,7 @@ Public Class MainForm
     Private Sub Label3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Label3.Click
         Dim f As New DeleteUser
         f.ShowDialog()
+        f.Dispose()
     End Sub
 
 
@@ -569,6 +573,7 @@ Public Class MainForm
         ' the UI culture.
         setLocalResource(My.Settings.Default.SLang.ToString)
 
+        If Panel2.Controls.Count > 0 Then Panel2.Controls(0).Dispose()
         Panel2.Controls.Clear()
         ' 0 is not an OpenPanel case, so this only empties the content area and leaves P_Panel
         ' unchanged.
