@@ -164,10 +164,8 @@ Public Class ChartTests
     Public Sub ThermoChartScatter_QueryAgainDisposesTheOldChart()
         TestDb.Fresh()
         TestDb.AddUser("ann")
-        Dim host As New Form With {.Width = 800, .Height = 600}
         Dim screen As New Teldalor.ThermoChartScatter
-        host.Controls.Add(screen)
-        host.Show()
+        Dim host As Form = TestDb.Shown(screen)
         Dim panel As Control = screen.Controls.Find("panel1", True)(0)
         Dim oldChart As Control = panel.Controls(0)
 

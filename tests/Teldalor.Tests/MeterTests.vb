@@ -9,23 +9,9 @@ Public Class MeterTests
 
     <Fact>
     Public Sub WiredMeterDownloadsSetsClockAndClears()
-        TestDb.Fresh()
+        Dim standIn As Process = StartStandIn("--model 4243 --bg 2024-05-01T08:00,130,1 --bg 2024-05-01T08:00,95,3 --bg 2024-05-02T12:30,250,0,2")
         TestDb.AddUser("dora")
-        TestDb.Main.setLocalResource("1")
-        Dim sDir As String = Path.Combine(Path.GetTempPath(), "teldalor-meter-" & Guid.NewGuid.ToString("N"))
-        Directory.CreateDirectory(sDir)
-        Dim sSocket As String = Path.Combine(sDir, "hid.sock")
-        Environment.SetEnvironmentVariable("TELDALOR_HID_SOCKET", sSocket)
-        Dim sStandIn As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs", "MeterStandIn", "bin", "Debug", "net10.0", "MeterStandIn.dll"))
-        Dim psi As New ProcessStartInfo("dotnet", """" & sStandIn & """ --model 4243 --com 97 --dir """ & AppDomain.CurrentDomain.BaseDirectory & """ --hid-socket """ & sSocket & """" &
-                                        " --bg 2024-05-01T08:00,130,1 --bg 2024-05-01T08:00,95,3 --bg 2024-05-02T12:30,250,0,2") With {.UseShellExecute = False, .RedirectStandardOutput = True}
-        Dim standIn As Process = Process.Start(psi)
         Try
-            Dim waited As Integer = 0
-            While Not File.Exists(sSocket) AndAlso waited < 30000
-                Threading.Thread.Sleep(100) : waited += 100
-            End While
-
             Dim pc As New PCLinkLib_Connect
             Dim sPort As String = ""
             Assert.True(pc.Connect2Meter("", "TD4243", True, sPort))
@@ -55,9 +41,7 @@ Public Class MeterTests
             closer.Dispose()
             Assert.Null(dt)
         Finally
-            ' SIGTERM, so the stand-in removes its port links.
-            Process.Start("kill", standIn.Id.ToString).WaitForExit()
-            standIn.WaitForExit()
+            StopStandIn(standIn)
         End Try
         Assert.Contains("meter 4243 clock set to 2025-01-02 03:04", standIn.StandardOutput.ReadToEnd())
     End Sub
@@ -146,10 +130,8 @@ Public Class MeterTests
         dt.Columns.Add("Name") : dt.Columns.Add("Value")
         dt.Rows.Add("UserNo", sUserNo) : dt.Rows.Add("MeterComPort", iPort.ToString)
         Assert.True(PublicFunction.SaveUserProfile(dt))
-        Dim host As New Form With {.Width = 800, .Height = 600}
         Dim step12 As New UC_Step12(UC_Step12.setMode.download)
-        host.Controls.Add(step12)
-        host.Show()
+        Dim host As Form = TestDb.Shown(step12)
         Dim uc As UC_Meter = CType(GetType(UC_Step12).GetField("uc_Meter", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(step12), UC_Meter)
 
         uc.cb_Conway.SelectedValue = 2      ' wireless

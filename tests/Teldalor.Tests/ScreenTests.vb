@@ -31,10 +31,8 @@ Public Class ScreenTests
 
     ''' <summary>The glucose list for the current user, shown so its Load fills the filter and queries.</summary>
     Private Shared Function ShowGlucoseList() As BGDataList
-        Dim host As New Form With {.Width = 800, .Height = 600}
         Dim list As New BGDataList
-        host.Controls.Add(list)
-        host.Show()
+        TestDb.Shown(list)
         Return list
     End Function
 
@@ -141,10 +139,8 @@ Public Class ScreenTests
     Public Sub BloodPressureFilterOpensWithTheFullDayItsTimeChoiceShows()
         Start()
         AddUser(AddNewUser.FType.InitialApp, "ann")
-        Dim host As New Form With {.Width = 800, .Height = 600}
         Dim list As New BPDataList
-        host.Controls.Add(list)
-        host.Show()
+        Dim host As Form = TestDb.Shown(list)
         Dim c As BPDataCondition = list.BpDataCondition1
 
         Assert.Equal(0, c.CB_TimeRange.SelectedIndex)       ' all day
@@ -160,10 +156,8 @@ Public Class ScreenTests
         TestDb.AddReading(PublicFunction.dr_Now_UserProfile("UserNo").ToString, PublicFunction.DateTime2String_Date(Date.Today), "07:30", "365", parasType:=2)
         Dim sAutoNo As String = PublicFunction.findData_MResult(" where PParasType = 2").Rows(0)("AutoNo").ToString
         Assert.True(PublicFunction.UpdateMResult(sAutoNo, "after a run, then rest"))
-        Dim host As New Form With {.Width = 800, .Height = 600}
         Dim list As New ThermoDataList
-        host.Controls.Add(list)
-        host.Show()
+        Dim host As Form = TestDb.Shown(list)
         sExportFile = Path.Combine(Path.GetTempPath(), "teldalor-export-" & Guid.NewGuid.ToString("N") & ".txt")
 
         ' The export dialog is answered as a user does: the .txt name, then OK.
@@ -244,10 +238,8 @@ Public Class ScreenTests
     Public Sub SettingsScreenSavesAChosenUnitAsItsCode()
         Start()
         AddUser(AddNewUser.FType.InitialApp, "ann")
-        Dim host As New Form With {.Width = 800, .Height = 600}
         Dim s As New SoftwareSet
-        host.Controls.Add(s)
-        host.Show()
+        Dim host As Form = TestDb.Shown(s)
         Dim grid As DataGridView = CType(s.Controls.Find("dataGridView1", True)(0), DataGridView)
         Assert.Equal(" mg/dL", grid.Rows(0).Cells(1).FormattedValue.ToString)      ' glucose, code 1
 
@@ -272,10 +264,8 @@ Public Class ScreenTests
         ' Ketone, the second type, offers no unit.
         Dim exec As MethodInfo = GetType(GetDBData).GetMethod("Execute2DB", BindingFlags.Instance Or BindingFlags.NonPublic)
         Assert.True(CBool(exec.Invoke(New GetDBData, New Object() {"UPDATE SoftwareSetting SET KetoneUnit = 0", New System.Data.SQLite.SQLiteParameter() {}})))
-        Dim host As New Form With {.Width = 800, .Height = 600}
         Dim s As New SoftwareSet
-        host.Controls.Add(s)
-        host.Show()
+        Dim host As Form = TestDb.Shown(s)
         Dim grid As DataGridView = CType(s.Controls.Find("dataGridView1", True)(0), DataGridView)
 
         Assert.Equal(8, grid.Rows.Count)

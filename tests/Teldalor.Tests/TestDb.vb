@@ -83,6 +83,14 @@ Friend Module TestDb
         Return dr
     End Function
 
+    ''' <summary>Shows a screen in an 800 x 600 window of its own; dispose the window after.</summary>
+    Friend Function Shown(ByVal screen As Control) As Form
+        Dim host As New Form With {.Width = 800, .Height = 600}
+        host.Controls.Add(screen)
+        host.Show()
+        Return host
+    End Function
+
     ''' <summary>How many modal boxes the closers have closed.</summary>
     Friend MessageBoxesClosed As Integer
 
