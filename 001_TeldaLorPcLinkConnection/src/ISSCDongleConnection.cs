@@ -180,7 +180,7 @@ namespace TeldaLor.PcLink.Connection
         {
             byte[] bytes = new byte[rxCmdLength];
 
-            DateTime dtEnd = DateTime.Now;
+            DateTime beginTime = DateTime.Now;
             while (true)
             {
                 if (isscStatus == ISSCStatusEnum.ATCmdSuccess)
@@ -188,9 +188,9 @@ namespace TeldaLor.PcLink.Connection
 
                     break;
                 }
-                if ((DateTime.Now - dtEnd).TotalMilliseconds > (rxTimeoutInMS))
+                if ((DateTime.Now - beginTime).TotalMilliseconds > (rxTimeoutInMS))
                 {
-                    throw new TimeoutException("timeout happen / process time(millisec) : " + (DateTime.Now - dtEnd).TotalMilliseconds);
+                    throw new TimeoutException("timeout happen / process time(millisec) : " + (DateTime.Now - beginTime).TotalMilliseconds);
                 }
                 Thread.Sleep(1);
             }
