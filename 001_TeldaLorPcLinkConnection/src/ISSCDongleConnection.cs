@@ -616,8 +616,8 @@ namespace TeldaLor.PcLink.Connection
                                     CmdLinkNotificationParse_0xC1(data);
                                     break;
                                 case 0xc2:
-                                    List<byte> data2 = new List<byte>(new byte[] { 0x04, eventCode, (byte)dataLength });
-                                    data2.AddRange(data);
+                                    List<byte> discoveryData = new List<byte>(new byte[] { 0x04, eventCode, (byte)dataLength });
+                                    discoveryData.AddRange(data);
                                     // For a discovery report the handler keeps reading raw bytes until
                                     // 200 ms before the discovery deadline. With the default 45000 ms,
                                     // it collects until 44800 ms after discovery() started. The event
@@ -627,11 +627,11 @@ namespace TeldaLor.PcLink.Connection
                                     while ((DateTime.Now - _discovery_beginTime).TotalMilliseconds <= (_discoveryTimeOut - 200))
                                     {
                                         if (serialPort.BytesToRead > 0)
-                                            data2.Add((byte)serialPort.ReadByte());
+                                            discoveryData.Add((byte)serialPort.ReadByte());
                                         Thread.Sleep(1);
                                     }
-                                    if (data2 != null && data2.Count > 0)
-                                        CmdDiscoveryParse_0xC2(data2);
+                                    if (discoveryData != null && discoveryData.Count > 0)
+                                        CmdDiscoveryParse_0xC2(discoveryData);
                                     break;
                             }
                             break;
