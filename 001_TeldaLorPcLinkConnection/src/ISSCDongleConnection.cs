@@ -28,7 +28,7 @@ namespace TeldaLor.PcLink.Connection
         bool isByPassCmd = false;
         byte[] RXCmd;
         DateTime _discovery_beginTime;
-        ModuleSettingEnum _byPassCmd;
+        ModuleSettingEnum _readSetting;
         int _bytesToRead;
         int _TDBusWaitTime = 5;
 
@@ -838,9 +838,9 @@ namespace TeldaLor.PcLink.Connection
                         index += 1 + 2;
                         string strValue = rxData.Substring(index, rxData.Length - index).Replace("\r", "");
                         EEPData = string.Empty;
-                        if (_byPassCmd == ModuleSettingEnum.LinkBackVisibility) {
+                        if (_readSetting == ModuleSettingEnum.LinkBackVisibility) {
                             EEPData = strValue;
-                        } else if (_byPassCmd == ModuleSettingEnum.BaudRate) {
+                        } else if (_readSetting == ModuleSettingEnum.BaudRate) {
                             // The baud-rate byte is parsed as a decimal string and shown as its
                             // BaudRateEnum name.
                             EEPData = ((BaudRateEnum)(Convert.ToByte(strValue))).ToString();
@@ -871,12 +871,12 @@ namespace TeldaLor.PcLink.Connection
 
         /// <summary>
         /// Maps each setting to its EEPROM address and byte count, both given in hex; "10" means a
-        /// 16-byte name field. _byPassCmd tells the string parser how to decode the reply. A
+        /// 16-byte name field. _readSetting tells the string parser how to decode the reply. A
         /// setting not in the switch passes empty strings to the overload below.
         /// </summary>
         public bool readEEPROM(ModuleSettingEnum settingType)
         {
-            _byPassCmd = settingType;
+            _readSetting = settingType;
             Console.WriteLine("readEEPROM Start::" + settingType.ToString());
             EEPData = string.Empty;
             string startAdress = string.Empty;
