@@ -23,7 +23,7 @@ namespace TeldaLor.PcLink.Connection
         List<string> macList = new List<string>();
         private ISSCStatusEnum isscStatus;
         string EEPData;
-        ModuleSettingEnum EEPStatus;
+        ModuleSettingEnum EEPSetting;
         const int baudRate = 115200;
         bool isByPassCmd = false;
         byte[] RXCmd;
@@ -881,7 +881,7 @@ namespace TeldaLor.PcLink.Connection
             EEPData = string.Empty;
             string startAdress = string.Empty;
             string length = string.Empty;
-            EEPStatus = settingType;
+            EEPSetting = settingType;
             switch (settingType)
             {
                 case ModuleSettingEnum.BTDeviceName: //BluetoothDeviceName
@@ -905,7 +905,7 @@ namespace TeldaLor.PcLink.Connection
         {
             string startAdress = string.Empty;
             string length = string.Empty;
-            EEPStatus = settingType;
+            EEPSetting = settingType;
             switch (settingType)
             {
                 case ModuleSettingEnum.BTDeviceName: //BluetoothDeviceName
@@ -957,7 +957,7 @@ namespace TeldaLor.PcLink.Connection
         {
             string startAdress = string.Empty;
             string length = string.Empty;
-            EEPStatus = settingType;
+            EEPSetting = settingType;
             switch (settingType)
             {
                 case ModuleSettingEnum.BaudRate: //BaudRate
@@ -973,7 +973,7 @@ namespace TeldaLor.PcLink.Connection
         {
             string startAdress = string.Empty;
             string length = string.Empty;
-            EEPStatus = settingType;
+            EEPSetting = settingType;
             switch (settingType)
             {
                 case ModuleSettingEnum.Linkback_Times: //Linkback_Times
@@ -989,7 +989,7 @@ namespace TeldaLor.PcLink.Connection
         {
             string startAdress = string.Empty;
             string length = string.Empty;
-            EEPStatus = settingType;
+            EEPSetting = settingType;
             switch (settingType)
             {
                 case ModuleSettingEnum.Link_Back_Loop_Setting: //Link_Back_Loop_Setting
@@ -1005,7 +1005,7 @@ namespace TeldaLor.PcLink.Connection
         {
             string startAdress = string.Empty;
             string length = string.Empty;
-            EEPStatus = settingType;
+            EEPSetting = settingType;
             switch (settingType)
             {
                 case ModuleSettingEnum.Lose_Link_Linkback_Times: //Lose_Link_Linkback_Times
