@@ -799,7 +799,7 @@ namespace TeldaLor.PcLink.Connection
                         for (int i = index + 7; i < rxData.Count; i++)
                         {
                             Console.WriteLine("ATCmdParse::" + (rxData[i]).ToString("X2"));
-                            retCmd.Add((byte)rxData[i]);
+                            retCmd.Add(rxData[i]);
                             byteCounter++;
                         }
                         if (byteCounter == _bytesToRead)
