@@ -1092,13 +1092,12 @@ namespace TeldaLor.PcLink.Connection
             byte[] retByte;
             string makeString;
             byte[] chars;
-            int index, writeLength;
+            int index;
             DateTime beginTime;
             bool result = false;
             try
             {
-                writeLength = content.Length/2;
-                length = writeLength.ToString("X2");
+                length = (content.Length/2).ToString("X2");
                 makeString = "+ISSC_W_EEP:" + startAddress.ToUpper().PadLeft(4 - startAddress.Length, '0') + length + content;               
             }
             catch (Exception e)
