@@ -1297,7 +1297,7 @@ namespace TeldaLor.PcLink.Connection
         {
             txCmdWithoutLastByteCheckSum = MeterCmdUtil
                     .AppendOneByteCheckSumToCmd(txCmdWithoutLastByteCheckSum);            
-            return ByPassSend(txCmdWithoutLastByteCheckSum, 8);
+            return ByPassSend(txCmdWithoutLastByteCheckSum, MeterCmdUtil.FrameLength);
         }
     }
 }
