@@ -23,12 +23,12 @@ namespace TeldaLor.PcLink.Connection
         List<string> macList = new List<string>();
         private ISSCStatusEnum isscStatus;
         string EEPData;
-        ModuleSettingEnum EEPStatus;
+        ModuleSettingEnum EEPSetting;
         const int baudRate = 115200;
         bool isByPassCmd = false;
         byte[] RXCmd;
         DateTime _discovery_beginTime;
-        ModuleSettingEnum _byPassCmd;
+        ModuleSettingEnum _readSetting;
         int _bytesToRead;
         int _TDBusWaitTime = 5;
 
@@ -180,7 +180,7 @@ namespace TeldaLor.PcLink.Connection
         {
             byte[] bytes = new byte[rxCmdLength];
 
-            DateTime dtEnd = DateTime.Now;
+            DateTime beginTime = DateTime.Now;
             while (true)
             {
                 if (isscStatus == ISSCStatusEnum.ATCmdSuccess)
@@ -188,9 +188,9 @@ namespace TeldaLor.PcLink.Connection
 
                     break;
                 }
-                if ((DateTime.Now - dtEnd).TotalMilliseconds > (rxTimeoutInMS))
+                if ((DateTime.Now - beginTime).TotalMilliseconds > (rxTimeoutInMS))
                 {
-                    throw new TimeoutException("timeout happen / process time(millisec) : " + (DateTime.Now - dtEnd).TotalMilliseconds);
+                    throw new TimeoutException("timeout happen / process time(millisec) : " + (DateTime.Now - beginTime).TotalMilliseconds);
                 }
                 Thread.Sleep(1);
             }
@@ -616,8 +616,8 @@ namespace TeldaLor.PcLink.Connection
                                     CmdLinkNotificationParse_0xC1(data);
                                     break;
                                 case 0xc2:
-                                    List<byte> data2 = new List<byte>(new byte[] { 0x04, eventCode, (byte)dataLength });
-                                    data2.AddRange(data);
+                                    List<byte> discoveryData = new List<byte>(new byte[] { 0x04, eventCode, (byte)dataLength });
+                                    discoveryData.AddRange(data);
                                     // For a discovery report the handler keeps reading raw bytes until
                                     // 200 ms before the discovery deadline. With the default 45000 ms,
                                     // it collects until 44800 ms after discovery() started. The event
@@ -627,11 +627,11 @@ namespace TeldaLor.PcLink.Connection
                                     while ((DateTime.Now - _discovery_beginTime).TotalMilliseconds <= (_discoveryTimeOut - 200))
                                     {
                                         if (serialPort.BytesToRead > 0)
-                                            data2.Add((byte)serialPort.ReadByte());
+                                            discoveryData.Add((byte)serialPort.ReadByte());
                                         Thread.Sleep(1);
                                     }
-                                    if (data2 != null && data2.Count > 0)
-                                        CmdDiscoveryParse_0xC2(data2);
+                                    if (discoveryData != null && discoveryData.Count > 0)
+                                        CmdDiscoveryParse_0xC2(discoveryData);
                                     break;
                             }
                             break;
@@ -799,7 +799,7 @@ namespace TeldaLor.PcLink.Connection
                         for (int i = index + 7; i < rxData.Count; i++)
                         {
                             Console.WriteLine("ATCmdParse::" + (rxData[i]).ToString("X2"));
-                            retCmd.Add((byte)rxData[i]);
+                            retCmd.Add(rxData[i]);
                             byteCounter++;
                         }
                         if (byteCounter == _bytesToRead)
@@ -838,9 +838,9 @@ namespace TeldaLor.PcLink.Connection
                         index += 1 + 2;
                         string strValue = rxData.Substring(index, rxData.Length - index).Replace("\r", "");
                         EEPData = string.Empty;
-                        if (_byPassCmd == ModuleSettingEnum.LinkBackVisibility) {
+                        if (_readSetting == ModuleSettingEnum.LinkBackVisibility) {
                             EEPData = strValue;
-                        } else if (_byPassCmd == ModuleSettingEnum.BaudRate) {
+                        } else if (_readSetting == ModuleSettingEnum.BaudRate) {
                             // The baud-rate byte is parsed as a decimal string and shown as its
                             // BaudRateEnum name.
                             EEPData = ((BaudRateEnum)(Convert.ToByte(strValue))).ToString();
@@ -871,17 +871,17 @@ namespace TeldaLor.PcLink.Connection
 
         /// <summary>
         /// Maps each setting to its EEPROM address and byte count, both given in hex; "10" means a
-        /// 16-byte name field. _byPassCmd tells the string parser how to decode the reply. A
+        /// 16-byte name field. _readSetting tells the string parser how to decode the reply. A
         /// setting not in the switch passes empty strings to the overload below.
         /// </summary>
         public bool readEEPROM(ModuleSettingEnum settingType)
         {
-            _byPassCmd = settingType;
+            _readSetting = settingType;
             Console.WriteLine("readEEPROM Start::" + settingType.ToString());
             EEPData = string.Empty;
             string startAdress = string.Empty;
             string length = string.Empty;
-            EEPStatus = settingType;
+            EEPSetting = settingType;
             switch (settingType)
             {
                 case ModuleSettingEnum.BTDeviceName: //BluetoothDeviceName
@@ -905,7 +905,7 @@ namespace TeldaLor.PcLink.Connection
         {
             string startAdress = string.Empty;
             string length = string.Empty;
-            EEPStatus = settingType;
+            EEPSetting = settingType;
             switch (settingType)
             {
                 case ModuleSettingEnum.BTDeviceName: //BluetoothDeviceName
@@ -957,7 +957,7 @@ namespace TeldaLor.PcLink.Connection
         {
             string startAdress = string.Empty;
             string length = string.Empty;
-            EEPStatus = settingType;
+            EEPSetting = settingType;
             switch (settingType)
             {
                 case ModuleSettingEnum.BaudRate: //BaudRate
@@ -973,7 +973,7 @@ namespace TeldaLor.PcLink.Connection
         {
             string startAdress = string.Empty;
             string length = string.Empty;
-            EEPStatus = settingType;
+            EEPSetting = settingType;
             switch (settingType)
             {
                 case ModuleSettingEnum.Linkback_Times: //Linkback_Times
@@ -989,7 +989,7 @@ namespace TeldaLor.PcLink.Connection
         {
             string startAdress = string.Empty;
             string length = string.Empty;
-            EEPStatus = settingType;
+            EEPSetting = settingType;
             switch (settingType)
             {
                 case ModuleSettingEnum.Link_Back_Loop_Setting: //Link_Back_Loop_Setting
@@ -1005,7 +1005,7 @@ namespace TeldaLor.PcLink.Connection
         {
             string startAdress = string.Empty;
             string length = string.Empty;
-            EEPStatus = settingType;
+            EEPSetting = settingType;
             switch (settingType)
             {
                 case ModuleSettingEnum.Lose_Link_Linkback_Times: //Lose_Link_Linkback_Times
@@ -1092,13 +1092,12 @@ namespace TeldaLor.PcLink.Connection
             byte[] retByte;
             string makeString;
             byte[] chars;
-            int index, writeLength;
+            int index;
             DateTime beginTime;
             bool result = false;
             try
             {
-                writeLength = content.Length/2;
-                length = writeLength.ToString("X2");
+                length = (content.Length/2).ToString("X2");
                 makeString = "+ISSC_W_EEP:" + startAddress.ToUpper().PadLeft(4 - startAddress.Length, '0') + length + content;               
             }
             catch (Exception e)
@@ -1298,7 +1297,7 @@ namespace TeldaLor.PcLink.Connection
         {
             txCmdWithoutLastByteCheckSum = MeterCmdUtil
                     .AppendOneByteCheckSumToCmd(txCmdWithoutLastByteCheckSum);            
-            return ByPassSend(txCmdWithoutLastByteCheckSum, 8);
+            return ByPassSend(txCmdWithoutLastByteCheckSum, MeterCmdUtil.FrameLength);
         }
     }
 }
