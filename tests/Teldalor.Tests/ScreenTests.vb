@@ -2,7 +2,7 @@ Imports System.IO
 Imports System.Reflection
 
 ''' <summary>
-''' Screens (issue 5): the first-run user dialog, the flyout menu items, the glucose filter and the
+''' The first-run user dialog, the flyout menu items, the glucose filter and the
 ''' note editor, each driven through its controls. Fixture: TestDb.Fresh() (a new database in the
 ''' exe folder with the seed rows: MPShow 127, SlotTypeShow 7, DBVersion 111) and the English
 ''' strings; forms are shown under xvfb so their Load runs, and a click is the control's OnClick.
