@@ -154,7 +154,7 @@ Partial Class MainForm
         Me.MI2_3.BackColor = System.Drawing.Color.Transparent
         Me.MI2_3.Location = New System.Drawing.Point(60, 76)
         Me.MI2_3.Margin = New System.Windows.Forms.Padding(3, 5, 3, 5)
-        Me.MI2_3.MenuItem_Renamed = Teldalor.MenuItem.MenuItemType.ThermoDataList
+        Me.MI2_3.ItemType = Teldalor.MenuItem.MenuItemType.ThermoDataList
         Me.MI2_3.Name = "MI2_3"
         Me.MI2_3.Size = New System.Drawing.Size(136, 20)
         Me.MI2_3.TabIndex = 2
@@ -164,7 +164,7 @@ Partial Class MainForm
         Me.MI2_2.BackColor = System.Drawing.Color.Transparent
         Me.MI2_2.Location = New System.Drawing.Point(60, 52)
         Me.MI2_2.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.MI2_2.MenuItem_Renamed = Teldalor.MenuItem.MenuItemType.BPDataList
+        Me.MI2_2.ItemType = Teldalor.MenuItem.MenuItemType.BPDataList
         Me.MI2_2.Name = "MI2_2"
         Me.MI2_2.Size = New System.Drawing.Size(136, 20)
         Me.MI2_2.TabIndex = 1
@@ -174,7 +174,7 @@ Partial Class MainForm
         Me.MI2_1.BackColor = System.Drawing.Color.Transparent
         Me.MI2_1.Location = New System.Drawing.Point(60, 28)
         Me.MI2_1.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.MI2_1.MenuItem_Renamed = Teldalor.MenuItem.MenuItemType.BGDataList
+        Me.MI2_1.ItemType = Teldalor.MenuItem.MenuItemType.BGDataList
         Me.MI2_1.Name = "MI2_1"
         Me.MI2_1.Size = New System.Drawing.Size(136, 20)
         Me.MI2_1.TabIndex = 0
@@ -197,7 +197,7 @@ Partial Class MainForm
         Me.MI1_1.BackColor = System.Drawing.Color.Transparent
         Me.MI1_1.Location = New System.Drawing.Point(60, 17)
         Me.MI1_1.Margin = New System.Windows.Forms.Padding(4)
-        Me.MI1_1.MenuItem_Renamed = Teldalor.MenuItem.MenuItemType.DownLoadData
+        Me.MI1_1.ItemType = Teldalor.MenuItem.MenuItemType.DownLoadData
         Me.MI1_1.Name = "MI1_1"
         Me.MI1_1.Size = New System.Drawing.Size(136, 25)
         Me.MI1_1.TabIndex = 0
@@ -222,7 +222,7 @@ Partial Class MainForm
         Me.MI5_3.BackColor = System.Drawing.Color.Transparent
         Me.MI5_3.Location = New System.Drawing.Point(60, 66)
         Me.MI5_3.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.MI5_3.MenuItem_Renamed = Teldalor.MenuItem.MenuItemType.SetSoftware
+        Me.MI5_3.ItemType = Teldalor.MenuItem.MenuItemType.SetSoftware
         Me.MI5_3.Name = "MI5_3"
         Me.MI5_3.Size = New System.Drawing.Size(136, 25)
         Me.MI5_3.TabIndex = 2
@@ -232,7 +232,7 @@ Partial Class MainForm
         Me.MI5_2.BackColor = System.Drawing.Color.Transparent
         Me.MI5_2.Location = New System.Drawing.Point(60, 36)
         Me.MI5_2.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.MI5_2.MenuItem_Renamed = Teldalor.MenuItem.MenuItemType.SetMeter
+        Me.MI5_2.ItemType = Teldalor.MenuItem.MenuItemType.SetMeter
         Me.MI5_2.Name = "MI5_2"
         Me.MI5_2.Size = New System.Drawing.Size(136, 25)
         Me.MI5_2.TabIndex = 1
@@ -242,7 +242,7 @@ Partial Class MainForm
         Me.MI5_1.BackColor = System.Drawing.Color.Transparent
         Me.MI5_1.Location = New System.Drawing.Point(60, 6)
         Me.MI5_1.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.MI5_1.MenuItem_Renamed = Teldalor.MenuItem.MenuItemType.SetUserProfile
+        Me.MI5_1.ItemType = Teldalor.MenuItem.MenuItemType.SetUserProfile
         Me.MI5_1.Name = "MI5_1"
         Me.MI5_1.Size = New System.Drawing.Size(136, 25)
         Me.MI5_1.TabIndex = 0
@@ -289,7 +289,7 @@ Partial Class MainForm
         Me.MI4_3.BackColor = System.Drawing.Color.Transparent
         Me.MI4_3.Location = New System.Drawing.Point(60, 76)
         Me.MI4_3.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.MI4_3.MenuItem_Renamed = Teldalor.MenuItem.MenuItemType.ThermoReport
+        Me.MI4_3.ItemType = Teldalor.MenuItem.MenuItemType.ThermoReport
         Me.MI4_3.Name = "MI4_3"
         Me.MI4_3.Size = New System.Drawing.Size(136, 20)
         Me.MI4_3.TabIndex = 2
@@ -299,7 +299,7 @@ Partial Class MainForm
         Me.MI4_2.BackColor = System.Drawing.Color.Transparent
         Me.MI4_2.Location = New System.Drawing.Point(60, 52)
         Me.MI4_2.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.MI4_2.MenuItem_Renamed = Teldalor.MenuItem.MenuItemType.BPReport
+        Me.MI4_2.ItemType = Teldalor.MenuItem.MenuItemType.BPReport
         Me.MI4_2.Name = "MI4_2"
         Me.MI4_2.Size = New System.Drawing.Size(136, 20)
         Me.MI4_2.TabIndex = 1
@@ -309,7 +309,7 @@ Partial Class MainForm
         Me.MI4_1.BackColor = System.Drawing.Color.Transparent
         Me.MI4_1.Location = New System.Drawing.Point(60, 30)
         Me.MI4_1.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.MI4_1.MenuItem_Renamed = Teldalor.MenuItem.MenuItemType.BGReport
+        Me.MI4_1.ItemType = Teldalor.MenuItem.MenuItemType.BGReport
         Me.MI4_1.Name = "MI4_1"
         Me.MI4_1.Size = New System.Drawing.Size(136, 20)
         Me.MI4_1.TabIndex = 0
@@ -356,7 +356,7 @@ Partial Class MainForm
         Me.MI3_3.BackColor = System.Drawing.Color.Transparent
         Me.MI3_3.Location = New System.Drawing.Point(60, 77)
         Me.MI3_3.Margin = New System.Windows.Forms.Padding(3, 5, 3, 5)
-        Me.MI3_3.MenuItem_Renamed = Teldalor.MenuItem.MenuItemType.ThermoChart
+        Me.MI3_3.ItemType = Teldalor.MenuItem.MenuItemType.ThermoChart
         Me.MI3_3.Name = "MI3_3"
         Me.MI3_3.Size = New System.Drawing.Size(136, 20)
         Me.MI3_3.TabIndex = 2
@@ -366,7 +366,7 @@ Partial Class MainForm
         Me.MI3_2.BackColor = System.Drawing.Color.Transparent
         Me.MI3_2.Location = New System.Drawing.Point(60, 53)
         Me.MI3_2.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.MI3_2.MenuItem_Renamed = Teldalor.MenuItem.MenuItemType.BPChar
+        Me.MI3_2.ItemType = Teldalor.MenuItem.MenuItemType.BPChar
         Me.MI3_2.Name = "MI3_2"
         Me.MI3_2.Size = New System.Drawing.Size(136, 20)
         Me.MI3_2.TabIndex = 1
@@ -376,7 +376,7 @@ Partial Class MainForm
         Me.MI3_1.BackColor = System.Drawing.Color.Transparent
         Me.MI3_1.Location = New System.Drawing.Point(60, 29)
         Me.MI3_1.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
-        Me.MI3_1.MenuItem_Renamed = Teldalor.MenuItem.MenuItemType.BGChar
+        Me.MI3_1.ItemType = Teldalor.MenuItem.MenuItemType.BGChar
         Me.MI3_1.Name = "MI3_1"
         Me.MI3_1.Size = New System.Drawing.Size(136, 20)
         Me.MI3_1.TabIndex = 0

@@ -28,7 +28,7 @@ Public Class MenuItem
         InitializeComponent()
     End Sub
 
-    Public Property MenuItem_Renamed() As MenuItemType
+    Public Property ItemType() As MenuItemType
         Get
             Return mType
         End Get
