@@ -367,58 +367,58 @@ Public Class MainForm
         If Panel2.Controls.Count > 0 Then Panel2.Controls(0).Dispose()
         Panel2.Controls.Clear()
         Select Case IType
-            Case 1
+            Case MenuItem.MenuItemType.DownLoadData
                 Dim uc As New UC_DownLoad(My.Settings.Default.SUserID)
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 1
-            Case 2
+                P_Panel = MenuItem.MenuItemType.DownLoadData
+            Case MenuItem.MenuItemType.BGDataList
                 Dim uc As New BGDataList
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 2
-            Case 3
+                P_Panel = MenuItem.MenuItemType.BGDataList
+            Case MenuItem.MenuItemType.BGChar
                 Dim uc As New BGChartScatter
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 3
-            Case 4
+                P_Panel = MenuItem.MenuItemType.BGChar
+            Case MenuItem.MenuItemType.BGReport
                 Dim uc As New BGPrintReport
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 4
-            Case 5
+                P_Panel = MenuItem.MenuItemType.BGReport
+            Case MenuItem.MenuItemType.BPDataList
                 Dim uc As New BPDataList
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 5
-            Case 6
+                P_Panel = MenuItem.MenuItemType.BPDataList
+            Case MenuItem.MenuItemType.BPChar
                 Dim uc As New BPChartScatter
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 6
-            Case 7
+                P_Panel = MenuItem.MenuItemType.BPChar
+            Case MenuItem.MenuItemType.BPReport
                 Dim uc As New BPPrintReport
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 7
-            Case 8
+                P_Panel = MenuItem.MenuItemType.BPReport
+            Case MenuItem.MenuItemType.SetMeter
                 Dim uc As New UC_MeterSet(My.Settings.Default.SUserID)
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 8
-            Case 9
+                P_Panel = MenuItem.MenuItemType.SetMeter
+            Case MenuItem.MenuItemType.SetSoftware
                 Dim uc As New SoftwareSet
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 9
-            Case 10
+                P_Panel = MenuItem.MenuItemType.SetSoftware
+            Case MenuItem.MenuItemType.SetUserProfile
                 Dim uc As New UserProfile
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 10
-            Case 11
+                P_Panel = MenuItem.MenuItemType.SetUserProfile
+            Case MenuItem.MenuItemType.ThermoDataList
                 Dim uc As New ThermoDataList
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 11
-            Case 12
+                P_Panel = MenuItem.MenuItemType.ThermoDataList
+            Case MenuItem.MenuItemType.ThermoChart
                 Dim uc As New ThermoChartScatter
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 12
-            Case 13
+                P_Panel = MenuItem.MenuItemType.ThermoChart
+            Case MenuItem.MenuItemType.ThermoReport
                 Dim uc As New ThermoPrintReport
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 13
+                P_Panel = MenuItem.MenuItemType.ThermoReport
         End Select
         Panel2.Focus()
     End Sub
