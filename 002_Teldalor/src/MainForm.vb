@@ -190,19 +190,19 @@ Public Class MainForm
         PublicFunction.dt_ALL_UserProfile = getUserProfile_ALL()
         '----載入ComBox
         CBox_UserName.Items.Clear()
-        Dim UID As Integer = 0
+        Dim iSelected As Integer = 0
         Dim iIndex_UID As Integer = 0
         Dim aUserID(dt_ALL_UserProfile.Rows.Count - 1) As String
         For Each dr As DataRow In dt_ALL_UserProfile.Rows
             aUserID(iIndex_UID) = dr.Item("UserID").ToString
             CBox_UserName.Items.Add(dr.Item("UserID").ToString)
             If dr.Item("UserID").ToString.Equals(My.Settings.Default.SUserID) Then
-                UID = iIndex_UID
+                iSelected = iIndex_UID
             End If
             iIndex_UID += 1
         Next
         CBox_UserName.Tag = aUserID
-        CBox_UserName.SelectedIndex = UID
+        CBox_UserName.SelectedIndex = iSelected
 
         'ComboBox（下拉式列表方塊）的寬度改為依Text的最長字串來呈現寬度
         Dim ObjGraphics As Graphics = Me.CreateGraphics()
@@ -316,13 +316,13 @@ Public Class MainForm
     ''' column counts as outside.
     ''' </summary>
     Private Function inPB(ByVal pb As Panel) As Boolean
-        Dim LLL As New Point(Control.MousePosition.X, Control.MousePosition.Y)
-        Dim LL As Point = pb.PointToScreen(New Point(0, 0))
+        Dim pointerPos As New Point(Control.MousePosition.X, Control.MousePosition.Y)
+        Dim panelOrigin As Point = pb.PointToScreen(New Point(0, 0))
 
-        If LLL.X > LL.X Then
-            If Control.MousePosition.X < LL.X + pb.Width Then
-                If Control.MousePosition.Y > LL.Y Then
-                    If Control.MousePosition.Y < LL.Y + pb.Height Then
+        If pointerPos.X > panelOrigin.X Then
+            If Control.MousePosition.X < panelOrigin.X + pb.Width Then
+                If Control.MousePosition.Y > panelOrigin.Y Then
+                    If Control.MousePosition.Y < panelOrigin.Y + pb.Height Then
                         Return True
                     End If
                 End If
