@@ -25,8 +25,8 @@ Public Class MainForm
         Dim sVersion As String() = Application.ProductVersion.Split(CChar("."))
         Me.Label_Version.Text = String.Format("VER : {0}.{1}", sVersion(0), sVersion(1))
         If defaultInstance Is Nothing Then defaultInstance = Me
-        OriginalCulture = New CultureInfo(CultureInfo.CurrentCulture.CompareInfo.Name.ToString, True)
-        APPLang = CultureInfo.CurrentCulture.CompareInfo.Name.ToString
+        OriginalCulture = New CultureInfo(CultureInfo.CurrentCulture.CompareInfo.Name, True)
+        APPLang = CultureInfo.CurrentCulture.CompareInfo.Name
     End Sub
     ''' <summary>
     ''' The form is created on first use. Closing a form created here clears the cache, so the next
@@ -57,7 +57,7 @@ Public Class MainForm
         Try
             ' Setting the current directory to the exe folder makes relative paths resolve against
             ' it.
-            System.IO.Directory.SetCurrentDirectory(Application.StartupPath.ToString)   '更改當前目錄為執行檔所在的目錄
+            System.IO.Directory.SetCurrentDirectory(Application.StartupPath)   '更改當前目錄為執行檔所在的目錄
         Catch
         End Try
 
@@ -123,7 +123,7 @@ Public Class MainForm
         Thread.CurrentThread.CurrentUICulture = New CultureInfo(sLanguage)
         objCI = New CultureInfo(sLanguage, True)
         Thread.CurrentThread.CurrentCulture = objCI
-        APPLang = CultureInfo.CurrentCulture.CompareInfo.Name.ToString
+        APPLang = CultureInfo.CurrentCulture.CompareInfo.Name
         rm = New ResourceManager("Teldalor.LocalResource.Teldalor", Reflection.Assembly.GetExecutingAssembly)
         Me.Text = APP_Title
         MI1_1.LabelStr = rm.GetString("Download")
@@ -176,7 +176,7 @@ Public Class MainForm
         If CInt(dt_SoftSetting.Rows(0).Item("DBVersion")) >= 108 Then
             For Each dr As DataRow In PublicFunction.getSoftwareSettingSupportUnit(GetDBData.MeasureType.Date_Format).Rows
                 If dr.Item("Value").ToString.Equals(My.Settings.Default.DateFormat.ToString) Then
-                    sDateFormat = CStr(dr.Item("Display").ToString)
+                    sDateFormat = dr.Item("Display").ToString
                 End If
             Next
 
@@ -206,8 +206,7 @@ Public Class MainForm
 
         'ComboBox（下拉式列表方塊）的寬度改為依Text的最長字串來呈現寬度
         Dim ObjGraphics As Graphics = Me.CreateGraphics()
-        Dim iWidth As Integer = PublicFunction.getComboboxDropDownWidth_1(CBox_UserName, ObjGraphics)
-        CBox_UserName.DropDownWidth = iWidth
+        CBox_UserName.DropDownWidth = PublicFunction.getComboboxDropDownWidth_1(CBox_UserName, ObjGraphics)
         ObjGraphics.Dispose()
     End Sub
     Private Function FindUserNamebyNo(ByVal No As String) As String
