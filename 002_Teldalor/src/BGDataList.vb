@@ -298,14 +298,14 @@ Public Class BGDataList
             Dim Exdlg As New Export
             If Exdlg.ShowDialog = DialogResult.OK Then
                 sExFName = Exdlg.tb_Path.Text
-                Dim bTxt As Boolean
+                Dim bIsCsv As Boolean
 
-                bTxt = sExFName.EndsWith(".csv")
+                bIsCsv = sExFName.EndsWith(".csv")
                 ' AndAlso binds tighter than OrElse: the name must end in ".csv" or ".txt",
                 ' compared case-sensitively. A name under 4 characters throws in Substring and
                 ' ends up in the outer Catch.
                 If sExFName <> String.Empty AndAlso sExFName.Substring(sExFName.Length - 4, 4) = ".csv" OrElse sExFName <> String.Empty AndAlso sExFName.Substring(sExFName.Length - 4, 4) = ".txt" Then
-                    If bTxt Then
+                    If bIsCsv Then
                         sDelimiter = vbTab
                     Else
                         sDelimiter = ","
@@ -335,10 +335,10 @@ Public Class BGDataList
                         ' The note is the last field and has no delimiter after it. In the
                         ' comma-delimited .txt it is quoted, its quotes doubled, so a comma in it
                         ' stays in the one field.
-                        Dim tmp As String = BGDataGridView1.Rows(i).Cells("MR_Note").Value.ToString.Trim.Replace(vbCrLf, " ")
-                        If Not bTxt Then tmp = Chr(34) & tmp.Replace(Chr(34), Chr(34) & Chr(34)) & Chr(34)
-                        If tmp <> String.Empty Then
-                            sData &= tmp
+                        Dim sNote As String = BGDataGridView1.Rows(i).Cells("MR_Note").Value.ToString.Trim.Replace(vbCrLf, " ")
+                        If Not bIsCsv Then sNote = Chr(34) & sNote.Replace(Chr(34), Chr(34) & Chr(34)) & Chr(34)
+                        If sNote <> String.Empty Then
+                            sData &= sNote
                         End If
 
                         sTitle = sTitle & sData & Environment.NewLine

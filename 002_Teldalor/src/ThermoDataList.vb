@@ -161,7 +161,7 @@ Public Class ThermoDataList
         PB_OK.Image = My.Resources.Button_OK
     End Sub
     Private Sub PB_Export_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim IsTextFile As Boolean
+        Dim IsCsvFile As Boolean
         Me.Focus()
         'Validate range 99 : All
         If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
@@ -188,17 +188,17 @@ Public Class ThermoDataList
             Dim ExportDialog As New Export
             If ExportDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 sExFName = ExportDialog.tb_Path.Text
-                ' IsTextFile is True for a name ending in ".csv", so .csv files take the
+                ' IsCsvFile is True for a name ending in ".csv", so .csv files take the
                 ' tab-delimited branch below with each cell wrapped as ="...", while .txt files
                 ' take the comma branch.
-                IsTextFile = sExFName.EndsWith(".csv")
+                IsCsvFile = sExFName.EndsWith(".csv")
                 ' The extension test is case-sensitive, so ".CSV" ends in Export_Fail. A non-empty
                 ' name shorter than four characters makes Substring throw, and the outer Catch
                 ' reports Export_Fail.
                 If (sExFName <> String.Empty AndAlso sExFName.Substring(sExFName.Length - 4, 4) = ".csv") OrElse _
                          ((sExFName <> String.Empty AndAlso sExFName.Substring(sExFName.Length - 4, 4) = ".txt")) Then
 
-                    If Not (IsTextFile) Then
+                    If Not (IsCsvFile) Then
                         'compose string and put file ( CSV style ) 
                         sDelimiter = ","
                         sExportLine = hUserID & sDelimiter & hUserName & sDelimiter & hDate & sDelimiter & hTime & sDelimiter & _
