@@ -54,7 +54,7 @@ Public Class BGDataList
         Me.BGDataGridView1.Rows.Clear()
 
         ' 99 is the date-range entry that drops the date filter entirely.
-        If Convert.ToInt16(Me.BgDataCondition1.CB_Date_Range.SelectedValue) <> 99 Then
+        If Convert.ToInt16(Me.BgDataCondition1.CB_Date_Range.SelectedValue) <> DateRange.All Then
             If checkTimeRange(Me.BgDataCondition1.DTP_BGFrom.Value.Date, Me.BgDataCondition1.DTP_BGTo.Value.Date) = False Then
                 MessageBox.Show(MainForm.Default.rm.GetString("DateRangeWrong"), MainForm.APP_Title)
                 bIsShowMessageBox = True
@@ -153,11 +153,11 @@ Public Class BGDataList
             command_1 &= ") "
         End If
 
-        If Convert.ToInt16(Me.BgDataCondition1.CB_Date_Range.SelectedValue) <> 99 Then
+        If Convert.ToInt16(Me.BgDataCondition1.CB_Date_Range.SelectedValue) <> DateRange.All Then
             ' Both ends are inclusive, and only dates are compared; MTime is not filtered.
             command_1 &= " and MDate >= '" & DateTime2String_Date(DTFrom) & "' and MDate <= '" & DateTime2String_Date(DTTo) & "'"
         End If
-        If SelectSlot <> 99 Then
+        If SelectSlot <> MeterSlotType.All Then
             command_1 &= " and PMeterSlotType = " & Convert.ToInt32(Me.BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue)
         Else
             command_1 &= " and ("
@@ -174,7 +174,7 @@ Public Class BGDataList
         End If
         ' Slot 3 is always excluded, even when picked in the combo box; the row loop checks it
         ' again.
-        command_1 &= " and PMeterSlotType != " & 3
+        command_1 &= " and PMeterSlotType != " & MeterSlotType.QC
         ' Newest reading first.
         command_1 &= " Order by MDate Desc,MTime Desc"
 
@@ -204,19 +204,19 @@ Public Class BGDataList
                 strParasType = getParasTypeName(Convert.ToInt16(dr.Item("PParasType")), Convert.ToInt16(dr.Item("PParasSubType")))
                 ' Status 0 shows the value, 1 shows the low text, 2 the high text; any other
                 ' status leaves the cell empty.
-                If Convert.ToInt16(dr.Item("PMeasuredStatus")) = 0 Then
+                If Convert.ToInt16(dr.Item("PMeasuredStatus")) = EnumPMeasuredStatus.normal Then
                     strValue = MP_Value(dr.Item("MeterNo").ToString, dr.Item("PParasSubType").ToString, dr.Item("PValue1"), CType(Convert.ToInt16(dr.Item("PParasType").ToString), ParasType))
-                ElseIf Convert.ToInt16(dr.Item("PMeasuredStatus")) = 1 Then
+                ElseIf Convert.ToInt16(dr.Item("PMeasuredStatus")) = EnumPMeasuredStatus.underLow Then
                     strValue = MainForm.Default.rm.GetString("Meter_display_low")
-                ElseIf Convert.ToInt16(dr.Item("PMeasuredStatus")) = 2 Then
+                ElseIf Convert.ToInt16(dr.Item("PMeasuredStatus")) = EnumPMeasuredStatus.overHi Then
                     strValue = MainForm.Default.rm.GetString("Meter_display_Hi")
                 End If
-                If Convert.ToInt16(dr.Item("SMeasuredStatus")) = 0 Then
+                If Convert.ToInt16(dr.Item("SMeasuredStatus")) = EnumSMeasuredStatus.normal Then
                     ' The second value uses SMPType, but the primary row's PParasType.
                     strValue2 = MP_Value(dr.Item("MeterNo").ToString, dr.Item("SMPType").ToString, dr.Item("SValue1"), CType(Convert.ToInt16(dr.Item("PParasType").ToString), ParasType))
-                ElseIf Convert.ToInt16(dr.Item("SMeasuredStatus")) = 1 Then
+                ElseIf Convert.ToInt16(dr.Item("SMeasuredStatus")) = EnumSMeasuredStatus.underLow Then
                     strValue2 = MainForm.Default.rm.GetString("Meter_display_low")
-                ElseIf Convert.ToInt16(dr.Item("SMeasuredStatus")) = 2 Then
+                ElseIf Convert.ToInt16(dr.Item("SMeasuredStatus")) = EnumSMeasuredStatus.overHi Then
                     strValue2 = MainForm.Default.rm.GetString("Meter_display_Hi")
                 Else
                     strValue2 = String.Empty
@@ -224,7 +224,7 @@ Public Class BGDataList
                 strSlotType = MeterSlotType2Lang(Convert.ToInt16(dr.Item("PMeterSlotType")))
                 strNote = dr.Item("Note").ToString
 
-                If Convert.ToInt16(dr.Item("PMeterSlotType")) <> 3 Then
+                If Convert.ToInt16(dr.Item("PMeterSlotType")) <> MeterSlotType.QC Then
                     BGDataGridView1.Rows.Add(MeasDate, MeasTime, strParasType, strValue, strValue2, strSlotType, dr.Item("PMeterSlotType").ToString, strNote)
                     ' The Tag holds AutoNo as a string, the record key carried by the row passed
                     ' to the edit form.

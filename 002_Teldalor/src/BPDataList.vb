@@ -81,7 +81,7 @@ Public Class BPDataList
 
         ' A value of 99 means all dates: it skips both the range check and the MDate filter. The
         ' same test is repeated when the WHERE clause is built.
-        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All Then
             If Not checkTimeRange(BpDataCondition1.DTP_BGFrom.Value.Date, BpDataCondition1.DTP_BGTo.Value.Date) Then
                 MessageBox.Show(MainForm.rm.GetString("DateRangeWrong"), MainForm.APP_Title)
                 ' Set so that PB_OK_MouseUp restores the plain image after the message box.
@@ -123,7 +123,7 @@ Public Class BPDataList
 
         Dim sWhere As String = " where UserNo = " & dr_Now_UserProfile("UserNo").ToString & _
                                " and PParasType = " & ParasType._BP_Self
-        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All Then
             ' Both bounds are inclusive; from 2024-03-01 to 2024-03-01 returns that single day.
             sWhere &= " and MDate >= '" & DateTime2String_Date(sDateBGFrom) & "' and MDate <= '" & DateTime2String_Date(sDateBGTo) & "'"
         End If
@@ -217,7 +217,7 @@ Public Class BPDataList
     Private Sub PB_Export_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PB_Export.Click
         Me.Focus()
 
-        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All Then
             If Not checkTimeRange(BpDataCondition1.DTP_BGFrom.Value.Date, BpDataCondition1.DTP_BGTo.Value.Date) Then
                 MessageBox.Show(MainForm.rm.GetString("DateRangeWrong"), MainForm.APP_Title)
                 bIsShowMessageBox = True

@@ -52,7 +52,7 @@ Public Class ThermoDataList
         BPDataGridView1.Rows.Clear()
 
         'Validate range 99 : All
-        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All Then
             If Not checkTimeRange(BpDataCondition1.DTP_BGFrom.Value.Date, BpDataCondition1.DTP_BGTo.Value.Date) Then
                 MessageBox.Show(MainForm.Default.rm.GetString("DateRangeWrong"), MainForm.APP_Title)
                 bIsShowMessageBox = True
@@ -88,10 +88,10 @@ Public Class ThermoDataList
         ' The string starts at the where clause; findData_MResult receives no select part. The
         ' user is taken from the current dr_Now_UserProfile on each query.
         sSql = " where UserNo = " & dr_Now_UserProfile.Item("UserNo").ToString
-        sSql += " and PParasType = " & 2
+        sSql += " and PParasType = " & ParasType.IRT
 
         ' MDate
-        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All Then
             sSql += " and MDate >= '" & PublicFunction.DateTime2String_Date(dStart) & "'"
             sSql += " and MDate <= '" & PublicFunction.DateTime2String_Date(dEnd) & "'"
         End If
@@ -102,7 +102,7 @@ Public Class ThermoDataList
             sSql += " and MTime <= '" & PublicFunction.DateTime2String_Time(dtTo) & "'"
         End If
 
-        sSql += " and PMeterSlotType != " & 3     'Filter Undefine
+        sSql += " and PMeterSlotType != " & MeterSlotType.QC     'Filter Undefine
         ' The grid keeps this newest-first order, and the export writes rows in grid order.
         sSql += " Order by MDate Desc,MTime Desc"
 
@@ -164,7 +164,7 @@ Public Class ThermoDataList
         Dim IsCsvFile As Boolean
         Me.Focus()
         'Validate range 99 : All
-        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All Then
             If Not checkTimeRange(BpDataCondition1.DTP_BGFrom.Value.Date, BpDataCondition1.DTP_BGTo.Value.Date) Then
                 MessageBox.Show(MainForm.Default.rm.GetString("DateRangeWrong"), MainForm.APP_Title)
                 bIsShowMessageBox = True
