@@ -110,13 +110,13 @@ Public Class BGDataCondition
         DTP_BGFrom.Enabled = False
         DTP_BGTo.Enabled = False
         Select Case CInt(CB_Date_Range.SelectedValue)
-            Case 1 : DTP_BGFrom.Value = DateAdd(DateInterval.Month, -1, Today) : DTP_BGTo.Value = Today
-            Case 2 : DTP_BGFrom.Value = DateAdd(DateInterval.Month, -2, Today) : DTP_BGTo.Value = Today
-            Case 3 : DTP_BGFrom.Value = DateAdd(DateInterval.Month, -6, Today) : DTP_BGTo.Value = Today
-            Case 4 : DTP_BGFrom.Value = DateAdd(DateInterval.Year, -1, Today) : DTP_BGTo.Value = Today
+            Case DateRange.Month_1 : DTP_BGFrom.Value = DateAdd(DateInterval.Month, -1, Today) : DTP_BGTo.Value = Today
+            Case DateRange.Month_2 : DTP_BGFrom.Value = DateAdd(DateInterval.Month, -2, Today) : DTP_BGTo.Value = Today
+            Case DateRange.halfyear : DTP_BGFrom.Value = DateAdd(DateInterval.Month, -6, Today) : DTP_BGTo.Value = Today
+            Case DateRange.year : DTP_BGFrom.Value = DateAdd(DateInterval.Year, -1, Today) : DTP_BGTo.Value = Today
             ' Hidden pickers keep their last dates.
-            Case 99 : DTP_BGFrom.Visible = False : DTP_BGTo.Visible = False : Label3.Visible = False
-            Case 100 : DTP_BGTo.Enabled = True : DTP_BGFrom.Enabled = True
+            Case DateRange.All : DTP_BGFrom.Visible = False : DTP_BGTo.Visible = False : Label3.Visible = False
+            Case DateRange.Userdefine : DTP_BGTo.Enabled = True : DTP_BGFrom.Enabled = True
         End Select
     End Sub
 
