@@ -37,20 +37,20 @@ Public Class UserProfile
 
         ' 512 shows height in one centimetre box, and 1024 splits it into feet and inches. With
         ' any other setting the labels keep their designer text.
-        If My.Settings.Default.SHeightUnit = 512 Then
+        If My.Settings.Default.SHeightUnit = UnitType.cm Then
             TB_Height1.Visible = False
             Label22.Visible = False
             Label21.Text = MainForm.Default.rm.GetString("HeightUnit_cm")
-        ElseIf My.Settings.Default.SHeightUnit = 1024 Then
+        ElseIf My.Settings.Default.SHeightUnit = UnitType.Feet_Inch Then
             TB_Height1.Visible = True
             Label22.Visible = True
             Label21.Text = MainForm.Default.rm.GetString("UserProfile_feet")
             Label22.Text = MainForm.Default.rm.GetString("UserProfile_inch")
         End If
 
-        If My.Settings.Default.SWeightUnit = 4096 Then
+        If My.Settings.Default.SWeightUnit = UnitType.bounds Then
             Label23.Text = MainForm.Default.rm.GetString("WeightUnit_pound")
-        ElseIf My.Settings.Default.SWeightUnit = 2048 Then
+        ElseIf My.Settings.Default.SWeightUnit = UnitType.kg Then
             Label23.Text = MainForm.Default.rm.GetString("WeightUnit_kg")
         End If
 
@@ -68,7 +68,7 @@ Public Class UserProfile
         End If
         ' Any setting other than 512 takes the feet-and-inch conversion, even if the labels above
         ' were not switched.
-        If My.Settings.Default.SHeightUnit = 512 Then
+        If My.Settings.Default.SHeightUnit = UnitType.cm Then
             TB_Height.Text = String.Format("{0:F1}", Convert.ToSingle(PublicFunction.dr_Now_UserProfile("Height")))
             ' The hidden inch box still gets "0" because saving always converts it to a number,
             ' even in centimetre mode.
@@ -80,7 +80,7 @@ Public Class UserProfile
 
         ' The stored value is shown unconverted only in mode 2048. Every other setting goes
         ' through the weight conversion.
-        If My.Settings.Default.SWeightUnit = 2048 Then
+        If My.Settings.Default.SWeightUnit = UnitType.kg Then
             TB_Weight.Text = String.Format("{0:F1}", Convert.ToSingle(PublicFunction.dr_Now_UserProfile("Weight")))
         Else
             TB_Weight.Text = String.Format("{0:F1}", PublicFunction.chFormValue_Weight(Convert.ToSingle(PublicFunction.dr_Now_UserProfile("Weight"))))
@@ -369,7 +369,7 @@ Public Class UserProfile
             bIsShowMessageBox = True
             Exit Sub
         End If
-        If My.Settings.Default.SHeightUnit = 1024 Then
+        If My.Settings.Default.SHeightUnit = UnitType.Feet_Inch Then
             If Not Check_Inch() Then
                 TB_Height1.Focus()
                 bIsShowMessageBox = True
