@@ -422,10 +422,10 @@ Public Class UserProfile
     ''' whole. A message is shown here only when a fraction is entered for an item that needs a
     ''' whole number. A failed IsInteger returns False without a message.
     ''' </summary>
-    Private Function check_intFloat(ByVal p As String, ByVal p_2 As Integer) As Boolean
-        Dim bCheckDecimal As Boolean = PublicFunction.checkUnit_Decimal(p, p_2)
+    Private Function check_intFloat(ByVal sValue As String, ByVal iType As Integer) As Boolean
+        Dim bCheckDecimal As Boolean = PublicFunction.checkUnit_Decimal(sValue, iType)
         Dim isInt As Boolean = False
-        If PublicFunction.IsInteger(p, isInt) Then
+        If PublicFunction.IsInteger(sValue, isInt) Then
             If bCheckDecimal Then
                 Return True
             ElseIf Not isInt Then
@@ -463,8 +463,8 @@ Public Class UserProfile
     ''' <summary>
     ''' Returns the upper/lower message when low exceeds high, and an empty string otherwise.
     ''' </summary>
-    Private Function Compare2Num(ByVal low As String, ByVal height As String) As String
-        If Convert.ToSingle(low) > Convert.ToSingle(height) Then
+    Private Function Compare2Num(ByVal low As String, ByVal high As String) As String
+        If Convert.ToSingle(low) > Convert.ToSingle(high) Then
             Return MainForm.Default.rm.GetString("MSG_Upper_Lower")
         End If
         Return ""
