@@ -128,7 +128,7 @@ Public Class BPDataList
             sWhere &= " and MDate >= '" & DateTime2String_Date(sDateBGFrom) & "' and MDate <= '" & DateTime2String_Date(sDateBGTo) & "'"
         End If
         ' Index 0 means any time of day, so no MTime filter is added.
-        If Convert.ToInt16(BpDataCondition1.CB_TimeRange.SelectedIndex) <> 0 Then
+        If BpDataCondition1.CB_TimeRange.SelectedIndex <> 0 Then
             sWhere &= " and MTime >= '" & DateTime2String_Time(sTimeFrom) & "' and MTime <= '" & DateTime2String_Time(sTimeTo) & "'"
         End If
 

@@ -97,7 +97,7 @@ Public Class ThermoDataList
         End If
 
         'MTime
-        If Convert.ToInt16(BpDataCondition1.CB_TimeRange.SelectedIndex) <> 0 Then
+        If BpDataCondition1.CB_TimeRange.SelectedIndex <> 0 Then
             sSql += " and MTime >= '" & PublicFunction.DateTime2String_Time(dtFrom) & "'"
             sSql += " and MTime <= '" & PublicFunction.DateTime2String_Time(dtTo) & "'"
         End If

@@ -304,7 +304,7 @@ Public Class UserProfile
                 dt_UpdateUserProfile.Rows.Add(New Object() {PublicFunction.getUserProfileLoAndUp(34, True), tmpStringHigh})
                 dt_UpdateUserProfile.Rows.Add(New Object() {PublicFunction.getUserProfileLoAndUp(35, True), tmpStringHigh})
             Else
-                dt_UpdateUserProfile.Rows.Add(New Object() {PublicFunction.getUserProfileLoAndUp(tmpValue, True), tmpStringHigh.ToString()})
+                dt_UpdateUserProfile.Rows.Add(New Object() {PublicFunction.getUserProfileLoAndUp(tmpValue, True), tmpStringHigh})
             End If
         Next
 
@@ -477,7 +477,7 @@ Public Class UserProfile
     Private Function Check_Height() As Boolean
         TB_Height.Text = TB_Height.Text.Trim
         If PublicFunction.IsNumeric(TB_Height.Text) Then
-            TB_Height.Text = Convert.ToString(PublicFunction.Round4To5(Convert.ToSingle(TB_Height.Text.ToString)))
+            TB_Height.Text = Convert.ToString(PublicFunction.Round4To5(Convert.ToSingle(TB_Height.Text)))
             Dim fValue As Double = 0
             If Not Double.TryParse(TB_Height.Text, NumberStyles.Any, NumberFormatInfo.InvariantInfo, fValue) Then
                 MsgBox(MainForm.Default.rm.GetString("MSG_Numeric"), MsgBoxStyle.OkOnly, MainForm.APP_Title)
@@ -500,7 +500,7 @@ Public Class UserProfile
     Private Function Check_Inch() As Boolean
         TB_Height1.Text = TB_Height1.Text.Trim
         If PublicFunction.IsNumeric(TB_Height1.Text) Then
-            TB_Height1.Text = Convert.ToString(PublicFunction.Round4To5(Convert.ToSingle(TB_Height1.Text.ToString)))
+            TB_Height1.Text = Convert.ToString(PublicFunction.Round4To5(Convert.ToSingle(TB_Height1.Text)))
             Dim fValue As Double = 0
             If Not Double.TryParse(TB_Height1.Text, NumberStyles.Any, NumberFormatInfo.InvariantInfo, fValue) Then
                 MsgBox(MainForm.Default.rm.GetString("MSG_Numeric"), MsgBoxStyle.OkOnly, MainForm.APP_Title)
@@ -523,7 +523,7 @@ Public Class UserProfile
     Private Function Check_Weight() As Boolean
         TB_Weight.Text = TB_Weight.Text.Trim
         If PublicFunction.IsNumeric(TB_Weight.Text) Then
-            TB_Weight.Text = Convert.ToString(PublicFunction.Round4To5(Convert.ToSingle(TB_Weight.Text.ToString)))
+            TB_Weight.Text = Convert.ToString(PublicFunction.Round4To5(Convert.ToSingle(TB_Weight.Text)))
             Dim fValue As Double = 0
             If Not Double.TryParse(TB_Weight.Text, NumberStyles.Any, NumberFormatInfo.InvariantInfo, fValue) Then
                 MsgBox(MainForm.Default.rm.GetString("MSG_Numeric"), MsgBoxStyle.OkOnly, MainForm.APP_Title)
