@@ -48,7 +48,7 @@ Public Class SoftwareSet
     ''' </summary>
     Private Sub AddItems(ByVal DT_tmp As DataTable)
         Dim myGraphics As Graphics = Me.CreateGraphics()
-        Dim arr_RowHeight As Integer = 0
+        Dim iRowsHeight As Integer = 0
         For Each dr As DataRow In DT_tmp.Rows
             Dim DT_Unit As DataTable = PublicFunction.getSoftwareSettingSupportUnit(Convert.ToInt32(dr("Value").ToString()))
             ' A type with no supported units gets no row; the loop goes on with the next type.
@@ -102,11 +102,11 @@ Public Class SoftwareSet
             ' The starting selection comes from the saved unit matched through ValueMember.
             dataGridView1.Rows(dataGridView1.Rows.Count - 1).Cells(1).Value = tmp_value
             dataGridView1.Rows(dataGridView1.Rows.Count - 1).Cells(0).Style.Padding = New Padding(5, 0, 0, 0)
-            arr_RowHeight += dataGridView1.Rows(dataGridView1.Rows.Count - 1).Height
+            iRowsHeight += dataGridView1.Rows(dataGridView1.Rows.Count - 1).Height
         Next
         ' The grid is sized to fit its rows so it needs no scroll bar. Example: a 25-pixel header
         ' and three 24-pixel rows give 25 + 72 + 2 = 99.
-        dataGridView1.Height = dataGridView1.ColumnHeadersHeight + arr_RowHeight + 2
+        dataGridView1.Height = dataGridView1.ColumnHeadersHeight + iRowsHeight + 2
         myGraphics.Dispose()
 
     End Sub
@@ -399,12 +399,12 @@ Public Class SoftwareSet
     End Function
 
     ''' <summary>
-    ''' Returns the selected unit value of the row whose Tag equals p, or "-1" if no row has it.
+    ''' Returns the selected unit value of the row whose Tag equals iMeasureType, or "-1" if no row has it.
     ''' </summary>
-    Private Function findNowUnit(ByVal p As Integer) As String
+    Private Function findNowUnit(ByVal iMeasureType As Integer) As String
         Dim returnStr As String = "-1"
         For count As Integer = 0 To dataGridView1.Rows.Count - 1
-            If dataGridView1.Rows(count).Cells(0).Tag.ToString() = p.ToString() Then
+            If dataGridView1.Rows(count).Cells(0).Tag.ToString() = iMeasureType.ToString() Then
                 returnStr = findUnit(dataGridView1.Rows(count).Cells(1), dataGridView1.Rows(count).Cells(1).Value, False).ToString()
                 Exit For
             End If
