@@ -28,18 +28,18 @@ Public Class DeleteUser
     Private Sub adjustForm()
         'Create rounded rectangle using Path
         Dim Path As New System.Drawing.Drawing2D.GraphicsPath()
-        Dim curve As Single = 0
+        Dim leftOffset As Single = 0
         Dim topOffset As Single = 0
-        Dim as1 As Single = MyBase.Size.Width
-        Dim as2 As Single = MyBase.Size.Height
+        Dim formWidth As Single = MyBase.Size.Width
+        Dim formHeight As Single = MyBase.Size.Height
         Dim arcRectWidth As Single = 30
         Dim arcRectHeight As Single = 30
         ' Corners use 30-pixel arcs. The region is built from the form size at load time and does
         ' not follow later resizes.
-        Path.AddArc(curve, topOffset, arcRectWidth, arcRectHeight, 180, 90)
-        Path.AddArc(as1 - arcRectWidth, topOffset, arcRectWidth, arcRectHeight, 270, 90)
-        Path.AddArc(as1 - arcRectWidth, as2 - arcRectHeight, arcRectWidth, arcRectHeight, 0, 90)
-        Path.AddArc(curve, as2 - arcRectHeight, arcRectWidth, arcRectHeight, 90, 90)
+        Path.AddArc(leftOffset, topOffset, arcRectWidth, arcRectHeight, 180, 90)
+        Path.AddArc(formWidth - arcRectWidth, topOffset, arcRectWidth, arcRectHeight, 270, 90)
+        Path.AddArc(formWidth - arcRectWidth, formHeight - arcRectHeight, arcRectWidth, arcRectHeight, 0, 90)
+        Path.AddArc(leftOffset, formHeight - arcRectHeight, arcRectWidth, arcRectHeight, 90, 90)
         Path.CloseAllFigures()
 
         'Create region from path and associate to form
@@ -199,8 +199,8 @@ Public Class DeleteUser
             MainForm.Default.REflashCombo()
         Else
             If IsNoUser() Then
-                Dim addUserhas As New AddNewUser(AddNewUser.FType.InitialApp)
-                addUserhas.ShowDialog()
+                Dim addUserForm As New AddNewUser(AddNewUser.FType.InitialApp)
+                addUserForm.ShowDialog()
                 Me.Close()
             End If
         End If
