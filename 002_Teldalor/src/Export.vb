@@ -47,8 +47,7 @@ Public Class Export
         GP.AddArc(x, h - e, d, e, 90, 90)
         GP.CloseAllFigures()
 
-        Dim R As New Region(GP)
-        Me.Region = R
+        Me.Region = New Region(GP)
         GP.Dispose()
     End Sub
 

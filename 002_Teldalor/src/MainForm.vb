@@ -602,8 +602,7 @@ Public Class MainForm
         myGP.AddArc(_right - _width, _bottom - _height, _width, _height, 0, 90) '右下
         myGP.AddArc(_left, _bottom - _height, _width, _height, 90, 90) '左下
         myGP.CloseAllFigures()
-        Dim myRegion As Region = New Region(myGP)
-        Me.Region = myRegion '套用圓角遮罩
+        Me.Region = New Region(myGP) '套用圓角遮罩
         myGP.Dispose() '釋放資源
     End Sub
 

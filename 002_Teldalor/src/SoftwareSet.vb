@@ -486,8 +486,7 @@ Public Class SoftwareSet
             PB_Save.Image = My.Resources.Button_Save
             Exit Sub
         End If
-        Dim re As Boolean = PublicFunction.SaveUserProfile(dt_Profile_save)
-        If re Then
+        If PublicFunction.SaveUserProfile(dt_Profile_save) Then
             MsgBox(MainForm.Default.rm.GetString("SoftwareSet_SaveOK"), MsgBoxStyle.OkOnly, MainForm.APP_Title)
 
             ' Local settings are changed only after the profile save succeeds. Rows the Select

@@ -37,8 +37,7 @@ Public NotInheritable Class SplashScreen1
         GP.AddArc(x, h - e, d, e, 90, 90)
         GP.CloseAllFigures()
 
-        Dim R As New Region(GP)
-        Me.Region = R
+        Me.Region = New Region(GP)
         GP.Dispose()
     End Sub
 End Class
