@@ -25,8 +25,8 @@ Public Class MainForm
         Dim sVersion As String() = Application.ProductVersion.Split(CChar("."))
         Me.Label_Version.Text = String.Format("VER : {0}.{1}", sVersion(0), sVersion(1))
         If defaultInstance Is Nothing Then defaultInstance = Me
-        OriginalCulture = New CultureInfo(CultureInfo.CurrentCulture.CompareInfo.Name.ToString, True)
-        APPLang = CultureInfo.CurrentCulture.CompareInfo.Name.ToString
+        OriginalCulture = New CultureInfo(CultureInfo.CurrentCulture.CompareInfo.Name, True)
+        APPLang = CultureInfo.CurrentCulture.CompareInfo.Name
     End Sub
     ''' <summary>
     ''' The form is created on first use. Closing a form created here clears the cache, so the next
@@ -57,7 +57,7 @@ Public Class MainForm
         Try
             ' Setting the current directory to the exe folder makes relative paths resolve against
             ' it.
-            System.IO.Directory.SetCurrentDirectory(Application.StartupPath.ToString)   '更改當前目錄為執行檔所在的目錄
+            System.IO.Directory.SetCurrentDirectory(Application.StartupPath)   '更改當前目錄為執行檔所在的目錄
         Catch
         End Try
 
@@ -123,7 +123,7 @@ Public Class MainForm
         Thread.CurrentThread.CurrentUICulture = New CultureInfo(sLanguage)
         objCI = New CultureInfo(sLanguage, True)
         Thread.CurrentThread.CurrentCulture = objCI
-        APPLang = CultureInfo.CurrentCulture.CompareInfo.Name.ToString
+        APPLang = CultureInfo.CurrentCulture.CompareInfo.Name
         rm = New ResourceManager("Teldalor.LocalResource.Teldalor", Reflection.Assembly.GetExecutingAssembly)
         Me.Text = APP_Title
         MI1_1.LabelStr = rm.GetString("Download")
@@ -176,7 +176,7 @@ Public Class MainForm
         If CInt(dt_SoftSetting.Rows(0).Item("DBVersion")) >= 108 Then
             For Each dr As DataRow In PublicFunction.getSoftwareSettingSupportUnit(GetDBData.MeasureType.Date_Format).Rows
                 If dr.Item("Value").ToString.Equals(My.Settings.Default.DateFormat.ToString) Then
-                    sDateFormat = CStr(dr.Item("Display").ToString)
+                    sDateFormat = dr.Item("Display").ToString
                 End If
             Next
 
@@ -190,24 +190,23 @@ Public Class MainForm
         PublicFunction.dt_ALL_UserProfile = getUserProfile_ALL()
         '----載入ComBox
         CBox_UserName.Items.Clear()
-        Dim UID As Integer = 0
+        Dim iSelected As Integer = 0
         Dim iIndex_UID As Integer = 0
         Dim aUserID(dt_ALL_UserProfile.Rows.Count - 1) As String
         For Each dr As DataRow In dt_ALL_UserProfile.Rows
             aUserID(iIndex_UID) = dr.Item("UserID").ToString
             CBox_UserName.Items.Add(dr.Item("UserID").ToString)
             If dr.Item("UserID").ToString.Equals(My.Settings.Default.SUserID) Then
-                UID = iIndex_UID
+                iSelected = iIndex_UID
             End If
             iIndex_UID += 1
         Next
         CBox_UserName.Tag = aUserID
-        CBox_UserName.SelectedIndex = UID
+        CBox_UserName.SelectedIndex = iSelected
 
         'ComboBox（下拉式列表方塊）的寬度改為依Text的最長字串來呈現寬度
         Dim ObjGraphics As Graphics = Me.CreateGraphics()
-        Dim iWidth As Integer = PublicFunction.getComboboxDropDownWidth_1(CBox_UserName, ObjGraphics)
-        CBox_UserName.DropDownWidth = iWidth
+        CBox_UserName.DropDownWidth = PublicFunction.getComboboxDropDownWidth_1(CBox_UserName, ObjGraphics)
         ObjGraphics.Dispose()
     End Sub
     Private Function FindUserNamebyNo(ByVal No As String) As String
@@ -316,13 +315,13 @@ Public Class MainForm
     ''' column counts as outside.
     ''' </summary>
     Private Function inPB(ByVal pb As Panel) As Boolean
-        Dim LLL As New Point(Control.MousePosition.X, Control.MousePosition.Y)
-        Dim LL As Point = pb.PointToScreen(New Point(0, 0))
+        Dim pointerPos As New Point(Control.MousePosition.X, Control.MousePosition.Y)
+        Dim panelOrigin As Point = pb.PointToScreen(New Point(0, 0))
 
-        If LLL.X > LL.X Then
-            If Control.MousePosition.X < LL.X + pb.Width Then
-                If Control.MousePosition.Y > LL.Y Then
-                    If Control.MousePosition.Y < LL.Y + pb.Height Then
+        If pointerPos.X > panelOrigin.X Then
+            If Control.MousePosition.X < panelOrigin.X + pb.Width Then
+                If Control.MousePosition.Y > panelOrigin.Y Then
+                    If Control.MousePosition.Y < panelOrigin.Y + pb.Height Then
                         Return True
                     End If
                 End If
@@ -367,58 +366,58 @@ Public Class MainForm
         If Panel2.Controls.Count > 0 Then Panel2.Controls(0).Dispose()
         Panel2.Controls.Clear()
         Select Case IType
-            Case 1
+            Case MenuItem.MenuItemType.DownLoadData
                 Dim uc As New UC_DownLoad(My.Settings.Default.SUserID)
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 1
-            Case 2
+                P_Panel = MenuItem.MenuItemType.DownLoadData
+            Case MenuItem.MenuItemType.BGDataList
                 Dim uc As New BGDataList
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 2
-            Case 3
+                P_Panel = MenuItem.MenuItemType.BGDataList
+            Case MenuItem.MenuItemType.BGChar
                 Dim uc As New BGChartScatter
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 3
-            Case 4
+                P_Panel = MenuItem.MenuItemType.BGChar
+            Case MenuItem.MenuItemType.BGReport
                 Dim uc As New BGPrintReport
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 4
-            Case 5
+                P_Panel = MenuItem.MenuItemType.BGReport
+            Case MenuItem.MenuItemType.BPDataList
                 Dim uc As New BPDataList
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 5
-            Case 6
+                P_Panel = MenuItem.MenuItemType.BPDataList
+            Case MenuItem.MenuItemType.BPChar
                 Dim uc As New BPChartScatter
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 6
-            Case 7
+                P_Panel = MenuItem.MenuItemType.BPChar
+            Case MenuItem.MenuItemType.BPReport
                 Dim uc As New BPPrintReport
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 7
-            Case 8
+                P_Panel = MenuItem.MenuItemType.BPReport
+            Case MenuItem.MenuItemType.SetMeter
                 Dim uc As New UC_MeterSet(My.Settings.Default.SUserID)
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 8
-            Case 9
+                P_Panel = MenuItem.MenuItemType.SetMeter
+            Case MenuItem.MenuItemType.SetSoftware
                 Dim uc As New SoftwareSet
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 9
-            Case 10
+                P_Panel = MenuItem.MenuItemType.SetSoftware
+            Case MenuItem.MenuItemType.SetUserProfile
                 Dim uc As New UserProfile
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 10
-            Case 11
+                P_Panel = MenuItem.MenuItemType.SetUserProfile
+            Case MenuItem.MenuItemType.ThermoDataList
                 Dim uc As New ThermoDataList
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 11
-            Case 12
+                P_Panel = MenuItem.MenuItemType.ThermoDataList
+            Case MenuItem.MenuItemType.ThermoChart
                 Dim uc As New ThermoChartScatter
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 12
-            Case 13
+                P_Panel = MenuItem.MenuItemType.ThermoChart
+            Case MenuItem.MenuItemType.ThermoReport
                 Dim uc As New ThermoPrintReport
                 uc.Width = Panel2.Width : uc.Height = Panel2.Height : Panel2.Controls.Add(uc)
-                P_Panel = 13
+                P_Panel = MenuItem.MenuItemType.ThermoReport
         End Select
         Panel2.Focus()
     End Sub
@@ -603,8 +602,7 @@ Public Class MainForm
         myGP.AddArc(_right - _width, _bottom - _height, _width, _height, 0, 90) '右下
         myGP.AddArc(_left, _bottom - _height, _width, _height, 90, 90) '左下
         myGP.CloseAllFigures()
-        Dim myRegion As Region = New Region(myGP)
-        Me.Region = myRegion '套用圓角遮罩
+        Me.Region = New Region(myGP) '套用圓角遮罩
         myGP.Dispose() '釋放資源
     End Sub
 

@@ -52,7 +52,7 @@ Public Class ThermoDataList
         BPDataGridView1.Rows.Clear()
 
         'Validate range 99 : All
-        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All Then
             If Not checkTimeRange(BpDataCondition1.DTP_BGFrom.Value.Date, BpDataCondition1.DTP_BGTo.Value.Date) Then
                 MessageBox.Show(MainForm.Default.rm.GetString("DateRangeWrong"), MainForm.APP_Title)
                 bIsShowMessageBox = True
@@ -88,21 +88,21 @@ Public Class ThermoDataList
         ' The string starts at the where clause; findData_MResult receives no select part. The
         ' user is taken from the current dr_Now_UserProfile on each query.
         sSql = " where UserNo = " & dr_Now_UserProfile.Item("UserNo").ToString
-        sSql += " and PParasType = " & 2
+        sSql += " and PParasType = " & ParasType.IRT
 
         ' MDate
-        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All Then
             sSql += " and MDate >= '" & PublicFunction.DateTime2String_Date(dStart) & "'"
             sSql += " and MDate <= '" & PublicFunction.DateTime2String_Date(dEnd) & "'"
         End If
 
         'MTime
-        If Convert.ToInt16(BpDataCondition1.CB_TimeRange.SelectedIndex) <> 0 Then
+        If BpDataCondition1.CB_TimeRange.SelectedIndex <> 0 Then
             sSql += " and MTime >= '" & PublicFunction.DateTime2String_Time(dtFrom) & "'"
             sSql += " and MTime <= '" & PublicFunction.DateTime2String_Time(dtTo) & "'"
         End If
 
-        sSql += " and PMeterSlotType != " & 3     'Filter Undefine
+        sSql += " and PMeterSlotType != " & MeterSlotType.QC     'Filter Undefine
         ' The grid keeps this newest-first order, and the export writes rows in grid order.
         sSql += " Order by MDate Desc,MTime Desc"
 
@@ -161,10 +161,10 @@ Public Class ThermoDataList
         PB_OK.Image = My.Resources.Button_OK
     End Sub
     Private Sub PB_Export_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
-        Dim IsTextFile As Boolean
+        Dim IsCsvFile As Boolean
         Me.Focus()
         'Validate range 99 : All
-        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All Then
             If Not checkTimeRange(BpDataCondition1.DTP_BGFrom.Value.Date, BpDataCondition1.DTP_BGTo.Value.Date) Then
                 MessageBox.Show(MainForm.Default.rm.GetString("DateRangeWrong"), MainForm.APP_Title)
                 bIsShowMessageBox = True
@@ -188,17 +188,17 @@ Public Class ThermoDataList
             Dim ExportDialog As New Export
             If ExportDialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
                 sExFName = ExportDialog.tb_Path.Text
-                ' IsTextFile is True for a name ending in ".csv", so .csv files take the
+                ' IsCsvFile is True for a name ending in ".csv", so .csv files take the
                 ' tab-delimited branch below with each cell wrapped as ="...", while .txt files
                 ' take the comma branch.
-                IsTextFile = sExFName.EndsWith(".csv")
+                IsCsvFile = sExFName.EndsWith(".csv")
                 ' The extension test is case-sensitive, so ".CSV" ends in Export_Fail. A non-empty
                 ' name shorter than four characters makes Substring throw, and the outer Catch
                 ' reports Export_Fail.
                 If (sExFName <> String.Empty AndAlso sExFName.Substring(sExFName.Length - 4, 4) = ".csv") OrElse _
                          ((sExFName <> String.Empty AndAlso sExFName.Substring(sExFName.Length - 4, 4) = ".txt")) Then
 
-                    If Not (IsTextFile) Then
+                    If Not (IsCsvFile) Then
                         'compose string and put file ( CSV style ) 
                         sDelimiter = ","
                         sExportLine = hUserID & sDelimiter & hUserName & sDelimiter & hDate & sDelimiter & hTime & sDelimiter & _

@@ -37,20 +37,20 @@ Public Class UserProfile
 
         ' 512 shows height in one centimetre box, and 1024 splits it into feet and inches. With
         ' any other setting the labels keep their designer text.
-        If My.Settings.Default.SHeightUnit = 512 Then
+        If My.Settings.Default.SHeightUnit = UnitType.cm Then
             TB_Height1.Visible = False
             Label22.Visible = False
             Label21.Text = MainForm.Default.rm.GetString("HeightUnit_cm")
-        ElseIf My.Settings.Default.SHeightUnit = 1024 Then
+        ElseIf My.Settings.Default.SHeightUnit = UnitType.Feet_Inch Then
             TB_Height1.Visible = True
             Label22.Visible = True
             Label21.Text = MainForm.Default.rm.GetString("UserProfile_feet")
             Label22.Text = MainForm.Default.rm.GetString("UserProfile_inch")
         End If
 
-        If My.Settings.Default.SWeightUnit = 4096 Then
+        If My.Settings.Default.SWeightUnit = UnitType.bounds Then
             Label23.Text = MainForm.Default.rm.GetString("WeightUnit_pound")
-        ElseIf My.Settings.Default.SWeightUnit = 2048 Then
+        ElseIf My.Settings.Default.SWeightUnit = UnitType.kg Then
             Label23.Text = MainForm.Default.rm.GetString("WeightUnit_kg")
         End If
 
@@ -68,7 +68,7 @@ Public Class UserProfile
         End If
         ' Any setting other than 512 takes the feet-and-inch conversion, even if the labels above
         ' were not switched.
-        If My.Settings.Default.SHeightUnit = 512 Then
+        If My.Settings.Default.SHeightUnit = UnitType.cm Then
             TB_Height.Text = String.Format("{0:F1}", Convert.ToSingle(PublicFunction.dr_Now_UserProfile("Height")))
             ' The hidden inch box still gets "0" because saving always converts it to a number,
             ' even in centimetre mode.
@@ -80,7 +80,7 @@ Public Class UserProfile
 
         ' The stored value is shown unconverted only in mode 2048. Every other setting goes
         ' through the weight conversion.
-        If My.Settings.Default.SWeightUnit = 2048 Then
+        If My.Settings.Default.SWeightUnit = UnitType.kg Then
             TB_Weight.Text = String.Format("{0:F1}", Convert.ToSingle(PublicFunction.dr_Now_UserProfile("Weight")))
         Else
             TB_Weight.Text = String.Format("{0:F1}", PublicFunction.chFormValue_Weight(Convert.ToSingle(PublicFunction.dr_Now_UserProfile("Weight"))))
@@ -304,7 +304,7 @@ Public Class UserProfile
                 dt_UpdateUserProfile.Rows.Add(New Object() {PublicFunction.getUserProfileLoAndUp(34, True), tmpStringHigh})
                 dt_UpdateUserProfile.Rows.Add(New Object() {PublicFunction.getUserProfileLoAndUp(35, True), tmpStringHigh})
             Else
-                dt_UpdateUserProfile.Rows.Add(New Object() {PublicFunction.getUserProfileLoAndUp(tmpValue, True), tmpStringHigh.ToString()})
+                dt_UpdateUserProfile.Rows.Add(New Object() {PublicFunction.getUserProfileLoAndUp(tmpValue, True), tmpStringHigh})
             End If
         Next
 
@@ -369,7 +369,7 @@ Public Class UserProfile
             bIsShowMessageBox = True
             Exit Sub
         End If
-        If My.Settings.Default.SHeightUnit = 1024 Then
+        If My.Settings.Default.SHeightUnit = UnitType.Feet_Inch Then
             If Not Check_Inch() Then
                 TB_Height1.Focus()
                 bIsShowMessageBox = True
@@ -422,10 +422,10 @@ Public Class UserProfile
     ''' whole. A message is shown here only when a fraction is entered for an item that needs a
     ''' whole number. A failed IsInteger returns False without a message.
     ''' </summary>
-    Private Function check_intFloat(ByVal p As String, ByVal p_2 As Integer) As Boolean
-        Dim bCheckDecimal As Boolean = PublicFunction.checkUnit_Decimal(p, p_2)
+    Private Function check_intFloat(ByVal sValue As String, ByVal iType As Integer) As Boolean
+        Dim bCheckDecimal As Boolean = PublicFunction.checkUnit_Decimal(sValue, iType)
         Dim isInt As Boolean = False
-        If PublicFunction.IsInteger(p, isInt) Then
+        If PublicFunction.IsInteger(sValue, isInt) Then
             If bCheckDecimal Then
                 Return True
             ElseIf Not isInt Then
@@ -463,8 +463,8 @@ Public Class UserProfile
     ''' <summary>
     ''' Returns the upper/lower message when low exceeds high, and an empty string otherwise.
     ''' </summary>
-    Private Function Compare2Num(ByVal low As String, ByVal height As String) As String
-        If Convert.ToSingle(low) > Convert.ToSingle(height) Then
+    Private Function Compare2Num(ByVal low As String, ByVal high As String) As String
+        If Convert.ToSingle(low) > Convert.ToSingle(high) Then
             Return MainForm.Default.rm.GetString("MSG_Upper_Lower")
         End If
         Return ""
@@ -477,7 +477,7 @@ Public Class UserProfile
     Private Function Check_Height() As Boolean
         TB_Height.Text = TB_Height.Text.Trim
         If PublicFunction.IsNumeric(TB_Height.Text) Then
-            TB_Height.Text = Convert.ToString(PublicFunction.Round4To5(Convert.ToSingle(TB_Height.Text.ToString)))
+            TB_Height.Text = Convert.ToString(PublicFunction.Round4To5(Convert.ToSingle(TB_Height.Text)))
             Dim fValue As Double = 0
             If Not Double.TryParse(TB_Height.Text, NumberStyles.Any, NumberFormatInfo.InvariantInfo, fValue) Then
                 MsgBox(MainForm.Default.rm.GetString("MSG_Numeric"), MsgBoxStyle.OkOnly, MainForm.APP_Title)
@@ -500,7 +500,7 @@ Public Class UserProfile
     Private Function Check_Inch() As Boolean
         TB_Height1.Text = TB_Height1.Text.Trim
         If PublicFunction.IsNumeric(TB_Height1.Text) Then
-            TB_Height1.Text = Convert.ToString(PublicFunction.Round4To5(Convert.ToSingle(TB_Height1.Text.ToString)))
+            TB_Height1.Text = Convert.ToString(PublicFunction.Round4To5(Convert.ToSingle(TB_Height1.Text)))
             Dim fValue As Double = 0
             If Not Double.TryParse(TB_Height1.Text, NumberStyles.Any, NumberFormatInfo.InvariantInfo, fValue) Then
                 MsgBox(MainForm.Default.rm.GetString("MSG_Numeric"), MsgBoxStyle.OkOnly, MainForm.APP_Title)
@@ -523,7 +523,7 @@ Public Class UserProfile
     Private Function Check_Weight() As Boolean
         TB_Weight.Text = TB_Weight.Text.Trim
         If PublicFunction.IsNumeric(TB_Weight.Text) Then
-            TB_Weight.Text = Convert.ToString(PublicFunction.Round4To5(Convert.ToSingle(TB_Weight.Text.ToString)))
+            TB_Weight.Text = Convert.ToString(PublicFunction.Round4To5(Convert.ToSingle(TB_Weight.Text)))
             Dim fValue As Double = 0
             If Not Double.TryParse(TB_Weight.Text, NumberStyles.Any, NumberFormatInfo.InvariantInfo, fValue) Then
                 MsgBox(MainForm.Default.rm.GetString("MSG_Numeric"), MsgBoxStyle.OkOnly, MainForm.APP_Title)
