@@ -1,5 +1,5 @@
 ''' <summary>
-''' The start (issue 2): the main window loads an existing user, and each of the 13 content screens
+''' The main window loads an existing user, and each of the 13 content screens
 ''' its menus open comes up without an error.
 ''' </summary>
 Public Class StartTests
