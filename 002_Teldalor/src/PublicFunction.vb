@@ -2989,19 +2989,19 @@ NotInheritable Class PublicFunction
     End Function
 
     Private Shared Function getMSChart_MarkStyle(ByVal meterSlotType As MeterSlotType) As PCLinkMSChart.MSchart_MarkerStyle
-        Dim markStyle As PCLinkMSChart.MSchart_MarkerStyle = CType(0, PCLinkMSChart.MSchart_MarkerStyle)
+        Dim markStyle As PCLinkMSChart.MSchart_MarkerStyle = PCLinkMSChart.MSchart_MarkerStyle.None
         ' Slots not listed use marker style 0.
         Select Case meterSlotType
             Case MeterSlotType.Gen
-                markStyle = CType(4, PCLinkMSChart.MSchart_MarkerStyle)
+                markStyle = PCLinkMSChart.MSchart_MarkerStyle.Triangle
             Case MeterSlotType.AC
-                markStyle = CType(1, PCLinkMSChart.MSchart_MarkerStyle)
+                markStyle = PCLinkMSChart.MSchart_MarkerStyle.Square
             Case MeterSlotType.PC
-                markStyle = CType(3, PCLinkMSChart.MSchart_MarkerStyle)
+                markStyle = PCLinkMSChart.MSchart_MarkerStyle.Diamond
             Case MeterSlotType.Exercise
-                markStyle = CType(7, PCLinkMSChart.MSchart_MarkerStyle)
+                markStyle = PCLinkMSChart.MSchart_MarkerStyle.Star5
             Case Else
-                markStyle = CType(0, PCLinkMSChart.MSchart_MarkerStyle)
+                markStyle = PCLinkMSChart.MSchart_MarkerStyle.None
         End Select
         Return markStyle
     End Function
