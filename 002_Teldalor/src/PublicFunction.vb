@@ -942,9 +942,9 @@ NotInheritable Class PublicFunction
         ' result goes up only when the tenths digit is 9 and the hundredths digit is 5 or more.
         ' Example: 5.95 gives 6, and 5.94 gives 5.
         If (floatPart - floatPartToIntPart > 4) Then
-            Return System.Convert.ToSingle(Math.Floor(CType(((intPart + 1) / 10), [Single])))
+            Return System.Convert.ToSingle(Math.Floor((intPart + 1) / 10))
         Else
-            Return System.Convert.ToSingle(Math.Floor(CType((intPart / 10), [Single])))
+            Return System.Convert.ToSingle(Math.Floor(intPart / 10))
         End If
     End Function
     ''' <summary>
@@ -1178,7 +1178,7 @@ NotInheritable Class PublicFunction
                     ' stays 0. Example: {5, 7, 9} gives AVG 7 and STD sqrt((4 + 0 + 4) / 2) = 2.
                     STD = Math.Sqrt(STD / (list.Count - 1))
                 End If
-                calStatistics.AVG = Convert.ToSingle(AVG)
+                calStatistics.AVG = AVG
                 calStatistics.MAX = list.Item(list.Count - 1)
                 calStatistics.MIN = list.Item(0)
                 calStatistics.Count = list.Count
@@ -2351,7 +2351,7 @@ NotInheritable Class PublicFunction
         If (N1 <> 0) Then
             ' Example: N2 = 3 of N1 = 8 gives "37.50". When N1 is 0 the result is "0.00". The text
             ' is formatted in the current culture.
-            Dim NTmp3 As Double = CType(CType(N2, Double) / CType(N1, Double) * 100, Double)
+            Dim NTmp3 As Double = N2 / N1 * 100
 
             Return String.Format("{0:F2}", NTmp3)
         End If
