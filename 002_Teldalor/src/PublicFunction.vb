@@ -1814,9 +1814,8 @@ NotInheritable Class PublicFunction
                 If My.Settings.CHOLUnit = UnitType.mgdL Then
                     str = Value
                 ElseIf My.Settings.CHOLUnit = UnitType.mmolL Then
-                    Dim dM As Double = 38.665
                     ' Example: 5.2 mmol/L gives 201.058.
-                    str = (Double.Parse(Value) * dM).ToString()
+                    str = (Double.Parse(Value) * 38.665).ToString()
                 End If
 
             Case 3, 24, 25, 26
@@ -2351,9 +2350,7 @@ NotInheritable Class PublicFunction
         If (N1 <> 0) Then
             ' Example: N2 = 3 of N1 = 8 gives "37.50". When N1 is 0 the result is "0.00". The text
             ' is formatted in the current culture.
-            Dim NTmp3 As Double = N2 / N1 * 100
-
-            Return String.Format("{0:F2}", NTmp3)
+            Return String.Format("{0:F2}", N2 / N1 * 100)
         End If
 
         Return String.Format("{0:F2}", 0)
@@ -2779,19 +2776,14 @@ NotInheritable Class PublicFunction
             Return DateTime.Now
         End If
         ' The time is fixed at 01:01:01, so parsed dates never fall exactly on midnight.
-        Dim recoedDateTime As DateTime = New DateTime(Convert.ToInt32(sarr1(0)), Convert.ToInt32(sarr1(1)), Convert.ToInt32(sarr1(2)), 1, 1, 1)
-        Return recoedDateTime
+        Return New DateTime(Convert.ToInt32(sarr1(0)), Convert.ToInt32(sarr1(1)), Convert.ToInt32(sarr1(2)), 1, 1, 1)
     End Function
     Public Shared Function DateTime2String_Date(ByVal dateTime As Date) As String
-        Dim sDate As String = String.Empty
         ' Month and day are zero-padded to two digits. The year is not padded.
-        sDate = dateTime.Year.ToString & "/" & dateTime.Month.ToString("00") & "/" & dateTime.Day.ToString("00")
-        Return sDate
+        Return dateTime.Year.ToString & "/" & dateTime.Month.ToString("00") & "/" & dateTime.Day.ToString("00")
     End Function
     Public Shared Function DateTime2String_Time(ByVal dt As Date) As String
-        Dim sTime As String = String.Empty
-        sTime = dt.Hour.ToString("00") & ":" & dt.Minute.ToString("00")
-        Return sTime
+        Return dt.Hour.ToString("00") & ":" & dt.Minute.ToString("00")
     End Function
 
     'YYYY/MM/DD
