@@ -595,7 +595,7 @@ NotInheritable Class PublicFunction
         Return getSoftwareSetting(dataName, True)
     End Function
     Friend Shared Function getSoftwareSetting(ByVal dataName As String, ByVal bUserProfile As Boolean) As DataTable
-        Dim IsShowtMeasure As DataTable = New DataTable
+        Dim dtShowMeasure As DataTable = New DataTable
         Dim shift As Integer = 0
         ' Reads only row 0 of dt_SoftSetting. The table must be loaded and must have a column
         ' named dataName holding an integer bit mask.
@@ -605,8 +605,8 @@ NotInheritable Class PublicFunction
         ' 0 (Glucose) and bit 2 (CHOL). A value of 0 gives "0" and an empty table.
         Dim str As String = Convert.ToString(result, 2)
 
-        IsShowtMeasure.Columns.Add("Display", GetType(String))
-        IsShowtMeasure.Columns.Add("Value", GetType(String))
+        dtShowMeasure.Columns.Add("Display", GetType(String))
+        dtShowMeasure.Columns.Add("Value", GetType(String))
 
         While str.Length > 0
             If str.Substring(str.Length - 1, 1) = "1" Then
@@ -630,10 +630,10 @@ NotInheritable Class PublicFunction
                                 ' relies on this order.
                                 Dim mnewMeasure As GetDBData.Meter_Measure = DB2LocalResource_2(mMeasure.measureType, k, bUserProfile)
                                 If mnewMeasure.Name IsNot Nothing AndAlso mnewMeasure.Name <> String.Empty Then
-                                    Dim dr As DataRow = IsShowtMeasure.NewRow()
+                                    Dim dr As DataRow = dtShowMeasure.NewRow()
                                     dr("Display") = mnewMeasure.Name
                                     dr("Value") = CInt(mnewMeasure.measureType)
-                                    IsShowtMeasure.Rows.Add(dr)
+                                    dtShowMeasure.Rows.Add(dr)
                                 End If
                             Next
                         Case GetDBData.MeasureType.BP
@@ -656,17 +656,17 @@ NotInheritable Class PublicFunction
                                     mnewMeasure.Name = MainForm.Default.rm.GetString("UserProfile_Heartrate")
                                 End If
                                 If mnewMeasure.Name IsNot Nothing AndAlso mnewMeasure.Name <> String.Empty Then
-                                    Dim dr As DataRow = IsShowtMeasure.NewRow()
+                                    Dim dr As DataRow = dtShowMeasure.NewRow()
                                     dr("Display") = mnewMeasure.Name
                                     dr("Value") = CInt(mnewMeasure.measureType)
-                                    IsShowtMeasure.Rows.Add(dr)
+                                    dtShowMeasure.Rows.Add(dr)
                                 End If
                             Next
                         Case GetDBData.MeasureType.Thermo
-                            Dim dr As DataRow = IsShowtMeasure.NewRow()
+                            Dim dr As DataRow = dtShowMeasure.NewRow()
                             dr("Display") = mMeasure.Name
                             dr("Value") = CInt(mMeasure.measureType)
-                            IsShowtMeasure.Rows.Add(dr)
+                            dtShowMeasure.Rows.Add(dr)
                         Case Else
                     End Select
                 End If
@@ -676,7 +676,7 @@ NotInheritable Class PublicFunction
             str = str.Substring(0, str.Length - 1)
             shift += 1
         End While
-        Return IsShowtMeasure
+        Return dtShowMeasure
     End Function
 
     ''' <summary>
@@ -712,14 +712,14 @@ NotInheritable Class PublicFunction
                 Next
             End If
         Else
-            Dim iUserNo As String = String.Empty
+            Dim sUserNo As String = String.Empty
             If dr_Now_UserProfile IsNot Nothing Then
-                iUserNo = dr_Now_UserProfile.Item("UserNo").ToString()
+                sUserNo = dr_Now_UserProfile.Item("UserNo").ToString()
             End If
             For Each item As DataRow In dt_ALL_UserProfile.Rows()
                 ' In edit mode the current user's own row is excluded, so keeping one's existing
                 ' ID is not counted as a duplicate.
-                If item.Item("UserID").ToString() = UserID AndAlso item.Item("UserNo").ToString() <> iUserNo Then
+                If item.Item("UserID").ToString() = UserID AndAlso item.Item("UserNo").ToString() <> sUserNo Then
                     exist = True
                     Exit For
                 End If
@@ -1338,38 +1338,38 @@ NotInheritable Class PublicFunction
         ' Today's date, as Convert.ToDateTime gives the bounds below, so only the time of day counts.
         Dim recoedTime As DateTime = New DateTime(DateTime.Today.Year, DateTime.Today.Month, DateTime.Today.Day, Convert.ToInt32(sarr1(0)), Convert.ToInt32(sarr1(1)), 0)
         ' SlotTime1 to SlotTime7 must be ascending for the checks below to give one slot per time.
-        Dim sSourceArray(8) As DateTime
-        sSourceArray(0) = Convert.ToDateTime("00:00")
-        sSourceArray(1) = Convert.ToDateTime(My.Settings.SlotTime1)
-        sSourceArray(2) = Convert.ToDateTime(My.Settings.SlotTime2)
-        sSourceArray(3) = Convert.ToDateTime(My.Settings.SlotTime3)
-        sSourceArray(4) = Convert.ToDateTime(My.Settings.SlotTime4)
-        sSourceArray(5) = Convert.ToDateTime(My.Settings.SlotTime5)
-        sSourceArray(6) = Convert.ToDateTime(My.Settings.SlotTime6)
-        sSourceArray(7) = Convert.ToDateTime(My.Settings.SlotTime7)
-        sSourceArray(8) = Convert.ToDateTime("23:59")
-        If (recoedTime >= sSourceArray(0) AndAlso recoedTime <= sSourceArray(1)) Then
+        Dim dtSlotTime(8) As DateTime
+        dtSlotTime(0) = Convert.ToDateTime("00:00")
+        dtSlotTime(1) = Convert.ToDateTime(My.Settings.SlotTime1)
+        dtSlotTime(2) = Convert.ToDateTime(My.Settings.SlotTime2)
+        dtSlotTime(3) = Convert.ToDateTime(My.Settings.SlotTime3)
+        dtSlotTime(4) = Convert.ToDateTime(My.Settings.SlotTime4)
+        dtSlotTime(5) = Convert.ToDateTime(My.Settings.SlotTime5)
+        dtSlotTime(6) = Convert.ToDateTime(My.Settings.SlotTime6)
+        dtSlotTime(7) = Convert.ToDateTime(My.Settings.SlotTime7)
+        dtSlotTime(8) = Convert.ToDateTime("23:59")
+        If (recoedTime >= dtSlotTime(0) AndAlso recoedTime <= dtSlotTime(1)) Then
             Return SlotRange.Morning
         End If
-        If (recoedTime > sSourceArray(1) AndAlso recoedTime <= sSourceArray(2)) Then
+        If (recoedTime > dtSlotTime(1) AndAlso recoedTime <= dtSlotTime(2)) Then
             Return SlotRange.Before_breakfast
         End If
-        If (recoedTime > sSourceArray(2) AndAlso recoedTime <= sSourceArray(3)) Then
+        If (recoedTime > dtSlotTime(2) AndAlso recoedTime <= dtSlotTime(3)) Then
             Return SlotRange.After_breakfast
         End If
-        If (recoedTime > sSourceArray(3) AndAlso recoedTime <= sSourceArray(4)) Then
+        If (recoedTime > dtSlotTime(3) AndAlso recoedTime <= dtSlotTime(4)) Then
             Return SlotRange.Before_lunch
         End If
-        If (recoedTime > sSourceArray(4) AndAlso recoedTime <= sSourceArray(5)) Then
+        If (recoedTime > dtSlotTime(4) AndAlso recoedTime <= dtSlotTime(5)) Then
             Return SlotRange.After_lunch
         End If
-        If (recoedTime > sSourceArray(5) AndAlso recoedTime <= sSourceArray(6)) Then
+        If (recoedTime > dtSlotTime(5) AndAlso recoedTime <= dtSlotTime(6)) Then
             Return SlotRange.Before_dinner
         End If
-        If (recoedTime > sSourceArray(6) AndAlso recoedTime <= sSourceArray(7)) Then
+        If (recoedTime > dtSlotTime(6) AndAlso recoedTime <= dtSlotTime(7)) Then
             Return SlotRange.After_dinner
         End If
-        If (recoedTime > sSourceArray(7) AndAlso recoedTime <= sSourceArray(8)) Then
+        If (recoedTime > dtSlotTime(7) AndAlso recoedTime <= dtSlotTime(8)) Then
             Return SlotRange.Night
         End If
         Return 0
@@ -1515,10 +1515,10 @@ NotInheritable Class PublicFunction
         ' Convert.ToInt32 of the setting, written in base 2. Example: a TargetShow value of 6
         ' gives "110". In this string the leftmost character is bit value 4 and the rightmost is
         ' bit value 1.
-        Dim iResult_3 As String = Convert.ToString(System.Convert.ToInt32(dt_SoftSetting.Rows(0).Item(Keywrod_targetShow).ToString()), 2)
+        Dim sTargetShowBits As String = Convert.ToString(System.Convert.ToInt32(dt_SoftSetting.Rows(0).Item(Keywrod_targetShow).ToString()), 2)
         If bUserProfile_Page Then
             '使用者介面要顯示是否有設定 ,還未設定的項目仍要顯示
-            If System.Convert.ToInt32(iResult_3) < 1 Then
+            If System.Convert.ToInt32(sTargetShowBits) < 1 Then
                 If k = 2 Then
                     Select Case measureType
                         Case GetDBData.MeasureType.Glucose
@@ -1551,13 +1551,13 @@ NotInheritable Class PublicFunction
         End If
 
         '====================================================================
-        iResult_3 = iResult_3.PadLeft(3, "0"c)
+        sTargetShowBits = sTargetShowBits.PadLeft(3, "0"c)
 
         ' After padding to three characters, k = 0 reads bit value 4 (PC), k = 1 reads bit value 2
         ' (AC) and k = 2 reads bit value 1 (Gen). Example: setting 5 becomes "101", which shows PC
         ' and Gen but not AC. This mapping holds for settings 0 to 7: PadLeft never shortens the
         ' string, so a wider value moves which bits k reads.
-        If iResult_3.Substring(k, 1) = "1" Then
+        If sTargetShowBits.Substring(k, 1) = "1" Then
             'want
             Select Case measureType
                 Case GetDBData.MeasureType.Glucose
@@ -1572,7 +1572,7 @@ NotInheritable Class PublicFunction
                         ' "001" parses as the integer 1, so the Gen suffix is left off only when
                         ' Gen is the only slot enabled. The name then stays as the measure name
                         ' followed by a space.
-                        If System.Convert.ToInt32(iResult_3) <> 1 Then
+                        If System.Convert.ToInt32(sTargetShowBits) <> 1 Then
                             mmrealMeasure.Name &= MainForm.Default.rm.GetString("Gen")
                         End If
                         mmrealMeasure.measureType = GetDBData.MeasureType.Glucose_Gen
@@ -1586,7 +1586,7 @@ NotInheritable Class PublicFunction
                         mmrealMeasure.Name &= MainForm.Default.rm.GetString("AC")
                         mmrealMeasure.measureType = GetDBData.MeasureType.Ketone_AC
                     ElseIf k = 2 Then
-                        If System.Convert.ToInt32(iResult_3) <> 1 Then
+                        If System.Convert.ToInt32(sTargetShowBits) <> 1 Then
                             mmrealMeasure.Name &= MainForm.Default.rm.GetString("Gen")
                         End If
                         mmrealMeasure.measureType = GetDBData.MeasureType.Ketone_Gen
@@ -1600,7 +1600,7 @@ NotInheritable Class PublicFunction
                         mmrealMeasure.Name &= MainForm.Default.rm.GetString("AC")
                         mmrealMeasure.measureType = GetDBData.MeasureType.CHOL_AC
                     ElseIf k = 2 Then
-                        If System.Convert.ToInt32(iResult_3) <> 1 Then
+                        If System.Convert.ToInt32(sTargetShowBits) <> 1 Then
                             mmrealMeasure.Name &= MainForm.Default.rm.GetString("Gen")
                         End If
                         mmrealMeasure.measureType = GetDBData.MeasureType.CHOL_Gen
@@ -1614,7 +1614,7 @@ NotInheritable Class PublicFunction
                         mmrealMeasure.Name &= MainForm.Default.rm.GetString("AC")
                         mmrealMeasure.measureType = GetDBData.MeasureType.UA_AC
                     ElseIf k = 2 Then
-                        If System.Convert.ToInt32(iResult_3) <> 1 Then
+                        If System.Convert.ToInt32(sTargetShowBits) <> 1 Then
                             mmrealMeasure.Name &= MainForm.Default.rm.GetString("Gen")
                         End If
                         mmrealMeasure.measureType = GetDBData.MeasureType.UA_Gen
@@ -1628,7 +1628,7 @@ NotInheritable Class PublicFunction
                         mmrealMeasure.Name &= MainForm.Default.rm.GetString("AC")
                         mmrealMeasure.measureType = GetDBData.MeasureType.Lactate_AC
                     ElseIf k = 2 Then
-                        If System.Convert.ToInt32(iResult_3) <> 1 Then
+                        If System.Convert.ToInt32(sTargetShowBits) <> 1 Then
                             mmrealMeasure.Name &= MainForm.Default.rm.GetString("Gen")
                         End If
                         mmrealMeasure.measureType = GetDBData.MeasureType.Lactate_Gen
@@ -1642,7 +1642,7 @@ NotInheritable Class PublicFunction
                         mmrealMeasure.Name &= MainForm.Default.rm.GetString("AC")
                         mmrealMeasure.measureType = GetDBData.MeasureType.Hb_AC
                     ElseIf k = 2 Then
-                        If System.Convert.ToInt32(iResult_3) <> 1 Then
+                        If System.Convert.ToInt32(sTargetShowBits) <> 1 Then
                             mmrealMeasure.Name &= MainForm.Default.rm.GetString("Gen")
                         End If
                         mmrealMeasure.measureType = GetDBData.MeasureType.Hb_Gen
@@ -1656,7 +1656,7 @@ NotInheritable Class PublicFunction
                         mmrealMeasure.Name &= MainForm.Default.rm.GetString("AC")
                         mmrealMeasure.measureType = GetDBData.MeasureType.HCT_AC
                     ElseIf k = 2 Then
-                        If System.Convert.ToInt32(iResult_3) <> 1 Then
+                        If System.Convert.ToInt32(sTargetShowBits) <> 1 Then
                             mmrealMeasure.Name &= MainForm.Default.rm.GetString("Gen")
                         End If
                         mmrealMeasure.measureType = GetDBData.MeasureType.HCT_Gen
@@ -2832,11 +2832,11 @@ NotInheritable Class PublicFunction
     Public Shared Function getBluetooth_COM_Port_List() As List(Of String)
         Dim COM_Port_List As New List(Of String)
         Dim strPort As String = String.Empty
-        Dim strBaudRate As BaudRateType = 0
+        Dim baudRate As BaudRateType = 0
 
         Try
             ' If detection throws, strPort stays empty, and only port 1 is removed below.
-            ConnectionParamUtil.DetectStollmannBTParam(strPort, strBaudRate)
+            ConnectionParamUtil.DetectStollmannBTParam(strPort, baudRate)
         Catch
 
         End Try
