@@ -1409,42 +1409,42 @@ NotInheritable Class PublicFunction
 #Region ""
 
     Friend Shared Function MP_Value(ByVal sMeterNo As String, ByVal sBloodParameter2 As String, ByVal value As Object, ByVal MeterType As ParasType) As String
-        Dim lightStr As String = String.Empty
+        Dim sValueText As String = String.Empty
         ' Same sub-codes as the Sub overload. An unknown code returns an empty string. HCT is
         ' appended as stored, without conversion.
         Select Case Convert.ToInt16(sBloodParameter2.ToString())
             Case 0
-                lightStr &= sBGValueTransfer(Convert.ToSingle(value), getMeterRound(sMeterNo, MeterType))
-                lightStr &= " "
-                lightStr &= getUnitString(My.Settings.GlucoseUnit)
+                sValueText &= sBGValueTransfer(Convert.ToSingle(value), getMeterRound(sMeterNo, MeterType))
+                sValueText &= " "
+                sValueText &= getUnitString(My.Settings.GlucoseUnit)
                 '==================================================
             Case 6 'HCT
-                lightStr = String.Concat(lightStr, value)
-                lightStr &= " "
-                lightStr &= getUnitString(My.Settings.HCTUnit)
+                sValueText = String.Concat(sValueText, value)
+                sValueText &= " "
+                sValueText &= getUnitString(My.Settings.HCTUnit)
             Case 7
-                lightStr &= sKetoneValueTransfer(Convert.ToSingle(value), PublicFunction.MeterRound.Round_Floor)
-                lightStr &= " "
-                lightStr &= getUnitString(My.Settings.KetoneUnit)
+                sValueText &= sKetoneValueTransfer(Convert.ToSingle(value), PublicFunction.MeterRound.Round_Floor)
+                sValueText &= " "
+                sValueText &= getUnitString(My.Settings.KetoneUnit)
             Case 8
-                lightStr &= sUAValueTransfer(Convert.ToSingle(value), getMeterRound(sMeterNo, MeterType))
-                lightStr &= " "
-                lightStr &= getUnitString(My.Settings.UAUnit)
+                sValueText &= sUAValueTransfer(Convert.ToSingle(value), getMeterRound(sMeterNo, MeterType))
+                sValueText &= " "
+                sValueText &= getUnitString(My.Settings.UAUnit)
             Case 9
-                lightStr &= sCHOLValueTransfer(Convert.ToSingle(value), getMeterRound(sMeterNo, MeterType))
-                lightStr &= " "
-                lightStr &= getUnitString(My.Settings.CHOLUnit)
+                sValueText &= sCHOLValueTransfer(Convert.ToSingle(value), getMeterRound(sMeterNo, MeterType))
+                sValueText &= " "
+                sValueText &= getUnitString(My.Settings.CHOLUnit)
             Case 11
-                lightStr &= sHBValueTransfer(Convert.ToSingle(value), PublicFunction.MeterRound.Round_Floor)
-                lightStr &= " "
-                lightStr &= getUnitString(My.Settings.HbUnit)
+                sValueText &= sHBValueTransfer(Convert.ToSingle(value), PublicFunction.MeterRound.Round_Floor)
+                sValueText &= " "
+                sValueText &= getUnitString(My.Settings.HbUnit)
             Case 12
-                lightStr &= sLACValueTransfer(Convert.ToSingle(value), PublicFunction.MeterRound.Round_Floor)
-                lightStr &= " "
-                lightStr &= getUnitString(My.Settings.LactateUnit)
+                sValueText &= sLACValueTransfer(Convert.ToSingle(value), PublicFunction.MeterRound.Round_Floor)
+                sValueText &= " "
+                sValueText &= getUnitString(My.Settings.LactateUnit)
         End Select
 
-        Return lightStr
+        Return sValueText
     End Function
 
 
@@ -1930,10 +1930,10 @@ NotInheritable Class PublicFunction
             Dim iSelectType As Integer = Convert.ToInt32(comboBox.SelectedValue)
 
             If (iSelectType = SlotRange.All) Then
-                Dim _iU As Single = 0
+                Dim fAllU As Single = 0
                 ' The lower bound starts at 999. With no slot rows before the last item, the
                 ' results stay 0 and 999.
-                Dim _iL As Single = 999
+                Dim fAllL As Single = 999
                 ' Stops before the last combo item, which this branch takes to be the All entry.
                 ' Items must be DataRowView rows with a "value" column.
                 For k As Integer = 0 To comboBox.Items.Count() - 2
@@ -1944,17 +1944,17 @@ NotInheritable Class PublicFunction
                     ' The All range is the widest span over the slots: the highest upper and the
                     ' lowest lower. Example: Gen 70–140, AC 80–130 and PC 90–180 give 70–180, in
                     ' display units.
-                    If (_iU < fTargetU) Then
-                        _iU = fTargetU
+                    If (fAllU < fTargetU) Then
+                        fAllU = fTargetU
                     End If
 
-                    If (_iL > fTargetL) Then
-                        _iL = fTargetL
+                    If (fAllL > fTargetL) Then
+                        fAllL = fTargetL
                     End If
                 Next
 
-                fTargetU = _iU
-                fTargetL = _iL
+                fTargetU = fAllU
+                fTargetL = fAllL
             Else
                 getTarget_2(iSelectType, iMP, fTargetU, fTargetL)
             End If
@@ -2893,16 +2893,16 @@ NotInheritable Class PublicFunction
 
     Public Shared Function getTeldalor_COM_Port_List() As List(Of String)
         Dim COM_Port_List As New List(Of String)
-        Dim PC_All_PORT_List() As String = {"Prolific", "Silicon", "TeldaLor"}
+        Dim sCaptionKeywords() As String = {"Prolific", "Silicon", "TeldaLor"}
 
 
         'SELECT * FROM Win32_SerialPort ->不支援虛擬COM Port
         ' Without WMI (Mono) the query throws, and the list stays empty.
         Try
-            For i = 0 To PC_All_PORT_List.Length - 1
+            For i = 0 To sCaptionKeywords.Length - 1
                 ' Each keyword runs its own query. A device whose caption matches more than one
                 ' keyword is added more than once.
-                Dim _moSearcher As System.Management.ManagementObjectSearcher = New System.Management.ManagementObjectSearcher("root\CIMV2", "SELECT * FROM Win32_PnPEntity  WHERE Caption LIKE '%" & PC_All_PORT_List(i).Trim & "%'    AND Caption LIKE '%(COM%'")
+                Dim _moSearcher As System.Management.ManagementObjectSearcher = New System.Management.ManagementObjectSearcher("root\CIMV2", "SELECT * FROM Win32_PnPEntity  WHERE Caption LIKE '%" & sCaptionKeywords(i).Trim & "%'    AND Caption LIKE '%(COM%'")
                 Dim _moResults As System.Management.ManagementObjectCollection = _moSearcher.Get()
                 If _moResults.Count >= 1 Then
                     For Each _mo As System.Management.ManagementObject In _moResults
