@@ -579,8 +579,8 @@ NotInheritable Class PublicFunction
     End Function
 #End Region
 
-    Friend Shared Function getUserProfile_Parameter_Range(ByVal UserID As String, ByVal iNo As Integer, ByVal p As Boolean) As String
-        Return GDBD_1.getUserProfile_Parameter_Range(UserID, iNo, p)
+    Friend Shared Function getUserProfile_Parameter_Range(ByVal UserID As String, ByVal iType As Integer, ByVal loORup As Boolean) As String
+        Return GDBD_1.getUserProfile_Parameter_Range(UserID, iType, loORup)
     End Function
 
     ''' <summary>
@@ -1721,9 +1721,9 @@ NotInheritable Class PublicFunction
         Return GDBD_1.findData_MResult(scmd)
     End Function
 
-    Friend Shared Function DB_MP_Convert2_DLL(ByVal p As Integer) As Integer
+    Friend Shared Function DB_MP_Convert2_DLL(ByVal iGraphType As Integer) As Integer
         Dim ireturnValue As Integer = 0
-        Select Case p
+        Select Case iGraphType
             Case MetergraphType.Glucose
                 ireturnValue = 0
             Case MetergraphType.Ketone
@@ -2925,9 +2925,9 @@ NotInheritable Class PublicFunction
 
     End Function
 
-    Private Shared Sub MS_Color(ByVal p As Integer, ByRef Color_Line As Color, ByRef Color_Avg As Color)
+    Private Shared Sub MS_Color(ByVal iSlot As Integer, ByRef Color_Line As Color, ByRef Color_Avg As Color)
         ' Slots not listed, such as QC or All, use the Gen colours.
-        Select Case CType(p, MeterSlotType)
+        Select Case CType(iSlot, MeterSlotType)
             Case MeterSlotType.Gen
                 Color_Line = PCLinkMSChart.default_COLOR.COLOR_Line1
                 Color_Avg = PCLinkMSChart.default_COLOR.COLOR_Avg1
@@ -3157,10 +3157,10 @@ NotInheritable Class PublicFunction
         End Select
     End Sub
 
-    Friend Shared Function getComboboxDropDownWidth_1(ByVal CBox_UserName As ComboBox, ByVal g As Graphics) As Integer
-        Dim iWidth As Integer = CBox_UserName.Width
-        For k As Integer = 0 To CBox_UserName.Items.Count - 1
-            Dim size As SizeF = g.MeasureString(CBox_UserName.Items(k).ToString(), CBox_UserName.Font)
+    Friend Shared Function getComboboxDropDownWidth_1(ByVal comboBox As ComboBox, ByVal g As Graphics) As Integer
+        Dim iWidth As Integer = comboBox.Width
+        For k As Integer = 0 To comboBox.Items.Count - 1
+            Dim size As SizeF = g.MeasureString(comboBox.Items(k).ToString(), comboBox.Font)
             ' The result is never narrower than the combo box itself. It grows to the widest item
             ' text, measured with the box's font.
             If iWidth < CInt(Math.Truncate(size.Width)) Then
@@ -3170,14 +3170,14 @@ NotInheritable Class PublicFunction
         Return iWidth
     End Function
 
-    Friend Shared Function getComboboxDropDownWidth(ByVal tmp As DataTable, ByVal CBox_UserName As ComboBox, ByVal g As Graphics) As Integer
-        Dim iWidth As Integer = CBox_UserName.Width
+    Friend Shared Function getComboboxDropDownWidth(ByVal dtItems As DataTable, ByVal comboBox As ComboBox, ByVal g As Graphics) As Integer
+        Dim iWidth As Integer = comboBox.Width
         ' A missing "Display" column or other failure is swallowed, and the width found so far is
         ' returned.
         Try
-            For k As Integer = 0 To tmp.Rows.Count - 1
-                Dim sText As String = tmp.Rows(k)("Display").ToString()
-                Dim size As SizeF = g.MeasureString(sText, CBox_UserName.Font)
+            For k As Integer = 0 To dtItems.Rows.Count - 1
+                Dim sText As String = dtItems.Rows(k)("Display").ToString()
+                Dim size As SizeF = g.MeasureString(sText, comboBox.Font)
                 If iWidth < CInt(Math.Truncate(size.Width)) Then
                     iWidth = CInt(Math.Truncate(size.Width))
                 End If
@@ -3187,10 +3187,10 @@ NotInheritable Class PublicFunction
         Return iWidth
     End Function
 
-    Friend Shared Function getComboboxDropDownWidth(ByVal iWidth As Integer, ByVal tmp As DataTable, ByVal s As String, ByVal g As Graphics, ByVal font As Font) As Integer
+    Friend Shared Function getComboboxDropDownWidth(ByVal iWidth As Integer, ByVal dtItems As DataTable, ByVal sColumnName As String, ByVal g As Graphics, ByVal font As Font) As Integer
         Dim iMaxWidth As Integer = iWidth
-        For Each dr As DataRow In tmp.Rows
-            Dim size As SizeF = g.MeasureString(dr(s).ToString(), font)
+        For Each dr As DataRow In dtItems.Rows
+            Dim size As SizeF = g.MeasureString(dr(sColumnName).ToString(), font)
             If iMaxWidth < CInt(Math.Truncate(size.Width)) Then
                 iMaxWidth = CInt(Math.Truncate(size.Width))
             End If
@@ -3198,12 +3198,12 @@ NotInheritable Class PublicFunction
         Return iMaxWidth
     End Function
 
-    Friend Shared Function getComboboxDropDownWidth(ByVal tmp As DataTable, ByVal CBox_UserName As ComboBox, ByVal g As Graphics, ByVal sShowName As String) As Integer
-        Dim iWidth As Integer = CBox_UserName.Width
+    Friend Shared Function getComboboxDropDownWidth(ByVal dtItems As DataTable, ByVal comboBox As ComboBox, ByVal g As Graphics, ByVal sShowName As String) As Integer
+        Dim iWidth As Integer = comboBox.Width
         Try
-            For k As Integer = 0 To tmp.Rows.Count - 1
-                Dim sText As String = tmp.Rows(k)(sShowName).ToString()
-                Dim size As SizeF = g.MeasureString(sText, CBox_UserName.Font)
+            For k As Integer = 0 To dtItems.Rows.Count - 1
+                Dim sText As String = dtItems.Rows(k)(sShowName).ToString()
+                Dim size As SizeF = g.MeasureString(sText, comboBox.Font)
                 ' Uses <= and adds 5 pixels, so text exactly as wide as the box still gets
                 ' padding.
                 If iWidth <= CInt(Math.Truncate(size.Width)) Then
@@ -3215,18 +3215,18 @@ NotInheritable Class PublicFunction
         Return iWidth
     End Function
 
-    Friend Shared Function stringWrap(ByVal label5 As Label, ByVal iLocation_X As Integer, ByVal g As Graphics) As String
-        Dim words() As String = label5.Text.Split(" "c)
+    Friend Shared Function stringWrap(ByVal label As Label, ByVal iLocation_X As Integer, ByVal g As Graphics) As String
+        Dim words() As String = label.Text.Split(" "c)
         Dim lines As New List(Of String)
         ' Lines must stay narrower than the distance from the label's left edge to iLocation_X.
-        Dim maxWidth As Integer = iLocation_X - label5.Location.X
+        Dim maxWidth As Integer = iLocation_X - label.Location.X
         Dim line As String = String.Empty
         Dim result As String
         For k As Integer = 0 To words.Length - 1
-            Dim size As SizeF = g.MeasureString(words(k), label5.Font)
+            Dim size As SizeF = g.MeasureString(words(k), label.Font)
             ' The empty-line test lets a word wider than maxWidth sit alone on a line. Without it,
             ' the k -= 1 below would retry that word forever.
-            If g.MeasureString(line, label5.Font).Width + CInt(Math.Truncate(size.Width)) < maxWidth OrElse line = String.Empty Then
+            If g.MeasureString(line, label.Font).Width + CInt(Math.Truncate(size.Width)) < maxWidth OrElse line = String.Empty Then
                 line = line & words(k) & " "
             Else
                 ' Steps back so the word that did not fit starts the next line.
