@@ -453,27 +453,27 @@ Public Class GetDBData
         Dim strResult As String = String.Empty
 
         Select Case iType
-            Case 0
+            Case GetDBData.MeasureType.Glucose
                 strResult = "Default_GlucoseUnit"
-            Case 1
+            Case GetDBData.MeasureType.Ketone
                 strResult = "Default_KetoneUnit"
-            Case 2
+            Case GetDBData.MeasureType.CHOL
                 strResult = "Default_CHOLUnit"
-            Case 3
+            Case GetDBData.MeasureType.UA
                 strResult = "Default_UAUnit"
-            Case 4
+            Case GetDBData.MeasureType.Lactate
                 strResult = "Default_LactateUnit"
-            Case 5
+            Case GetDBData.MeasureType.Hb
                 strResult = "Default_HbUnit"
-            Case 6
+            Case GetDBData.MeasureType.HCT
                 strResult = "Default_HCTUnit"
-            Case 7
+            Case GetDBData.MeasureType.BP
                 strResult = "Default_BPUnit"
-            Case 8
+            Case GetDBData.MeasureType.Thermo
                 strResult = "Default_IRTUnit"
-            Case 9
+            Case GetDBData.MeasureType.HeightUnit
                 strResult = "Default_HeightUnit"
-            Case 10
+            Case GetDBData.MeasureType.WeightUnit
                 strResult = "Default_WeightUnit"
             Case Else
                 strResult = String.Empty

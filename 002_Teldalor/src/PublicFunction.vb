@@ -59,33 +59,33 @@ NotInheritable Class PublicFunction
         Dim str As String = getUserProfileLoAndUp(iType, up_Low)
 
         Select Case iType
-            Case 6, 33, 34, 35
+            Case GetDBData.MeasureType.HCT, GetDBData.MeasureType.HCT_Gen, GetDBData.MeasureType.HCT_AC, GetDBData.MeasureType.HCT_PC
                 Return dr_Now_UserProfile.Item(str).ToString()
         End Select
 
-        If iType = 13 Then
+        If iType = GetDBData.MeasureType.BP_HR Then
             Return dr_Now_UserProfile.Item(str).ToString()
         Else
             ' A type with no target column (for example 7, 9, 10 or 14) leaves str empty, so an
             ' empty string is returned.
             If str <> String.Empty Then
                 Select Case iType
-                    Case 0, 15, 16, 17
+                    Case GetDBData.MeasureType.Glucose, GetDBData.MeasureType.Glucose_Gen, GetDBData.MeasureType.Glucose_AC, GetDBData.MeasureType.Glucose_PC
                         ' Targets always use Round_4To5, whatever rounding the user's meter uses.
                         str = sBGValueTransfer(Single.Parse(dr_Now_UserProfile.Item(str).ToString()), MeterRound.Round_4To5)
-                    Case 1, 18, 19, 20
+                    Case GetDBData.MeasureType.Ketone, GetDBData.MeasureType.Ketone_Gen, GetDBData.MeasureType.Ketone_AC, GetDBData.MeasureType.Ketone_PC
                         str = sKetoneValueTransfer(Single.Parse(dr_Now_UserProfile.Item(str).ToString()), MeterRound.Round_4To5)
-                    Case 2, 21, 22, 23
+                    Case GetDBData.MeasureType.CHOL, GetDBData.MeasureType.CHOL_Gen, GetDBData.MeasureType.CHOL_AC, GetDBData.MeasureType.CHOL_PC
                         str = sCHOLValueTransfer(Single.Parse(dr_Now_UserProfile.Item(str).ToString()), MeterRound.Round_4To5)
-                    Case 3, 24, 25, 26
+                    Case GetDBData.MeasureType.UA, GetDBData.MeasureType.UA_Gen, GetDBData.MeasureType.UA_AC, GetDBData.MeasureType.UA_PC
                         str = sUAValueTransfer(Single.Parse(dr_Now_UserProfile.Item(str).ToString()), MeterRound.Round_4To5)
-                    Case 4, 27, 28, 29
+                    Case GetDBData.MeasureType.Lactate, GetDBData.MeasureType.Lactate_Gen, GetDBData.MeasureType.Lactate_AC, GetDBData.MeasureType.Lactate_PC
                         str = sLACValueTransfer(Single.Parse(dr_Now_UserProfile.Item(str).ToString()), MeterRound.Round_4To5)
-                    Case 5, 30, 31, 32
+                    Case GetDBData.MeasureType.Hb, GetDBData.MeasureType.Hb_Gen, GetDBData.MeasureType.Hb_AC, GetDBData.MeasureType.Hb_PC
                         str = sHBValueTransfer(Single.Parse(dr_Now_UserProfile.Item(str).ToString()), MeterRound.Round_4To5)
-                    Case 8
+                    Case GetDBData.MeasureType.Thermo
                         str = sThermoValueTransfer(Single.Parse(dr_Now_UserProfile.Item(str).ToString()), MeterRound.Round_4To5)
-                    Case 11, 12
+                    Case GetDBData.MeasureType.BP_Sys, GetDBData.MeasureType.BP_Dia
                         str = sBPValueTransfer(Single.Parse(dr_Now_UserProfile.Item(str).ToString()), MeterRound.Round_4To5)
                     Case Else
                 End Select
@@ -458,120 +458,120 @@ NotInheritable Class PublicFunction
         If loORup = False Then
             '---DLL_MP_UserProfile---lower
             Select Case iType
-                Case 0, 15 'Glucose
+                Case GetDBData.MeasureType.Glucose, GetDBData.MeasureType.Glucose_Gen 'Glucose
                     str = "TargetBG_L"
-                Case 1, 18 'Ketone
+                Case GetDBData.MeasureType.Ketone, GetDBData.MeasureType.Ketone_Gen 'Ketone
                     str = "TargetKetone_L"
-                Case 2, 21 'CHOL
+                Case GetDBData.MeasureType.CHOL, GetDBData.MeasureType.CHOL_Gen 'CHOL
                     str = "TargetCHOL_L"
-                Case 3, 24 'UA
+                Case GetDBData.MeasureType.UA, GetDBData.MeasureType.UA_Gen 'UA
                     str = "TargetUA_L"
-                Case 4, 27 'Lactate
+                Case GetDBData.MeasureType.Lactate, GetDBData.MeasureType.Lactate_Gen 'Lactate
                     str = "TargetLAC_L"
-                Case 5, 30 'HB
+                Case GetDBData.MeasureType.Hb, GetDBData.MeasureType.Hb_Gen 'HB
                     str = "TargetHb_L"
-                Case 6, 33
+                Case GetDBData.MeasureType.HCT, GetDBData.MeasureType.HCT_Gen
                     str = "TargetHCT_L"
 
                     '---------BP-----None
-                Case 8 'IRT
+                Case GetDBData.MeasureType.Thermo 'IRT
                     str = "TargetIRT_L"
 
                     '-----------IRT-----None
                     '------BP_SYS/DIA/HR
-                Case 11
+                Case GetDBData.MeasureType.BP_Sys
                     str = "TargetSys_L"
-                Case 12
+                Case GetDBData.MeasureType.BP_Dia
                     str = "TargetDia_L"
-                Case 13
+                Case GetDBData.MeasureType.BP_HR
                     str = "TargetHR_L"
-                Case 16 'Glucose_AC
+                Case GetDBData.MeasureType.Glucose_AC 'Glucose_AC
                     str = "TargetBG_AC_L"
-                Case 17 'Glucose_PC
+                Case GetDBData.MeasureType.Glucose_PC 'Glucose_PC
                     str = "TargetBG_PC_L"
-                Case 19 'Ketone_AC
+                Case GetDBData.MeasureType.Ketone_AC 'Ketone_AC
                     str = "TargetKetone_AC_L"
-                Case 20 'Ketone_PC
+                Case GetDBData.MeasureType.Ketone_PC 'Ketone_PC
                     str = "TargetKetone_PC_L"
-                Case 22 'CHOL_AC
+                Case GetDBData.MeasureType.CHOL_AC 'CHOL_AC
                     str = "TargetCHOL_AC_L"
-                Case 23 'CHOL_PC
+                Case GetDBData.MeasureType.CHOL_PC 'CHOL_PC
                     str = "TargetCHOL_PC_L"
-                Case 25 'UA_AC
+                Case GetDBData.MeasureType.UA_AC 'UA_AC
                     str = "TargetUA_AC_L"
-                Case 26 'UA_PC
+                Case GetDBData.MeasureType.UA_PC 'UA_PC
                     str = "TargetUA_PC_L"
-                Case 28 'Lactate_AC
+                Case GetDBData.MeasureType.Lactate_AC 'Lactate_AC
                     str = "TargetLAC_AC_L"
-                Case 29 'Lactate_PC
+                Case GetDBData.MeasureType.Lactate_PC 'Lactate_PC
                     str = "TargetLAC_PC_L"
-                Case 31 'HB_AC
+                Case GetDBData.MeasureType.Hb_AC 'HB_AC
                     str = "TargetHb_AC_L"
-                Case 32 'HB_PC
+                Case GetDBData.MeasureType.Hb_PC 'HB_PC
                     str = "TargetHb_PC_L"
 
-                Case 34
+                Case GetDBData.MeasureType.HCT_AC
                     str = "TargetHCT_AC_L"
-                Case 35
+                Case GetDBData.MeasureType.HCT_PC
                     str = "TargetHCT_PC_L"
 
             End Select
         Else
             '---DLL_MP_UserProfile---upper
             Select Case iType
-                Case 0, 15 'Glucose
+                Case GetDBData.MeasureType.Glucose, GetDBData.MeasureType.Glucose_Gen 'Glucose
                     str = "TargetBG_U"
-                Case 1, 18 'Ketone
+                Case GetDBData.MeasureType.Ketone, GetDBData.MeasureType.Ketone_Gen 'Ketone
                     str = "TargetKetone_U"
-                Case 2, 21 'CHOL
+                Case GetDBData.MeasureType.CHOL, GetDBData.MeasureType.CHOL_Gen 'CHOL
                     str = "TargetCHOL_U"
-                Case 3, 24 'UA
+                Case GetDBData.MeasureType.UA, GetDBData.MeasureType.UA_Gen 'UA
                     str = "TargetUA_U"
-                Case 4, 27 'Lactate
+                Case GetDBData.MeasureType.Lactate, GetDBData.MeasureType.Lactate_Gen 'Lactate
                     str = "TargetLAC_U"
-                Case 5, 30 'HB
+                Case GetDBData.MeasureType.Hb, GetDBData.MeasureType.Hb_Gen 'HB
                     str = "TargetHb_U"
-                Case 6, 33
+                Case GetDBData.MeasureType.HCT, GetDBData.MeasureType.HCT_Gen
                     str = "TargetHCT_U"
                     '---------BP-----None
-                Case 8 'IRT
+                Case GetDBData.MeasureType.Thermo 'IRT
                     str = "TargetIRT_U"
                     '-----------IRT-----None
                     '------BP_SYS/DIA/HR
-                Case 11
+                Case GetDBData.MeasureType.BP_Sys
                     str = "TargetSys_U"
-                Case 12
+                Case GetDBData.MeasureType.BP_Dia
                     str = "TargetDia_U"
-                Case 13
+                Case GetDBData.MeasureType.BP_HR
                     str = "TargetHR_U"
-                Case 16 'Glucose_AC
+                Case GetDBData.MeasureType.Glucose_AC 'Glucose_AC
                     str = "TargetBG_AC_U"
-                Case 17 'Glucose_PC
+                Case GetDBData.MeasureType.Glucose_PC 'Glucose_PC
                     str = "TargetBG_PC_U"
-                Case 19 'Ketone_AC
+                Case GetDBData.MeasureType.Ketone_AC 'Ketone_AC
                     str = "TargetKetone_AC_U"
-                Case 20 'Ketone_PC
+                Case GetDBData.MeasureType.Ketone_PC 'Ketone_PC
                     str = "TargetKetone_PC_U"
-                Case 22 'CHOL_AC
+                Case GetDBData.MeasureType.CHOL_AC 'CHOL_AC
                     str = "TargetCHOL_AC_U"
-                Case 23 'CHOL_PC
+                Case GetDBData.MeasureType.CHOL_PC 'CHOL_PC
                     str = "TargetCHOL_PC_U"
-                Case 25 'UA_AC
+                Case GetDBData.MeasureType.UA_AC 'UA_AC
                     str = "TargetUA_AC_U"
-                Case 26 'UA_PC
+                Case GetDBData.MeasureType.UA_PC 'UA_PC
                     str = "TargetUA_PC_U"
-                Case 28 'Lactate_AC
+                Case GetDBData.MeasureType.Lactate_AC 'Lactate_AC
                     str = "TargetLAC_AC_U"
-                Case 29 'Lactate_PC
+                Case GetDBData.MeasureType.Lactate_PC 'Lactate_PC
                     str = "TargetLAC_PC_U"
-                Case 31 'HB_AC
+                Case GetDBData.MeasureType.Hb_AC 'HB_AC
                     str = "TargetHb_AC_U"
-                Case 32 'HB_PC
+                Case GetDBData.MeasureType.Hb_PC 'HB_PC
                     str = "TargetHb_PC_U"
 
-                Case 34
+                Case GetDBData.MeasureType.HCT_AC
                     str = "TargetHCT_AC_U"
-                Case 35
+                Case GetDBData.MeasureType.HCT_PC
                     str = "TargetHCT_PC_U"
             End Select
         End If
@@ -688,7 +688,7 @@ NotInheritable Class PublicFunction
         Dim userTmp As String = String.Empty
         ' Heart rate has no unit column. Other types look up a profile column that holds a
         ' UnitType value, which getUnitString turns into text.
-        If type = 13 Then
+        If type = GetDBData.MeasureType.BP_HR Then
             '脈博無單位設定(目前)
             Return MainForm.Default.rm.GetString("BPM")
         Else
@@ -1750,34 +1750,34 @@ NotInheritable Class PublicFunction
         Dim pointOK As Boolean = False
         '先判別是不是改過單位
         Select Case (iType)
-            Case 0, 15, 16, 17
+            Case GetDBData.MeasureType.Glucose, GetDBData.MeasureType.Glucose_Gen, GetDBData.MeasureType.Glucose_AC, GetDBData.MeasureType.Glucose_PC
                 If Not My.Settings.GlucoseUnit = UnitType.mgdL Then
                     pointOK = True
                 End If
 
-            Case 1, 18, 19, 20
+            Case GetDBData.MeasureType.Ketone, GetDBData.MeasureType.Ketone_Gen, GetDBData.MeasureType.Ketone_AC, GetDBData.MeasureType.Ketone_PC
                 pointOK = True
-            Case 2, 21, 22, 23
+            Case GetDBData.MeasureType.CHOL, GetDBData.MeasureType.CHOL_Gen, GetDBData.MeasureType.CHOL_AC, GetDBData.MeasureType.CHOL_PC
                 If Not My.Settings.CHOLUnit = UnitType.mgdL Then
                     pointOK = True
                 End If
 
-            Case 3, 24, 25, 26
+            Case GetDBData.MeasureType.UA, GetDBData.MeasureType.UA_Gen, GetDBData.MeasureType.UA_AC, GetDBData.MeasureType.UA_PC
                 pointOK = True
-            Case 4, 27, 28, 29 'Lactate_PC
+            Case GetDBData.MeasureType.Lactate, GetDBData.MeasureType.Lactate_Gen, GetDBData.MeasureType.Lactate_AC, GetDBData.MeasureType.Lactate_PC 'Lactate_PC
                 pointOK = True
-            Case 5, 30, 31, 32 'HB_PC
+            Case GetDBData.MeasureType.Hb, GetDBData.MeasureType.Hb_Gen, GetDBData.MeasureType.Hb_AC, GetDBData.MeasureType.Hb_PC 'HB_PC
                 pointOK = True
-            Case 6, 33, 34, 35
+            Case GetDBData.MeasureType.HCT, GetDBData.MeasureType.HCT_Gen, GetDBData.MeasureType.HCT_AC, GetDBData.MeasureType.HCT_PC
                 pointOK = False
-            Case 8
+            Case GetDBData.MeasureType.Thermo
                 pointOK = True
-            Case 11, 12
+            Case GetDBData.MeasureType.BP_Sys, GetDBData.MeasureType.BP_Dia
                 If Not My.Settings.SBPUnit = UnitType.mmHg Then
                     pointOK = True
                 End If
 
-            Case 13
+            Case GetDBData.MeasureType.BP_HR
                 pointOK = False
         End Select
         If Not pointOK Then
@@ -1800,7 +1800,7 @@ NotInheritable Class PublicFunction
 
         '先判別是不是改過單位
         Select Case iType
-            Case 0, 15, 16, 17
+            Case GetDBData.MeasureType.Glucose, GetDBData.MeasureType.Glucose_Gen, GetDBData.MeasureType.Glucose_AC, GetDBData.MeasureType.Glucose_PC
                 If My.Settings.GlucoseUnit = UnitType.mgdL Then
                     str = Value
                 ElseIf My.Settings.GlucoseUnit = UnitType.mmolL Then
@@ -1808,9 +1808,9 @@ NotInheritable Class PublicFunction
                     str = (Single.Parse(Value) * 18).ToString()
                 End If
 
-            Case 1, 18, 19, 20
+            Case GetDBData.MeasureType.Ketone, GetDBData.MeasureType.Ketone_Gen, GetDBData.MeasureType.Ketone_AC, GetDBData.MeasureType.Ketone_PC
                 str = (Single.Parse(Value) * 30).ToString()
-            Case 2, 21, 22, 23
+            Case GetDBData.MeasureType.CHOL, GetDBData.MeasureType.CHOL_Gen, GetDBData.MeasureType.CHOL_AC, GetDBData.MeasureType.CHOL_PC
                 If My.Settings.CHOLUnit = UnitType.mgdL Then
                     str = Value
                 ElseIf My.Settings.CHOLUnit = UnitType.mmolL Then
@@ -1818,7 +1818,7 @@ NotInheritable Class PublicFunction
                     str = (Double.Parse(Value) * 38.665).ToString()
                 End If
 
-            Case 3, 24, 25, 26
+            Case GetDBData.MeasureType.UA, GetDBData.MeasureType.UA_Gen, GetDBData.MeasureType.UA_AC, GetDBData.MeasureType.UA_PC
                 If My.Settings.UAUnit = UnitType.mgdL Then
                     str = (Single.Parse(Value) * 10).ToString()
                 ElseIf My.Settings.UAUnit = UnitType.umolL Then
@@ -1826,13 +1826,13 @@ NotInheritable Class PublicFunction
                     ' scale used by UAValueTransfer.
                     str = (Single.Parse(Value) * 10 / 59.48F).ToString()
                 End If
-            Case 4, 27, 28, 29
+            Case GetDBData.MeasureType.Lactate, GetDBData.MeasureType.Lactate_Gen, GetDBData.MeasureType.Lactate_AC, GetDBData.MeasureType.Lactate_PC
                 str = (Single.Parse(Value) * 9.008F).ToString()
-            Case 5, 30, 31, 32
+            Case GetDBData.MeasureType.Hb, GetDBData.MeasureType.Hb_Gen, GetDBData.MeasureType.Hb_AC, GetDBData.MeasureType.Hb_PC
                 str = (Single.Parse(Value) * 10).ToString()
-            Case 6, 33, 34, 35
+            Case GetDBData.MeasureType.HCT, GetDBData.MeasureType.HCT_Gen, GetDBData.MeasureType.HCT_AC, GetDBData.MeasureType.HCT_PC
                 str = Value
-            Case 8
+            Case GetDBData.MeasureType.Thermo
                 '3343會直接量到90幾會有bug
                 If My.Settings.SThermoUnit = UnitType.C Then
                     str = (Single.Parse(Value) * 10).ToString()
@@ -1840,7 +1840,7 @@ NotInheritable Class PublicFunction
                     ' Example: 97.7 °F gives (97.7 - 32) × 5 / 9 × 10 = 365.
                     str = ((Single.Parse(Value) - 32) * 5 / 9 * 10).ToString()
                 End If
-            Case 11, 12
+            Case GetDBData.MeasureType.BP_Sys, GetDBData.MeasureType.BP_Dia
                 If My.Settings.SBPUnit = UnitType.mmHg Then
                     str = Value
                 End If
@@ -1848,7 +1848,7 @@ NotInheritable Class PublicFunction
                     ' Example: 16 kPa gives 120.
                     str = (Single.Parse(Value) * 7.5F).ToString()
                 End If
-            Case 13
+            Case GetDBData.MeasureType.BP_HR
                 str = Value
         End Select
         Return str
@@ -3249,23 +3249,23 @@ NotInheritable Class PublicFunction
 
     Friend Shared Function CheckTypeAndRange(ByVal ValueType As Integer, ByVal inputValue As String, ByVal MinV As Single, ByVal MaxV As Single, ByRef OverValue As String) As Boolean
         Select Case ValueType
-            Case 0, 15, 16, 17
+            Case GetDBData.MeasureType.Glucose, GetDBData.MeasureType.Glucose_Gen, GetDBData.MeasureType.Glucose_AC, GetDBData.MeasureType.Glucose_PC
                 ' OverValue is MaxV in display units, for the caller's message. An unmapped
                 ' ValueType leaves OverValue as it was passed in.
                 OverValue = sBGValueTransfer(MaxV, MeterRound.Round_4To5)
-            Case 1, 18, 19, 20
+            Case GetDBData.MeasureType.Ketone, GetDBData.MeasureType.Ketone_Gen, GetDBData.MeasureType.Ketone_AC, GetDBData.MeasureType.Ketone_PC
                 OverValue = sKetoneValueTransfer(MaxV, MeterRound.Round_4To5)
-            Case 2, 21, 22, 23
+            Case GetDBData.MeasureType.CHOL, GetDBData.MeasureType.CHOL_Gen, GetDBData.MeasureType.CHOL_AC, GetDBData.MeasureType.CHOL_PC
                 OverValue = sCHOLValueTransfer(MaxV, MeterRound.Round_4To5)
-            Case 3, 24, 25, 26
+            Case GetDBData.MeasureType.UA, GetDBData.MeasureType.UA_Gen, GetDBData.MeasureType.UA_AC, GetDBData.MeasureType.UA_PC
                 OverValue = sUAValueTransfer(MaxV, MeterRound.Round_4To5)
-            Case 4, 27, 28, 29
+            Case GetDBData.MeasureType.Lactate, GetDBData.MeasureType.Lactate_Gen, GetDBData.MeasureType.Lactate_AC, GetDBData.MeasureType.Lactate_PC
                 OverValue = sLACValueTransfer(MaxV, MeterRound.Round_4To5)
-            Case 5, 30, 31, 32
+            Case GetDBData.MeasureType.Hb, GetDBData.MeasureType.Hb_Gen, GetDBData.MeasureType.Hb_AC, GetDBData.MeasureType.Hb_PC
                 OverValue = sHBValueTransfer(MaxV, MeterRound.Round_4To5)
-            Case 8
+            Case GetDBData.MeasureType.Thermo
                 OverValue = sThermoValueTransfer(MaxV, MeterRound.Round_4To5)
-            Case 11, 12
+            Case GetDBData.MeasureType.BP_Sys, GetDBData.MeasureType.BP_Dia
                 OverValue = sBPValueTransfer(MaxV, MeterRound.Round_4To5)
         End Select
         ' MinV and MaxV are on the stored scale, so the input is converted back first. Both ends
