@@ -1207,7 +1207,7 @@ NotInheritable Class PublicFunction
         Select Case ParaseType
             ' Sub-codes here use the MP_Value numbering. Type 3 is named as glucose. Unknown types
             ' return an empty string.
-            Case 0
+            Case ParasType.MP
                 '0 = 血糖, 7 = 酮體, 9 = 膽固醇, 8 = 尿酸, 12 = 乳酸, 11 = B血紅素
                 Select Case Lib_Parameter2
                     Case 0
@@ -1229,11 +1229,11 @@ NotInheritable Class PublicFunction
                     Case Else
                         iTypeName = MainForm.Default.rm.GetString("MP")
                 End Select
-            Case 1
+            Case ParasType.BP
                 iTypeName = MainForm.Default.rm.GetString("BP")
-            Case 2
+            Case ParasType.IRT
                 iTypeName = MainForm.Default.rm.GetString("Thermo")
-            Case 3
+            Case ParasType.Is2in1
                 iTypeName = MainForm.Default.rm.GetString("MPShow_Glucose")
         End Select
         Return iTypeName
@@ -1252,7 +1252,7 @@ NotInheritable Class PublicFunction
         Select Case ParaseType
             ' Unlike getParasTypeName, sub-codes here follow DB_MPType (1 ketone, 2 CHOL, 3 UA, 4
             ' lactate, 5 Hb), and type 3 returns the literal "2in1".
-            Case 0
+            Case ParasType.MP
                 '0 = 血糖, 1 = 酮體, 2 = 膽固醇, 3 = 尿酸, 4 = 乳酸, 5 = B血紅素
                 Select Case Lib_Parameter2
                     Case 0
@@ -1275,11 +1275,11 @@ NotInheritable Class PublicFunction
                     Case Else
                         iTypeName = MainForm.Default.rm.GetString("MP")
                 End Select
-            Case 1
+            Case ParasType.BP
                 iTypeName = MainForm.Default.rm.GetString("BP")
-            Case 2
+            Case ParasType.IRT
                 iTypeName = MainForm.Default.rm.GetString("Thermo")
-            Case 3
+            Case ParasType.Is2in1
                 iTypeName = "2in1"
         End Select
         Return iTypeName
