@@ -96,21 +96,21 @@ Class DBobj
         dtUser(8) = Convert.ToDateTime("23:59")
 
         If MTime >= dtUser(0) AndAlso MTime <= dtUser(1) Then    '空腹
-            Return 1
+            Return SlotRange.Morning
         ElseIf MTime > dtUser(1) AndAlso MTime <= dtUser(2) Then  '早餐前
-            Return 2
+            Return SlotRange.Before_breakfast
         ElseIf MTime > dtUser(2) AndAlso MTime <= dtUser(3) Then  '早餐後
-            Return 3
+            Return SlotRange.After_breakfast
         ElseIf MTime > dtUser(3) AndAlso MTime <= dtUser(4) Then  '午餐前
-            Return 4
+            Return SlotRange.Before_lunch
         ElseIf MTime > dtUser(4) AndAlso MTime <= dtUser(5) Then  '午餐後
-            Return 5
+            Return SlotRange.After_lunch
         ElseIf MTime > dtUser(5) AndAlso MTime <= dtUser(6) Then  '晚餐前
-            Return 6
+            Return SlotRange.Before_dinner
         ElseIf MTime > dtUser(6) AndAlso MTime <= dtUser(7) Then   '晚餐後
-            Return 7
+            Return SlotRange.After_dinner
         ElseIf MTime > dtUser(7) AndAlso MTime <= dtUser(8) Then  '睡前
-            Return 8
+            Return SlotRange.Night
         End If
         ' 0 means no range matched. This happens, for example, when the profile times are not
         ' ascending.
@@ -143,7 +143,7 @@ Class DBobj
         dtUser(8) = Convert.ToDateTime("23:59")
 
         If MTime >= dtUser(0) AndAlso MTime <= dtUser(1) Then    '空腹
-            Return 1
+            Return SlotRange.Morning
         ElseIf MTime > dtUser(1) AndAlso MTime <= dtUser(3) Then  '早餐
             ' BGType is read as hexadecimal and shifted right by 4, so the second hex digit from
             ' the right decides. For example, "1A" gives 26 >> 4 = 1, which is before the meal.
@@ -151,46 +151,46 @@ Class DBobj
             ' throws, and nothing here catches it.
             Select Case Convert.ToInt32(BGType, 16) >> 4 ' 以防萬一,故加上Convert.ToInt32加強
                 Case 1  '餐前
-                    Return 2
+                    Return SlotRange.Before_breakfast
                 Case 2  '餐後
-                    Return 3
+                    Return SlotRange.After_breakfast
                 Case Else  '其他 ,再以時間區分
                     ' With no usable type, the split point is the same boundary the two-argument
                     ' overload uses.
                     If MTime > dtUser(2) Then  '過了00:00~餐前再之後，就算是餐後
-                        Return 3 '餐後
+                        Return SlotRange.After_breakfast '餐後
                     Else
-                        Return 2 '餐前
+                        Return SlotRange.Before_breakfast '餐前
                     End If
             End Select
         ElseIf MTime > dtUser(3) AndAlso MTime <= dtUser(5) Then  '午餐
             Select Case Convert.ToInt32(BGType, 16) >> 4
                 Case 1  '餐前
-                    Return 4
+                    Return SlotRange.Before_lunch
                 Case 2  '餐後
-                    Return 5
+                    Return SlotRange.After_lunch
                 Case Else  '其他 ,再以時間區分
                     If MTime > dtUser(4) Then  '過了00:00~餐前再之後，就算是餐後
-                        Return 5 '餐後
+                        Return SlotRange.After_lunch '餐後
                     Else
-                        Return 4 '餐前
+                        Return SlotRange.Before_lunch '餐前
                     End If
             End Select
         ElseIf MTime > dtUser(5) AndAlso MTime <= dtUser(7) Then  '晚餐
             Select Case Convert.ToInt32(BGType, 16) >> 4
                 Case 1  '餐前
-                    Return 6
+                    Return SlotRange.Before_dinner
                 Case 2  '餐後
-                    Return 7
+                    Return SlotRange.After_dinner
                 Case Else  '其他 ,再以時間區分
                     If MTime > dtUser(6) Then  '過了00:00~餐前再之後，就算是餐後
-                        Return 7 '餐後
+                        Return SlotRange.After_dinner '餐後
                     Else
-                        Return 6 '餐前
+                        Return SlotRange.Before_dinner '餐前
                     End If
             End Select
         ElseIf MTime > dtUser(7) AndAlso MTime <= dtUser(8) Then  '睡前
-            Return 8
+            Return SlotRange.Night
         End If
         Return 0
     End Function
