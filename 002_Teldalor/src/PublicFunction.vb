@@ -1193,7 +1193,7 @@ NotInheritable Class PublicFunction
     End Function
     Friend Shared Function getParasTypeName(ByVal ParaseType As Integer, ByVal Lib_Parameter2 As Integer) As String
 
-        Dim iTypeName As String = ""
+        Dim sTypeName As String = ""
 
 
         '0 -----------MP 暫定
@@ -1212,34 +1212,34 @@ NotInheritable Class PublicFunction
                 Select Case Lib_Parameter2
                     Case 0
                         'lib_Parameter = 0 = 血糖
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_Glucose")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_Glucose")
                     Case 6
                         'lib_Parameter = 6 = HCT
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_HCT")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_HCT")
                     Case 7
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_Ketone")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_Ketone")
                     Case 8
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_UA")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_UA")
                     Case 9
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_CHOL")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_CHOL")
                     Case 11
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_Hb")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_Hb")
                     Case 12
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_LAC")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_LAC")
                     Case Else
-                        iTypeName = MainForm.Default.rm.GetString("MP")
+                        sTypeName = MainForm.Default.rm.GetString("MP")
                 End Select
             Case ParasType.BP
-                iTypeName = MainForm.Default.rm.GetString("BP")
+                sTypeName = MainForm.Default.rm.GetString("BP")
             Case ParasType.IRT
-                iTypeName = MainForm.Default.rm.GetString("Thermo")
+                sTypeName = MainForm.Default.rm.GetString("Thermo")
             Case ParasType.Is2in1
-                iTypeName = MainForm.Default.rm.GetString("MPShow_Glucose")
+                sTypeName = MainForm.Default.rm.GetString("MPShow_Glucose")
         End Select
-        Return iTypeName
+        Return sTypeName
     End Function
     Friend Shared Function getParasTypeName2(ByVal ParaseType As Integer, ByVal Lib_Parameter2 As Integer) As String
-        Dim iTypeName As String = ""
+        Dim sTypeName As String = ""
         '0-----------MP 暫定
         '1-----------BP
         '2-----------IRT
@@ -1257,32 +1257,32 @@ NotInheritable Class PublicFunction
                 Select Case Lib_Parameter2
                     Case 0
                         'lib_Parameter = 0 = 血糖
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_Glucose")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_Glucose")
                     Case 6
                         'lib_Parameter = 6 = HCT
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_HCT")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_HCT")
                     Case 1
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_Ketone")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_Ketone")
 
                     Case 3
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_UA")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_UA")
                     Case 2
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_CHOL")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_CHOL")
                     Case 5
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_Hb")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_Hb")
                     Case 4
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_LAC")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_LAC")
                     Case Else
-                        iTypeName = MainForm.Default.rm.GetString("MP")
+                        sTypeName = MainForm.Default.rm.GetString("MP")
                 End Select
             Case ParasType.BP
-                iTypeName = MainForm.Default.rm.GetString("BP")
+                sTypeName = MainForm.Default.rm.GetString("BP")
             Case ParasType.IRT
-                iTypeName = MainForm.Default.rm.GetString("Thermo")
+                sTypeName = MainForm.Default.rm.GetString("Thermo")
             Case ParasType.Is2in1
-                iTypeName = "2in1"
+                sTypeName = "2in1"
         End Select
-        Return iTypeName
+        Return sTypeName
     End Function
     Friend Shared Function getMeterRound(ByVal sMeterNo As String, ByVal MeterType As ParasType) As MeterRound
         Dim iValueType As Integer = 0
