@@ -59,33 +59,33 @@ NotInheritable Class PublicFunction
         Dim str As String = getUserProfileLoAndUp(iType, up_Low)
 
         Select Case iType
-            Case 6, 33, 34, 35
+            Case GetDBData.MeasureType.HCT, GetDBData.MeasureType.HCT_Gen, GetDBData.MeasureType.HCT_AC, GetDBData.MeasureType.HCT_PC
                 Return dr_Now_UserProfile.Item(str).ToString()
         End Select
 
-        If iType = 13 Then
+        If iType = GetDBData.MeasureType.BP_HR Then
             Return dr_Now_UserProfile.Item(str).ToString()
         Else
             ' A type with no target column (for example 7, 9, 10 or 14) leaves str empty, so an
             ' empty string is returned.
             If str <> String.Empty Then
                 Select Case iType
-                    Case 0, 15, 16, 17
+                    Case GetDBData.MeasureType.Glucose, GetDBData.MeasureType.Glucose_Gen, GetDBData.MeasureType.Glucose_AC, GetDBData.MeasureType.Glucose_PC
                         ' Targets always use Round_4To5, whatever rounding the user's meter uses.
                         str = sBGValueTransfer(Single.Parse(dr_Now_UserProfile.Item(str).ToString()), MeterRound.Round_4To5)
-                    Case 1, 18, 19, 20
+                    Case GetDBData.MeasureType.Ketone, GetDBData.MeasureType.Ketone_Gen, GetDBData.MeasureType.Ketone_AC, GetDBData.MeasureType.Ketone_PC
                         str = sKetoneValueTransfer(Single.Parse(dr_Now_UserProfile.Item(str).ToString()), MeterRound.Round_4To5)
-                    Case 2, 21, 22, 23
+                    Case GetDBData.MeasureType.CHOL, GetDBData.MeasureType.CHOL_Gen, GetDBData.MeasureType.CHOL_AC, GetDBData.MeasureType.CHOL_PC
                         str = sCHOLValueTransfer(Single.Parse(dr_Now_UserProfile.Item(str).ToString()), MeterRound.Round_4To5)
-                    Case 3, 24, 25, 26
+                    Case GetDBData.MeasureType.UA, GetDBData.MeasureType.UA_Gen, GetDBData.MeasureType.UA_AC, GetDBData.MeasureType.UA_PC
                         str = sUAValueTransfer(Single.Parse(dr_Now_UserProfile.Item(str).ToString()), MeterRound.Round_4To5)
-                    Case 4, 27, 28, 29
+                    Case GetDBData.MeasureType.Lactate, GetDBData.MeasureType.Lactate_Gen, GetDBData.MeasureType.Lactate_AC, GetDBData.MeasureType.Lactate_PC
                         str = sLACValueTransfer(Single.Parse(dr_Now_UserProfile.Item(str).ToString()), MeterRound.Round_4To5)
-                    Case 5, 30, 31, 32
+                    Case GetDBData.MeasureType.Hb, GetDBData.MeasureType.Hb_Gen, GetDBData.MeasureType.Hb_AC, GetDBData.MeasureType.Hb_PC
                         str = sHBValueTransfer(Single.Parse(dr_Now_UserProfile.Item(str).ToString()), MeterRound.Round_4To5)
-                    Case 8
+                    Case GetDBData.MeasureType.Thermo
                         str = sThermoValueTransfer(Single.Parse(dr_Now_UserProfile.Item(str).ToString()), MeterRound.Round_4To5)
-                    Case 11, 12
+                    Case GetDBData.MeasureType.BP_Sys, GetDBData.MeasureType.BP_Dia
                         str = sBPValueTransfer(Single.Parse(dr_Now_UserProfile.Item(str).ToString()), MeterRound.Round_4To5)
                     Case Else
                 End Select
@@ -458,120 +458,120 @@ NotInheritable Class PublicFunction
         If loORup = False Then
             '---DLL_MP_UserProfile---lower
             Select Case iType
-                Case 0, 15 'Glucose
+                Case GetDBData.MeasureType.Glucose, GetDBData.MeasureType.Glucose_Gen 'Glucose
                     str = "TargetBG_L"
-                Case 1, 18 'Ketone
+                Case GetDBData.MeasureType.Ketone, GetDBData.MeasureType.Ketone_Gen 'Ketone
                     str = "TargetKetone_L"
-                Case 2, 21 'CHOL
+                Case GetDBData.MeasureType.CHOL, GetDBData.MeasureType.CHOL_Gen 'CHOL
                     str = "TargetCHOL_L"
-                Case 3, 24 'UA
+                Case GetDBData.MeasureType.UA, GetDBData.MeasureType.UA_Gen 'UA
                     str = "TargetUA_L"
-                Case 4, 27 'Lactate
+                Case GetDBData.MeasureType.Lactate, GetDBData.MeasureType.Lactate_Gen 'Lactate
                     str = "TargetLAC_L"
-                Case 5, 30 'HB
+                Case GetDBData.MeasureType.Hb, GetDBData.MeasureType.Hb_Gen 'HB
                     str = "TargetHb_L"
-                Case 6, 33
+                Case GetDBData.MeasureType.HCT, GetDBData.MeasureType.HCT_Gen
                     str = "TargetHCT_L"
 
                     '---------BP-----None
-                Case 8 'IRT
+                Case GetDBData.MeasureType.Thermo 'IRT
                     str = "TargetIRT_L"
 
                     '-----------IRT-----None
                     '------BP_SYS/DIA/HR
-                Case 11
+                Case GetDBData.MeasureType.BP_Sys
                     str = "TargetSys_L"
-                Case 12
+                Case GetDBData.MeasureType.BP_Dia
                     str = "TargetDia_L"
-                Case 13
+                Case GetDBData.MeasureType.BP_HR
                     str = "TargetHR_L"
-                Case 16 'Glucose_AC
+                Case GetDBData.MeasureType.Glucose_AC 'Glucose_AC
                     str = "TargetBG_AC_L"
-                Case 17 'Glucose_PC
+                Case GetDBData.MeasureType.Glucose_PC 'Glucose_PC
                     str = "TargetBG_PC_L"
-                Case 19 'Ketone_AC
+                Case GetDBData.MeasureType.Ketone_AC 'Ketone_AC
                     str = "TargetKetone_AC_L"
-                Case 20 'Ketone_PC
+                Case GetDBData.MeasureType.Ketone_PC 'Ketone_PC
                     str = "TargetKetone_PC_L"
-                Case 22 'CHOL_AC
+                Case GetDBData.MeasureType.CHOL_AC 'CHOL_AC
                     str = "TargetCHOL_AC_L"
-                Case 23 'CHOL_PC
+                Case GetDBData.MeasureType.CHOL_PC 'CHOL_PC
                     str = "TargetCHOL_PC_L"
-                Case 25 'UA_AC
+                Case GetDBData.MeasureType.UA_AC 'UA_AC
                     str = "TargetUA_AC_L"
-                Case 26 'UA_PC
+                Case GetDBData.MeasureType.UA_PC 'UA_PC
                     str = "TargetUA_PC_L"
-                Case 28 'Lactate_AC
+                Case GetDBData.MeasureType.Lactate_AC 'Lactate_AC
                     str = "TargetLAC_AC_L"
-                Case 29 'Lactate_PC
+                Case GetDBData.MeasureType.Lactate_PC 'Lactate_PC
                     str = "TargetLAC_PC_L"
-                Case 31 'HB_AC
+                Case GetDBData.MeasureType.Hb_AC 'HB_AC
                     str = "TargetHb_AC_L"
-                Case 32 'HB_PC
+                Case GetDBData.MeasureType.Hb_PC 'HB_PC
                     str = "TargetHb_PC_L"
 
-                Case 34
+                Case GetDBData.MeasureType.HCT_AC
                     str = "TargetHCT_AC_L"
-                Case 35
+                Case GetDBData.MeasureType.HCT_PC
                     str = "TargetHCT_PC_L"
 
             End Select
         Else
             '---DLL_MP_UserProfile---upper
             Select Case iType
-                Case 0, 15 'Glucose
+                Case GetDBData.MeasureType.Glucose, GetDBData.MeasureType.Glucose_Gen 'Glucose
                     str = "TargetBG_U"
-                Case 1, 18 'Ketone
+                Case GetDBData.MeasureType.Ketone, GetDBData.MeasureType.Ketone_Gen 'Ketone
                     str = "TargetKetone_U"
-                Case 2, 21 'CHOL
+                Case GetDBData.MeasureType.CHOL, GetDBData.MeasureType.CHOL_Gen 'CHOL
                     str = "TargetCHOL_U"
-                Case 3, 24 'UA
+                Case GetDBData.MeasureType.UA, GetDBData.MeasureType.UA_Gen 'UA
                     str = "TargetUA_U"
-                Case 4, 27 'Lactate
+                Case GetDBData.MeasureType.Lactate, GetDBData.MeasureType.Lactate_Gen 'Lactate
                     str = "TargetLAC_U"
-                Case 5, 30 'HB
+                Case GetDBData.MeasureType.Hb, GetDBData.MeasureType.Hb_Gen 'HB
                     str = "TargetHb_U"
-                Case 6, 33
+                Case GetDBData.MeasureType.HCT, GetDBData.MeasureType.HCT_Gen
                     str = "TargetHCT_U"
                     '---------BP-----None
-                Case 8 'IRT
+                Case GetDBData.MeasureType.Thermo 'IRT
                     str = "TargetIRT_U"
                     '-----------IRT-----None
                     '------BP_SYS/DIA/HR
-                Case 11
+                Case GetDBData.MeasureType.BP_Sys
                     str = "TargetSys_U"
-                Case 12
+                Case GetDBData.MeasureType.BP_Dia
                     str = "TargetDia_U"
-                Case 13
+                Case GetDBData.MeasureType.BP_HR
                     str = "TargetHR_U"
-                Case 16 'Glucose_AC
+                Case GetDBData.MeasureType.Glucose_AC 'Glucose_AC
                     str = "TargetBG_AC_U"
-                Case 17 'Glucose_PC
+                Case GetDBData.MeasureType.Glucose_PC 'Glucose_PC
                     str = "TargetBG_PC_U"
-                Case 19 'Ketone_AC
+                Case GetDBData.MeasureType.Ketone_AC 'Ketone_AC
                     str = "TargetKetone_AC_U"
-                Case 20 'Ketone_PC
+                Case GetDBData.MeasureType.Ketone_PC 'Ketone_PC
                     str = "TargetKetone_PC_U"
-                Case 22 'CHOL_AC
+                Case GetDBData.MeasureType.CHOL_AC 'CHOL_AC
                     str = "TargetCHOL_AC_U"
-                Case 23 'CHOL_PC
+                Case GetDBData.MeasureType.CHOL_PC 'CHOL_PC
                     str = "TargetCHOL_PC_U"
-                Case 25 'UA_AC
+                Case GetDBData.MeasureType.UA_AC 'UA_AC
                     str = "TargetUA_AC_U"
-                Case 26 'UA_PC
+                Case GetDBData.MeasureType.UA_PC 'UA_PC
                     str = "TargetUA_PC_U"
-                Case 28 'Lactate_AC
+                Case GetDBData.MeasureType.Lactate_AC 'Lactate_AC
                     str = "TargetLAC_AC_U"
-                Case 29 'Lactate_PC
+                Case GetDBData.MeasureType.Lactate_PC 'Lactate_PC
                     str = "TargetLAC_PC_U"
-                Case 31 'HB_AC
+                Case GetDBData.MeasureType.Hb_AC 'HB_AC
                     str = "TargetHb_AC_U"
-                Case 32 'HB_PC
+                Case GetDBData.MeasureType.Hb_PC 'HB_PC
                     str = "TargetHb_PC_U"
 
-                Case 34
+                Case GetDBData.MeasureType.HCT_AC
                     str = "TargetHCT_AC_U"
-                Case 35
+                Case GetDBData.MeasureType.HCT_PC
                     str = "TargetHCT_PC_U"
             End Select
         End If
@@ -579,8 +579,8 @@ NotInheritable Class PublicFunction
     End Function
 #End Region
 
-    Friend Shared Function getUserProfile_Parameter_Range(ByVal UserID As String, ByVal iNo As Integer, ByVal p As Boolean) As String
-        Return GDBD_1.getUserProfile_Parameter_Range(UserID, iNo, p)
+    Friend Shared Function getUserProfile_Parameter_Range(ByVal UserID As String, ByVal iType As Integer, ByVal loORup As Boolean) As String
+        Return GDBD_1.getUserProfile_Parameter_Range(UserID, iType, loORup)
     End Function
 
     ''' <summary>
@@ -595,7 +595,7 @@ NotInheritable Class PublicFunction
         Return getSoftwareSetting(dataName, True)
     End Function
     Friend Shared Function getSoftwareSetting(ByVal dataName As String, ByVal bUserProfile As Boolean) As DataTable
-        Dim IsShowtMeasure As DataTable = New DataTable
+        Dim dtShowMeasure As DataTable = New DataTable
         Dim shift As Integer = 0
         ' Reads only row 0 of dt_SoftSetting. The table must be loaded and must have a column
         ' named dataName holding an integer bit mask.
@@ -605,8 +605,8 @@ NotInheritable Class PublicFunction
         ' 0 (Glucose) and bit 2 (CHOL). A value of 0 gives "0" and an empty table.
         Dim str As String = Convert.ToString(result, 2)
 
-        IsShowtMeasure.Columns.Add("Display", GetType(String))
-        IsShowtMeasure.Columns.Add("Value", GetType(String))
+        dtShowMeasure.Columns.Add("Display", GetType(String))
+        dtShowMeasure.Columns.Add("Value", GetType(String))
 
         While str.Length > 0
             If str.Substring(str.Length - 1, 1) = "1" Then
@@ -630,10 +630,10 @@ NotInheritable Class PublicFunction
                                 ' relies on this order.
                                 Dim mnewMeasure As GetDBData.Meter_Measure = DB2LocalResource_2(mMeasure.measureType, k, bUserProfile)
                                 If mnewMeasure.Name IsNot Nothing AndAlso mnewMeasure.Name <> String.Empty Then
-                                    Dim dr As DataRow = IsShowtMeasure.NewRow()
+                                    Dim dr As DataRow = dtShowMeasure.NewRow()
                                     dr("Display") = mnewMeasure.Name
                                     dr("Value") = CInt(mnewMeasure.measureType)
-                                    IsShowtMeasure.Rows.Add(dr)
+                                    dtShowMeasure.Rows.Add(dr)
                                 End If
                             Next
                         Case GetDBData.MeasureType.BP
@@ -656,17 +656,17 @@ NotInheritable Class PublicFunction
                                     mnewMeasure.Name = MainForm.Default.rm.GetString("UserProfile_Heartrate")
                                 End If
                                 If mnewMeasure.Name IsNot Nothing AndAlso mnewMeasure.Name <> String.Empty Then
-                                    Dim dr As DataRow = IsShowtMeasure.NewRow()
+                                    Dim dr As DataRow = dtShowMeasure.NewRow()
                                     dr("Display") = mnewMeasure.Name
                                     dr("Value") = CInt(mnewMeasure.measureType)
-                                    IsShowtMeasure.Rows.Add(dr)
+                                    dtShowMeasure.Rows.Add(dr)
                                 End If
                             Next
                         Case GetDBData.MeasureType.Thermo
-                            Dim dr As DataRow = IsShowtMeasure.NewRow()
+                            Dim dr As DataRow = dtShowMeasure.NewRow()
                             dr("Display") = mMeasure.Name
                             dr("Value") = CInt(mMeasure.measureType)
-                            IsShowtMeasure.Rows.Add(dr)
+                            dtShowMeasure.Rows.Add(dr)
                         Case Else
                     End Select
                 End If
@@ -676,7 +676,7 @@ NotInheritable Class PublicFunction
             str = str.Substring(0, str.Length - 1)
             shift += 1
         End While
-        Return IsShowtMeasure
+        Return dtShowMeasure
     End Function
 
     ''' <summary>
@@ -688,7 +688,7 @@ NotInheritable Class PublicFunction
         Dim userTmp As String = String.Empty
         ' Heart rate has no unit column. Other types look up a profile column that holds a
         ' UnitType value, which getUnitString turns into text.
-        If type = 13 Then
+        If type = GetDBData.MeasureType.BP_HR Then
             '脈博無單位設定(目前)
             Return MainForm.Default.rm.GetString("BPM")
         Else
@@ -712,14 +712,14 @@ NotInheritable Class PublicFunction
                 Next
             End If
         Else
-            Dim iUserNo As String = String.Empty
+            Dim sUserNo As String = String.Empty
             If dr_Now_UserProfile IsNot Nothing Then
-                iUserNo = dr_Now_UserProfile.Item("UserNo").ToString()
+                sUserNo = dr_Now_UserProfile.Item("UserNo").ToString()
             End If
             For Each item As DataRow In dt_ALL_UserProfile.Rows()
                 ' In edit mode the current user's own row is excluded, so keeping one's existing
                 ' ID is not counted as a duplicate.
-                If item.Item("UserID").ToString() = UserID AndAlso item.Item("UserNo").ToString() <> iUserNo Then
+                If item.Item("UserID").ToString() = UserID AndAlso item.Item("UserNo").ToString() <> sUserNo Then
                     exist = True
                     Exit For
                 End If
@@ -942,9 +942,9 @@ NotInheritable Class PublicFunction
         ' result goes up only when the tenths digit is 9 and the hundredths digit is 5 or more.
         ' Example: 5.95 gives 6, and 5.94 gives 5.
         If (floatPart - floatPartToIntPart > 4) Then
-            Return System.Convert.ToSingle(Math.Floor(CType(((intPart + 1) / 10), [Single])))
+            Return System.Convert.ToSingle(Math.Floor((intPart + 1) / 10))
         Else
-            Return System.Convert.ToSingle(Math.Floor(CType((intPart / 10), [Single])))
+            Return System.Convert.ToSingle(Math.Floor(intPart / 10))
         End If
     End Function
     ''' <summary>
@@ -1178,7 +1178,7 @@ NotInheritable Class PublicFunction
                     ' stays 0. Example: {5, 7, 9} gives AVG 7 and STD sqrt((4 + 0 + 4) / 2) = 2.
                     STD = Math.Sqrt(STD / (list.Count - 1))
                 End If
-                calStatistics.AVG = Convert.ToSingle(AVG)
+                calStatistics.AVG = AVG
                 calStatistics.MAX = list.Item(list.Count - 1)
                 calStatistics.MIN = list.Item(0)
                 calStatistics.Count = list.Count
@@ -1193,7 +1193,7 @@ NotInheritable Class PublicFunction
     End Function
     Friend Shared Function getParasTypeName(ByVal ParaseType As Integer, ByVal Lib_Parameter2 As Integer) As String
 
-        Dim iTypeName As String = ""
+        Dim sTypeName As String = ""
 
 
         '0 -----------MP 暫定
@@ -1207,39 +1207,39 @@ NotInheritable Class PublicFunction
         Select Case ParaseType
             ' Sub-codes here use the MP_Value numbering. Type 3 is named as glucose. Unknown types
             ' return an empty string.
-            Case 0
+            Case ParasType.MP
                 '0 = 血糖, 7 = 酮體, 9 = 膽固醇, 8 = 尿酸, 12 = 乳酸, 11 = B血紅素
                 Select Case Lib_Parameter2
                     Case 0
                         'lib_Parameter = 0 = 血糖
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_Glucose")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_Glucose")
                     Case 6
                         'lib_Parameter = 6 = HCT
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_HCT")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_HCT")
                     Case 7
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_Ketone")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_Ketone")
                     Case 8
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_UA")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_UA")
                     Case 9
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_CHOL")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_CHOL")
                     Case 11
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_Hb")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_Hb")
                     Case 12
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_LAC")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_LAC")
                     Case Else
-                        iTypeName = MainForm.Default.rm.GetString("MP")
+                        sTypeName = MainForm.Default.rm.GetString("MP")
                 End Select
-            Case 1
-                iTypeName = MainForm.Default.rm.GetString("BP")
-            Case 2
-                iTypeName = MainForm.Default.rm.GetString("Thermo")
-            Case 3
-                iTypeName = MainForm.Default.rm.GetString("MPShow_Glucose")
+            Case ParasType.BP
+                sTypeName = MainForm.Default.rm.GetString("BP")
+            Case ParasType.IRT
+                sTypeName = MainForm.Default.rm.GetString("Thermo")
+            Case ParasType.Is2in1
+                sTypeName = MainForm.Default.rm.GetString("MPShow_Glucose")
         End Select
-        Return iTypeName
+        Return sTypeName
     End Function
     Friend Shared Function getParasTypeName2(ByVal ParaseType As Integer, ByVal Lib_Parameter2 As Integer) As String
-        Dim iTypeName As String = ""
+        Dim sTypeName As String = ""
         '0-----------MP 暫定
         '1-----------BP
         '2-----------IRT
@@ -1252,37 +1252,37 @@ NotInheritable Class PublicFunction
         Select Case ParaseType
             ' Unlike getParasTypeName, sub-codes here follow DB_MPType (1 ketone, 2 CHOL, 3 UA, 4
             ' lactate, 5 Hb), and type 3 returns the literal "2in1".
-            Case 0
+            Case ParasType.MP
                 '0 = 血糖, 1 = 酮體, 2 = 膽固醇, 3 = 尿酸, 4 = 乳酸, 5 = B血紅素
                 Select Case Lib_Parameter2
                     Case 0
                         'lib_Parameter = 0 = 血糖
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_Glucose")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_Glucose")
                     Case 6
                         'lib_Parameter = 6 = HCT
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_HCT")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_HCT")
                     Case 1
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_Ketone")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_Ketone")
 
                     Case 3
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_UA")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_UA")
                     Case 2
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_CHOL")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_CHOL")
                     Case 5
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_Hb")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_Hb")
                     Case 4
-                        iTypeName = MainForm.Default.rm.GetString("MPShow_LAC")
+                        sTypeName = MainForm.Default.rm.GetString("MPShow_LAC")
                     Case Else
-                        iTypeName = MainForm.Default.rm.GetString("MP")
+                        sTypeName = MainForm.Default.rm.GetString("MP")
                 End Select
-            Case 1
-                iTypeName = MainForm.Default.rm.GetString("BP")
-            Case 2
-                iTypeName = MainForm.Default.rm.GetString("Thermo")
-            Case 3
-                iTypeName = "2in1"
+            Case ParasType.BP
+                sTypeName = MainForm.Default.rm.GetString("BP")
+            Case ParasType.IRT
+                sTypeName = MainForm.Default.rm.GetString("Thermo")
+            Case ParasType.Is2in1
+                sTypeName = "2in1"
         End Select
-        Return iTypeName
+        Return sTypeName
     End Function
     Friend Shared Function getMeterRound(ByVal sMeterNo As String, ByVal MeterType As ParasType) As MeterRound
         Dim iValueType As Integer = 0
@@ -1338,38 +1338,38 @@ NotInheritable Class PublicFunction
         ' Today's date, as Convert.ToDateTime gives the bounds below, so only the time of day counts.
         Dim recoedTime As DateTime = New DateTime(DateTime.Today.Year, DateTime.Today.Month, DateTime.Today.Day, Convert.ToInt32(sarr1(0)), Convert.ToInt32(sarr1(1)), 0)
         ' SlotTime1 to SlotTime7 must be ascending for the checks below to give one slot per time.
-        Dim sSourceArray(8) As DateTime
-        sSourceArray(0) = Convert.ToDateTime("00:00")
-        sSourceArray(1) = Convert.ToDateTime(My.Settings.SlotTime1)
-        sSourceArray(2) = Convert.ToDateTime(My.Settings.SlotTime2)
-        sSourceArray(3) = Convert.ToDateTime(My.Settings.SlotTime3)
-        sSourceArray(4) = Convert.ToDateTime(My.Settings.SlotTime4)
-        sSourceArray(5) = Convert.ToDateTime(My.Settings.SlotTime5)
-        sSourceArray(6) = Convert.ToDateTime(My.Settings.SlotTime6)
-        sSourceArray(7) = Convert.ToDateTime(My.Settings.SlotTime7)
-        sSourceArray(8) = Convert.ToDateTime("23:59")
-        If (recoedTime >= sSourceArray(0) AndAlso recoedTime <= sSourceArray(1)) Then
+        Dim dtSlotTime(8) As DateTime
+        dtSlotTime(0) = Convert.ToDateTime("00:00")
+        dtSlotTime(1) = Convert.ToDateTime(My.Settings.SlotTime1)
+        dtSlotTime(2) = Convert.ToDateTime(My.Settings.SlotTime2)
+        dtSlotTime(3) = Convert.ToDateTime(My.Settings.SlotTime3)
+        dtSlotTime(4) = Convert.ToDateTime(My.Settings.SlotTime4)
+        dtSlotTime(5) = Convert.ToDateTime(My.Settings.SlotTime5)
+        dtSlotTime(6) = Convert.ToDateTime(My.Settings.SlotTime6)
+        dtSlotTime(7) = Convert.ToDateTime(My.Settings.SlotTime7)
+        dtSlotTime(8) = Convert.ToDateTime("23:59")
+        If (recoedTime >= dtSlotTime(0) AndAlso recoedTime <= dtSlotTime(1)) Then
             Return SlotRange.Morning
         End If
-        If (recoedTime > sSourceArray(1) AndAlso recoedTime <= sSourceArray(2)) Then
+        If (recoedTime > dtSlotTime(1) AndAlso recoedTime <= dtSlotTime(2)) Then
             Return SlotRange.Before_breakfast
         End If
-        If (recoedTime > sSourceArray(2) AndAlso recoedTime <= sSourceArray(3)) Then
+        If (recoedTime > dtSlotTime(2) AndAlso recoedTime <= dtSlotTime(3)) Then
             Return SlotRange.After_breakfast
         End If
-        If (recoedTime > sSourceArray(3) AndAlso recoedTime <= sSourceArray(4)) Then
+        If (recoedTime > dtSlotTime(3) AndAlso recoedTime <= dtSlotTime(4)) Then
             Return SlotRange.Before_lunch
         End If
-        If (recoedTime > sSourceArray(4) AndAlso recoedTime <= sSourceArray(5)) Then
+        If (recoedTime > dtSlotTime(4) AndAlso recoedTime <= dtSlotTime(5)) Then
             Return SlotRange.After_lunch
         End If
-        If (recoedTime > sSourceArray(5) AndAlso recoedTime <= sSourceArray(6)) Then
+        If (recoedTime > dtSlotTime(5) AndAlso recoedTime <= dtSlotTime(6)) Then
             Return SlotRange.Before_dinner
         End If
-        If (recoedTime > sSourceArray(6) AndAlso recoedTime <= sSourceArray(7)) Then
+        If (recoedTime > dtSlotTime(6) AndAlso recoedTime <= dtSlotTime(7)) Then
             Return SlotRange.After_dinner
         End If
-        If (recoedTime > sSourceArray(7) AndAlso recoedTime <= sSourceArray(8)) Then
+        If (recoedTime > dtSlotTime(7) AndAlso recoedTime <= dtSlotTime(8)) Then
             Return SlotRange.Night
         End If
         Return 0
@@ -1409,42 +1409,42 @@ NotInheritable Class PublicFunction
 #Region ""
 
     Friend Shared Function MP_Value(ByVal sMeterNo As String, ByVal sBloodParameter2 As String, ByVal value As Object, ByVal MeterType As ParasType) As String
-        Dim lightStr As String = String.Empty
+        Dim sValueText As String = String.Empty
         ' Same sub-codes as the Sub overload. An unknown code returns an empty string. HCT is
         ' appended as stored, without conversion.
         Select Case Convert.ToInt16(sBloodParameter2.ToString())
             Case 0
-                lightStr &= sBGValueTransfer(Convert.ToSingle(value), getMeterRound(sMeterNo, MeterType))
-                lightStr &= " "
-                lightStr &= getUnitString(My.Settings.GlucoseUnit)
+                sValueText &= sBGValueTransfer(Convert.ToSingle(value), getMeterRound(sMeterNo, MeterType))
+                sValueText &= " "
+                sValueText &= getUnitString(My.Settings.GlucoseUnit)
                 '==================================================
             Case 6 'HCT
-                lightStr = String.Concat(lightStr, value)
-                lightStr &= " "
-                lightStr &= getUnitString(My.Settings.HCTUnit)
+                sValueText = String.Concat(sValueText, value)
+                sValueText &= " "
+                sValueText &= getUnitString(My.Settings.HCTUnit)
             Case 7
-                lightStr &= sKetoneValueTransfer(Convert.ToSingle(value), PublicFunction.MeterRound.Round_Floor)
-                lightStr &= " "
-                lightStr &= getUnitString(My.Settings.KetoneUnit)
+                sValueText &= sKetoneValueTransfer(Convert.ToSingle(value), PublicFunction.MeterRound.Round_Floor)
+                sValueText &= " "
+                sValueText &= getUnitString(My.Settings.KetoneUnit)
             Case 8
-                lightStr &= sUAValueTransfer(Convert.ToSingle(value), getMeterRound(sMeterNo, MeterType))
-                lightStr &= " "
-                lightStr &= getUnitString(My.Settings.UAUnit)
+                sValueText &= sUAValueTransfer(Convert.ToSingle(value), getMeterRound(sMeterNo, MeterType))
+                sValueText &= " "
+                sValueText &= getUnitString(My.Settings.UAUnit)
             Case 9
-                lightStr &= sCHOLValueTransfer(Convert.ToSingle(value), getMeterRound(sMeterNo, MeterType))
-                lightStr &= " "
-                lightStr &= getUnitString(My.Settings.CHOLUnit)
+                sValueText &= sCHOLValueTransfer(Convert.ToSingle(value), getMeterRound(sMeterNo, MeterType))
+                sValueText &= " "
+                sValueText &= getUnitString(My.Settings.CHOLUnit)
             Case 11
-                lightStr &= sHBValueTransfer(Convert.ToSingle(value), PublicFunction.MeterRound.Round_Floor)
-                lightStr &= " "
-                lightStr &= getUnitString(My.Settings.HbUnit)
+                sValueText &= sHBValueTransfer(Convert.ToSingle(value), PublicFunction.MeterRound.Round_Floor)
+                sValueText &= " "
+                sValueText &= getUnitString(My.Settings.HbUnit)
             Case 12
-                lightStr &= sLACValueTransfer(Convert.ToSingle(value), PublicFunction.MeterRound.Round_Floor)
-                lightStr &= " "
-                lightStr &= getUnitString(My.Settings.LactateUnit)
+                sValueText &= sLACValueTransfer(Convert.ToSingle(value), PublicFunction.MeterRound.Round_Floor)
+                sValueText &= " "
+                sValueText &= getUnitString(My.Settings.LactateUnit)
         End Select
 
-        Return lightStr
+        Return sValueText
     End Function
 
 
@@ -1515,10 +1515,10 @@ NotInheritable Class PublicFunction
         ' Convert.ToInt32 of the setting, written in base 2. Example: a TargetShow value of 6
         ' gives "110". In this string the leftmost character is bit value 4 and the rightmost is
         ' bit value 1.
-        Dim iResult_3 As String = Convert.ToString(System.Convert.ToInt32(dt_SoftSetting.Rows(0).Item(Keywrod_targetShow).ToString()), 2)
+        Dim sTargetShowBits As String = Convert.ToString(System.Convert.ToInt32(dt_SoftSetting.Rows(0).Item(Keywrod_targetShow).ToString()), 2)
         If bUserProfile_Page Then
             '使用者介面要顯示是否有設定 ,還未設定的項目仍要顯示
-            If System.Convert.ToInt32(iResult_3) < 1 Then
+            If System.Convert.ToInt32(sTargetShowBits) < 1 Then
                 If k = 2 Then
                     Select Case measureType
                         Case GetDBData.MeasureType.Glucose
@@ -1551,13 +1551,13 @@ NotInheritable Class PublicFunction
         End If
 
         '====================================================================
-        iResult_3 = iResult_3.PadLeft(3, "0"c)
+        sTargetShowBits = sTargetShowBits.PadLeft(3, "0"c)
 
         ' After padding to three characters, k = 0 reads bit value 4 (PC), k = 1 reads bit value 2
         ' (AC) and k = 2 reads bit value 1 (Gen). Example: setting 5 becomes "101", which shows PC
         ' and Gen but not AC. This mapping holds for settings 0 to 7: PadLeft never shortens the
         ' string, so a wider value moves which bits k reads.
-        If iResult_3.Substring(k, 1) = "1" Then
+        If sTargetShowBits.Substring(k, 1) = "1" Then
             'want
             Select Case measureType
                 Case GetDBData.MeasureType.Glucose
@@ -1572,7 +1572,7 @@ NotInheritable Class PublicFunction
                         ' "001" parses as the integer 1, so the Gen suffix is left off only when
                         ' Gen is the only slot enabled. The name then stays as the measure name
                         ' followed by a space.
-                        If System.Convert.ToInt32(iResult_3) <> 1 Then
+                        If System.Convert.ToInt32(sTargetShowBits) <> 1 Then
                             mmrealMeasure.Name &= MainForm.Default.rm.GetString("Gen")
                         End If
                         mmrealMeasure.measureType = GetDBData.MeasureType.Glucose_Gen
@@ -1586,7 +1586,7 @@ NotInheritable Class PublicFunction
                         mmrealMeasure.Name &= MainForm.Default.rm.GetString("AC")
                         mmrealMeasure.measureType = GetDBData.MeasureType.Ketone_AC
                     ElseIf k = 2 Then
-                        If System.Convert.ToInt32(iResult_3) <> 1 Then
+                        If System.Convert.ToInt32(sTargetShowBits) <> 1 Then
                             mmrealMeasure.Name &= MainForm.Default.rm.GetString("Gen")
                         End If
                         mmrealMeasure.measureType = GetDBData.MeasureType.Ketone_Gen
@@ -1600,7 +1600,7 @@ NotInheritable Class PublicFunction
                         mmrealMeasure.Name &= MainForm.Default.rm.GetString("AC")
                         mmrealMeasure.measureType = GetDBData.MeasureType.CHOL_AC
                     ElseIf k = 2 Then
-                        If System.Convert.ToInt32(iResult_3) <> 1 Then
+                        If System.Convert.ToInt32(sTargetShowBits) <> 1 Then
                             mmrealMeasure.Name &= MainForm.Default.rm.GetString("Gen")
                         End If
                         mmrealMeasure.measureType = GetDBData.MeasureType.CHOL_Gen
@@ -1614,7 +1614,7 @@ NotInheritable Class PublicFunction
                         mmrealMeasure.Name &= MainForm.Default.rm.GetString("AC")
                         mmrealMeasure.measureType = GetDBData.MeasureType.UA_AC
                     ElseIf k = 2 Then
-                        If System.Convert.ToInt32(iResult_3) <> 1 Then
+                        If System.Convert.ToInt32(sTargetShowBits) <> 1 Then
                             mmrealMeasure.Name &= MainForm.Default.rm.GetString("Gen")
                         End If
                         mmrealMeasure.measureType = GetDBData.MeasureType.UA_Gen
@@ -1628,7 +1628,7 @@ NotInheritable Class PublicFunction
                         mmrealMeasure.Name &= MainForm.Default.rm.GetString("AC")
                         mmrealMeasure.measureType = GetDBData.MeasureType.Lactate_AC
                     ElseIf k = 2 Then
-                        If System.Convert.ToInt32(iResult_3) <> 1 Then
+                        If System.Convert.ToInt32(sTargetShowBits) <> 1 Then
                             mmrealMeasure.Name &= MainForm.Default.rm.GetString("Gen")
                         End If
                         mmrealMeasure.measureType = GetDBData.MeasureType.Lactate_Gen
@@ -1642,7 +1642,7 @@ NotInheritable Class PublicFunction
                         mmrealMeasure.Name &= MainForm.Default.rm.GetString("AC")
                         mmrealMeasure.measureType = GetDBData.MeasureType.Hb_AC
                     ElseIf k = 2 Then
-                        If System.Convert.ToInt32(iResult_3) <> 1 Then
+                        If System.Convert.ToInt32(sTargetShowBits) <> 1 Then
                             mmrealMeasure.Name &= MainForm.Default.rm.GetString("Gen")
                         End If
                         mmrealMeasure.measureType = GetDBData.MeasureType.Hb_Gen
@@ -1656,7 +1656,7 @@ NotInheritable Class PublicFunction
                         mmrealMeasure.Name &= MainForm.Default.rm.GetString("AC")
                         mmrealMeasure.measureType = GetDBData.MeasureType.HCT_AC
                     ElseIf k = 2 Then
-                        If System.Convert.ToInt32(iResult_3) <> 1 Then
+                        If System.Convert.ToInt32(sTargetShowBits) <> 1 Then
                             mmrealMeasure.Name &= MainForm.Default.rm.GetString("Gen")
                         End If
                         mmrealMeasure.measureType = GetDBData.MeasureType.HCT_Gen
@@ -1721,9 +1721,9 @@ NotInheritable Class PublicFunction
         Return GDBD_1.findData_MResult(scmd)
     End Function
 
-    Friend Shared Function DB_MP_Convert2_DLL(ByVal p As Integer) As Integer
+    Friend Shared Function DB_MP_Convert2_DLL(ByVal iGraphType As Integer) As Integer
         Dim ireturnValue As Integer = 0
-        Select Case p
+        Select Case iGraphType
             Case MetergraphType.Glucose
                 ireturnValue = 0
             Case MetergraphType.Ketone
@@ -1750,34 +1750,34 @@ NotInheritable Class PublicFunction
         Dim pointOK As Boolean = False
         '先判別是不是改過單位
         Select Case (iType)
-            Case 0, 15, 16, 17
+            Case GetDBData.MeasureType.Glucose, GetDBData.MeasureType.Glucose_Gen, GetDBData.MeasureType.Glucose_AC, GetDBData.MeasureType.Glucose_PC
                 If Not My.Settings.GlucoseUnit = UnitType.mgdL Then
                     pointOK = True
                 End If
 
-            Case 1, 18, 19, 20
+            Case GetDBData.MeasureType.Ketone, GetDBData.MeasureType.Ketone_Gen, GetDBData.MeasureType.Ketone_AC, GetDBData.MeasureType.Ketone_PC
                 pointOK = True
-            Case 2, 21, 22, 23
+            Case GetDBData.MeasureType.CHOL, GetDBData.MeasureType.CHOL_Gen, GetDBData.MeasureType.CHOL_AC, GetDBData.MeasureType.CHOL_PC
                 If Not My.Settings.CHOLUnit = UnitType.mgdL Then
                     pointOK = True
                 End If
 
-            Case 3, 24, 25, 26
+            Case GetDBData.MeasureType.UA, GetDBData.MeasureType.UA_Gen, GetDBData.MeasureType.UA_AC, GetDBData.MeasureType.UA_PC
                 pointOK = True
-            Case 4, 27, 28, 29 'Lactate_PC
+            Case GetDBData.MeasureType.Lactate, GetDBData.MeasureType.Lactate_Gen, GetDBData.MeasureType.Lactate_AC, GetDBData.MeasureType.Lactate_PC 'Lactate_PC
                 pointOK = True
-            Case 5, 30, 31, 32 'HB_PC
+            Case GetDBData.MeasureType.Hb, GetDBData.MeasureType.Hb_Gen, GetDBData.MeasureType.Hb_AC, GetDBData.MeasureType.Hb_PC 'HB_PC
                 pointOK = True
-            Case 6, 33, 34, 35
+            Case GetDBData.MeasureType.HCT, GetDBData.MeasureType.HCT_Gen, GetDBData.MeasureType.HCT_AC, GetDBData.MeasureType.HCT_PC
                 pointOK = False
-            Case 8
+            Case GetDBData.MeasureType.Thermo
                 pointOK = True
-            Case 11, 12
+            Case GetDBData.MeasureType.BP_Sys, GetDBData.MeasureType.BP_Dia
                 If Not My.Settings.SBPUnit = UnitType.mmHg Then
                     pointOK = True
                 End If
 
-            Case 13
+            Case GetDBData.MeasureType.BP_HR
                 pointOK = False
         End Select
         If Not pointOK Then
@@ -1800,7 +1800,7 @@ NotInheritable Class PublicFunction
 
         '先判別是不是改過單位
         Select Case iType
-            Case 0, 15, 16, 17
+            Case GetDBData.MeasureType.Glucose, GetDBData.MeasureType.Glucose_Gen, GetDBData.MeasureType.Glucose_AC, GetDBData.MeasureType.Glucose_PC
                 If My.Settings.GlucoseUnit = UnitType.mgdL Then
                     str = Value
                 ElseIf My.Settings.GlucoseUnit = UnitType.mmolL Then
@@ -1808,18 +1808,17 @@ NotInheritable Class PublicFunction
                     str = (Single.Parse(Value) * 18).ToString()
                 End If
 
-            Case 1, 18, 19, 20
+            Case GetDBData.MeasureType.Ketone, GetDBData.MeasureType.Ketone_Gen, GetDBData.MeasureType.Ketone_AC, GetDBData.MeasureType.Ketone_PC
                 str = (Single.Parse(Value) * 30).ToString()
-            Case 2, 21, 22, 23
+            Case GetDBData.MeasureType.CHOL, GetDBData.MeasureType.CHOL_Gen, GetDBData.MeasureType.CHOL_AC, GetDBData.MeasureType.CHOL_PC
                 If My.Settings.CHOLUnit = UnitType.mgdL Then
                     str = Value
                 ElseIf My.Settings.CHOLUnit = UnitType.mmolL Then
-                    Dim dM As Double = 38.665
                     ' Example: 5.2 mmol/L gives 201.058.
-                    str = (Double.Parse(Value) * dM).ToString()
+                    str = (Double.Parse(Value) * 38.665).ToString()
                 End If
 
-            Case 3, 24, 25, 26
+            Case GetDBData.MeasureType.UA, GetDBData.MeasureType.UA_Gen, GetDBData.MeasureType.UA_AC, GetDBData.MeasureType.UA_PC
                 If My.Settings.UAUnit = UnitType.mgdL Then
                     str = (Single.Parse(Value) * 10).ToString()
                 ElseIf My.Settings.UAUnit = UnitType.umolL Then
@@ -1827,13 +1826,13 @@ NotInheritable Class PublicFunction
                     ' scale used by UAValueTransfer.
                     str = (Single.Parse(Value) * 10 / 59.48F).ToString()
                 End If
-            Case 4, 27, 28, 29
+            Case GetDBData.MeasureType.Lactate, GetDBData.MeasureType.Lactate_Gen, GetDBData.MeasureType.Lactate_AC, GetDBData.MeasureType.Lactate_PC
                 str = (Single.Parse(Value) * 9.008F).ToString()
-            Case 5, 30, 31, 32
+            Case GetDBData.MeasureType.Hb, GetDBData.MeasureType.Hb_Gen, GetDBData.MeasureType.Hb_AC, GetDBData.MeasureType.Hb_PC
                 str = (Single.Parse(Value) * 10).ToString()
-            Case 6, 33, 34, 35
+            Case GetDBData.MeasureType.HCT, GetDBData.MeasureType.HCT_Gen, GetDBData.MeasureType.HCT_AC, GetDBData.MeasureType.HCT_PC
                 str = Value
-            Case 8
+            Case GetDBData.MeasureType.Thermo
                 '3343會直接量到90幾會有bug
                 If My.Settings.SThermoUnit = UnitType.C Then
                     str = (Single.Parse(Value) * 10).ToString()
@@ -1841,7 +1840,7 @@ NotInheritable Class PublicFunction
                     ' Example: 97.7 °F gives (97.7 - 32) × 5 / 9 × 10 = 365.
                     str = ((Single.Parse(Value) - 32) * 5 / 9 * 10).ToString()
                 End If
-            Case 11, 12
+            Case GetDBData.MeasureType.BP_Sys, GetDBData.MeasureType.BP_Dia
                 If My.Settings.SBPUnit = UnitType.mmHg Then
                     str = Value
                 End If
@@ -1849,7 +1848,7 @@ NotInheritable Class PublicFunction
                     ' Example: 16 kPa gives 120.
                     str = (Single.Parse(Value) * 7.5F).ToString()
                 End If
-            Case 13
+            Case GetDBData.MeasureType.BP_HR
                 str = Value
         End Select
         Return str
@@ -1931,10 +1930,10 @@ NotInheritable Class PublicFunction
             Dim iSelectType As Integer = Convert.ToInt32(comboBox.SelectedValue)
 
             If (iSelectType = SlotRange.All) Then
-                Dim _iU As Single = 0
+                Dim fAllU As Single = 0
                 ' The lower bound starts at 999. With no slot rows before the last item, the
                 ' results stay 0 and 999.
-                Dim _iL As Single = 999
+                Dim fAllL As Single = 999
                 ' Stops before the last combo item, which this branch takes to be the All entry.
                 ' Items must be DataRowView rows with a "value" column.
                 For k As Integer = 0 To comboBox.Items.Count() - 2
@@ -1945,17 +1944,17 @@ NotInheritable Class PublicFunction
                     ' The All range is the widest span over the slots: the highest upper and the
                     ' lowest lower. Example: Gen 70–140, AC 80–130 and PC 90–180 give 70–180, in
                     ' display units.
-                    If (_iU < fTargetU) Then
-                        _iU = fTargetU
+                    If (fAllU < fTargetU) Then
+                        fAllU = fTargetU
                     End If
 
-                    If (_iL > fTargetL) Then
-                        _iL = fTargetL
+                    If (fAllL > fTargetL) Then
+                        fAllL = fTargetL
                     End If
                 Next
 
-                fTargetU = _iU
-                fTargetL = _iL
+                fTargetU = fAllU
+                fTargetL = fAllL
             Else
                 getTarget_2(iSelectType, iMP, fTargetU, fTargetL)
             End If
@@ -2351,9 +2350,7 @@ NotInheritable Class PublicFunction
         If (N1 <> 0) Then
             ' Example: N2 = 3 of N1 = 8 gives "37.50". When N1 is 0 the result is "0.00". The text
             ' is formatted in the current culture.
-            Dim NTmp3 As Double = CType(CType(N2, Double) / CType(N1, Double) * 100, Double)
-
-            Return String.Format("{0:F2}", NTmp3)
+            Return String.Format("{0:F2}", N2 / N1 * 100)
         End If
 
         Return String.Format("{0:F2}", 0)
@@ -2779,19 +2776,14 @@ NotInheritable Class PublicFunction
             Return DateTime.Now
         End If
         ' The time is fixed at 01:01:01, so parsed dates never fall exactly on midnight.
-        Dim recoedDateTime As DateTime = New DateTime(Convert.ToInt32(sarr1(0)), Convert.ToInt32(sarr1(1)), Convert.ToInt32(sarr1(2)), 1, 1, 1)
-        Return recoedDateTime
+        Return New DateTime(Convert.ToInt32(sarr1(0)), Convert.ToInt32(sarr1(1)), Convert.ToInt32(sarr1(2)), 1, 1, 1)
     End Function
     Public Shared Function DateTime2String_Date(ByVal dateTime As Date) As String
-        Dim sDate As String = String.Empty
         ' Month and day are zero-padded to two digits. The year is not padded.
-        sDate = dateTime.Year.ToString & "/" & dateTime.Month.ToString("00") & "/" & dateTime.Day.ToString("00")
-        Return sDate
+        Return dateTime.Year.ToString & "/" & dateTime.Month.ToString("00") & "/" & dateTime.Day.ToString("00")
     End Function
     Public Shared Function DateTime2String_Time(ByVal dt As Date) As String
-        Dim sTime As String = String.Empty
-        sTime = dt.Hour.ToString("00") & ":" & dt.Minute.ToString("00")
-        Return sTime
+        Return dt.Hour.ToString("00") & ":" & dt.Minute.ToString("00")
     End Function
 
     'YYYY/MM/DD
@@ -2840,11 +2832,11 @@ NotInheritable Class PublicFunction
     Public Shared Function getBluetooth_COM_Port_List() As List(Of String)
         Dim COM_Port_List As New List(Of String)
         Dim strPort As String = String.Empty
-        Dim strBaudRate As BaudRateType = 0
+        Dim baudRate As BaudRateType = 0
 
         Try
             ' If detection throws, strPort stays empty, and only port 1 is removed below.
-            ConnectionParamUtil.DetectStollmannBTParam(strPort, strBaudRate)
+            ConnectionParamUtil.DetectStollmannBTParam(strPort, baudRate)
         Catch
 
         End Try
@@ -2901,16 +2893,16 @@ NotInheritable Class PublicFunction
 
     Public Shared Function getTeldalor_COM_Port_List() As List(Of String)
         Dim COM_Port_List As New List(Of String)
-        Dim PC_All_PORT_List() As String = {"Prolific", "Silicon", "TeldaLor"}
+        Dim sCaptionKeywords() As String = {"Prolific", "Silicon", "TeldaLor"}
 
 
         'SELECT * FROM Win32_SerialPort ->不支援虛擬COM Port
         ' Without WMI (Mono) the query throws, and the list stays empty.
         Try
-            For i = 0 To PC_All_PORT_List.Length - 1
+            For i = 0 To sCaptionKeywords.Length - 1
                 ' Each keyword runs its own query. A device whose caption matches more than one
                 ' keyword is added more than once.
-                Dim _moSearcher As System.Management.ManagementObjectSearcher = New System.Management.ManagementObjectSearcher("root\CIMV2", "SELECT * FROM Win32_PnPEntity  WHERE Caption LIKE '%" & PC_All_PORT_List(i).Trim & "%'    AND Caption LIKE '%(COM%'")
+                Dim _moSearcher As System.Management.ManagementObjectSearcher = New System.Management.ManagementObjectSearcher("root\CIMV2", "SELECT * FROM Win32_PnPEntity  WHERE Caption LIKE '%" & sCaptionKeywords(i).Trim & "%'    AND Caption LIKE '%(COM%'")
                 Dim _moResults As System.Management.ManagementObjectCollection = _moSearcher.Get()
                 If _moResults.Count >= 1 Then
                     For Each _mo As System.Management.ManagementObject In _moResults
@@ -2933,9 +2925,9 @@ NotInheritable Class PublicFunction
 
     End Function
 
-    Private Shared Sub MS_Color(ByVal p As Integer, ByRef Color_Line As Color, ByRef Color_Avg As Color)
+    Private Shared Sub MS_Color(ByVal iSlot As Integer, ByRef Color_Line As Color, ByRef Color_Avg As Color)
         ' Slots not listed, such as QC or All, use the Gen colours.
-        Select Case CType(p, MeterSlotType)
+        Select Case CType(iSlot, MeterSlotType)
             Case MeterSlotType.Gen
                 Color_Line = PCLinkMSChart.default_COLOR.COLOR_Line1
                 Color_Avg = PCLinkMSChart.default_COLOR.COLOR_Avg1
@@ -2989,19 +2981,19 @@ NotInheritable Class PublicFunction
     End Function
 
     Private Shared Function getMSChart_MarkStyle(ByVal meterSlotType As MeterSlotType) As PCLinkMSChart.MSchart_MarkerStyle
-        Dim markStyle As PCLinkMSChart.MSchart_MarkerStyle = CType(0, PCLinkMSChart.MSchart_MarkerStyle)
+        Dim markStyle As PCLinkMSChart.MSchart_MarkerStyle = PCLinkMSChart.MSchart_MarkerStyle.None
         ' Slots not listed use marker style 0.
         Select Case meterSlotType
             Case MeterSlotType.Gen
-                markStyle = CType(4, PCLinkMSChart.MSchart_MarkerStyle)
+                markStyle = PCLinkMSChart.MSchart_MarkerStyle.Triangle
             Case MeterSlotType.AC
-                markStyle = CType(1, PCLinkMSChart.MSchart_MarkerStyle)
+                markStyle = PCLinkMSChart.MSchart_MarkerStyle.Square
             Case MeterSlotType.PC
-                markStyle = CType(3, PCLinkMSChart.MSchart_MarkerStyle)
+                markStyle = PCLinkMSChart.MSchart_MarkerStyle.Diamond
             Case MeterSlotType.Exercise
-                markStyle = CType(7, PCLinkMSChart.MSchart_MarkerStyle)
+                markStyle = PCLinkMSChart.MSchart_MarkerStyle.Star5
             Case Else
-                markStyle = CType(0, PCLinkMSChart.MSchart_MarkerStyle)
+                markStyle = PCLinkMSChart.MSchart_MarkerStyle.None
         End Select
         Return markStyle
     End Function
@@ -3165,10 +3157,10 @@ NotInheritable Class PublicFunction
         End Select
     End Sub
 
-    Friend Shared Function getComboboxDropDownWidth_1(ByVal CBox_UserName As ComboBox, ByVal g As Graphics) As Integer
-        Dim iWidth As Integer = CBox_UserName.Width
-        For k As Integer = 0 To CBox_UserName.Items.Count - 1
-            Dim size As SizeF = g.MeasureString(CBox_UserName.Items(k).ToString(), CBox_UserName.Font)
+    Friend Shared Function getComboboxDropDownWidth_1(ByVal comboBox As ComboBox, ByVal g As Graphics) As Integer
+        Dim iWidth As Integer = comboBox.Width
+        For k As Integer = 0 To comboBox.Items.Count - 1
+            Dim size As SizeF = g.MeasureString(comboBox.Items(k).ToString(), comboBox.Font)
             ' The result is never narrower than the combo box itself. It grows to the widest item
             ' text, measured with the box's font.
             If iWidth < CInt(Math.Truncate(size.Width)) Then
@@ -3178,14 +3170,14 @@ NotInheritable Class PublicFunction
         Return iWidth
     End Function
 
-    Friend Shared Function getComboboxDropDownWidth(ByVal tmp As DataTable, ByVal CBox_UserName As ComboBox, ByVal g As Graphics) As Integer
-        Dim iWidth As Integer = CBox_UserName.Width
+    Friend Shared Function getComboboxDropDownWidth(ByVal dtItems As DataTable, ByVal comboBox As ComboBox, ByVal g As Graphics) As Integer
+        Dim iWidth As Integer = comboBox.Width
         ' A missing "Display" column or other failure is swallowed, and the width found so far is
         ' returned.
         Try
-            For k As Integer = 0 To tmp.Rows.Count - 1
-                Dim sText As String = tmp.Rows(k)("Display").ToString()
-                Dim size As SizeF = g.MeasureString(sText, CBox_UserName.Font)
+            For k As Integer = 0 To dtItems.Rows.Count - 1
+                Dim sText As String = dtItems.Rows(k)("Display").ToString()
+                Dim size As SizeF = g.MeasureString(sText, comboBox.Font)
                 If iWidth < CInt(Math.Truncate(size.Width)) Then
                     iWidth = CInt(Math.Truncate(size.Width))
                 End If
@@ -3195,10 +3187,10 @@ NotInheritable Class PublicFunction
         Return iWidth
     End Function
 
-    Friend Shared Function getComboboxDropDownWidth(ByVal iWidth As Integer, ByVal tmp As DataTable, ByVal s As String, ByVal g As Graphics, ByVal font As Font) As Integer
+    Friend Shared Function getComboboxDropDownWidth(ByVal iWidth As Integer, ByVal dtItems As DataTable, ByVal sColumnName As String, ByVal g As Graphics, ByVal font As Font) As Integer
         Dim iMaxWidth As Integer = iWidth
-        For Each dr As DataRow In tmp.Rows
-            Dim size As SizeF = g.MeasureString(dr(s).ToString(), font)
+        For Each dr As DataRow In dtItems.Rows
+            Dim size As SizeF = g.MeasureString(dr(sColumnName).ToString(), font)
             If iMaxWidth < CInt(Math.Truncate(size.Width)) Then
                 iMaxWidth = CInt(Math.Truncate(size.Width))
             End If
@@ -3206,12 +3198,12 @@ NotInheritable Class PublicFunction
         Return iMaxWidth
     End Function
 
-    Friend Shared Function getComboboxDropDownWidth(ByVal tmp As DataTable, ByVal CBox_UserName As ComboBox, ByVal g As Graphics, ByVal sShowName As String) As Integer
-        Dim iWidth As Integer = CBox_UserName.Width
+    Friend Shared Function getComboboxDropDownWidth(ByVal dtItems As DataTable, ByVal comboBox As ComboBox, ByVal g As Graphics, ByVal sShowName As String) As Integer
+        Dim iWidth As Integer = comboBox.Width
         Try
-            For k As Integer = 0 To tmp.Rows.Count - 1
-                Dim sText As String = tmp.Rows(k)(sShowName).ToString()
-                Dim size As SizeF = g.MeasureString(sText, CBox_UserName.Font)
+            For k As Integer = 0 To dtItems.Rows.Count - 1
+                Dim sText As String = dtItems.Rows(k)(sShowName).ToString()
+                Dim size As SizeF = g.MeasureString(sText, comboBox.Font)
                 ' Uses <= and adds 5 pixels, so text exactly as wide as the box still gets
                 ' padding.
                 If iWidth <= CInt(Math.Truncate(size.Width)) Then
@@ -3223,18 +3215,18 @@ NotInheritable Class PublicFunction
         Return iWidth
     End Function
 
-    Friend Shared Function stringWrap(ByVal label5 As Label, ByVal iLocation_X As Integer, ByVal g As Graphics) As String
-        Dim words() As String = label5.Text.Split(" "c)
+    Friend Shared Function stringWrap(ByVal label As Label, ByVal iLocation_X As Integer, ByVal g As Graphics) As String
+        Dim words() As String = label.Text.Split(" "c)
         Dim lines As New List(Of String)
         ' Lines must stay narrower than the distance from the label's left edge to iLocation_X.
-        Dim maxWidth As Integer = iLocation_X - label5.Location.X
+        Dim maxWidth As Integer = iLocation_X - label.Location.X
         Dim line As String = String.Empty
         Dim result As String
         For k As Integer = 0 To words.Length - 1
-            Dim size As SizeF = g.MeasureString(words(k), label5.Font)
+            Dim size As SizeF = g.MeasureString(words(k), label.Font)
             ' The empty-line test lets a word wider than maxWidth sit alone on a line. Without it,
             ' the k -= 1 below would retry that word forever.
-            If g.MeasureString(line, label5.Font).Width + CInt(Math.Truncate(size.Width)) < maxWidth OrElse line = String.Empty Then
+            If g.MeasureString(line, label.Font).Width + CInt(Math.Truncate(size.Width)) < maxWidth OrElse line = String.Empty Then
                 line = line & words(k) & " "
             Else
                 ' Steps back so the word that did not fit starts the next line.
@@ -3257,23 +3249,23 @@ NotInheritable Class PublicFunction
 
     Friend Shared Function CheckTypeAndRange(ByVal ValueType As Integer, ByVal inputValue As String, ByVal MinV As Single, ByVal MaxV As Single, ByRef OverValue As String) As Boolean
         Select Case ValueType
-            Case 0, 15, 16, 17
+            Case GetDBData.MeasureType.Glucose, GetDBData.MeasureType.Glucose_Gen, GetDBData.MeasureType.Glucose_AC, GetDBData.MeasureType.Glucose_PC
                 ' OverValue is MaxV in display units, for the caller's message. An unmapped
                 ' ValueType leaves OverValue as it was passed in.
                 OverValue = sBGValueTransfer(MaxV, MeterRound.Round_4To5)
-            Case 1, 18, 19, 20
+            Case GetDBData.MeasureType.Ketone, GetDBData.MeasureType.Ketone_Gen, GetDBData.MeasureType.Ketone_AC, GetDBData.MeasureType.Ketone_PC
                 OverValue = sKetoneValueTransfer(MaxV, MeterRound.Round_4To5)
-            Case 2, 21, 22, 23
+            Case GetDBData.MeasureType.CHOL, GetDBData.MeasureType.CHOL_Gen, GetDBData.MeasureType.CHOL_AC, GetDBData.MeasureType.CHOL_PC
                 OverValue = sCHOLValueTransfer(MaxV, MeterRound.Round_4To5)
-            Case 3, 24, 25, 26
+            Case GetDBData.MeasureType.UA, GetDBData.MeasureType.UA_Gen, GetDBData.MeasureType.UA_AC, GetDBData.MeasureType.UA_PC
                 OverValue = sUAValueTransfer(MaxV, MeterRound.Round_4To5)
-            Case 4, 27, 28, 29
+            Case GetDBData.MeasureType.Lactate, GetDBData.MeasureType.Lactate_Gen, GetDBData.MeasureType.Lactate_AC, GetDBData.MeasureType.Lactate_PC
                 OverValue = sLACValueTransfer(MaxV, MeterRound.Round_4To5)
-            Case 5, 30, 31, 32
+            Case GetDBData.MeasureType.Hb, GetDBData.MeasureType.Hb_Gen, GetDBData.MeasureType.Hb_AC, GetDBData.MeasureType.Hb_PC
                 OverValue = sHBValueTransfer(MaxV, MeterRound.Round_4To5)
-            Case 8
+            Case GetDBData.MeasureType.Thermo
                 OverValue = sThermoValueTransfer(MaxV, MeterRound.Round_4To5)
-            Case 11, 12
+            Case GetDBData.MeasureType.BP_Sys, GetDBData.MeasureType.BP_Dia
                 OverValue = sBPValueTransfer(MaxV, MeterRound.Round_4To5)
         End Select
         ' MinV and MaxV are on the stored scale, so the input is converted back first. Both ends
