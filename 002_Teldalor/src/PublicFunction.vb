@@ -458,23 +458,23 @@ NotInheritable Class PublicFunction
         If loORup = False Then
             '---DLL_MP_UserProfile---lower
             Select Case iType
-                Case GetDBData.MeasureType.Glucose, GetDBData.MeasureType.Glucose_Gen 'Glucose
+                Case GetDBData.MeasureType.Glucose, GetDBData.MeasureType.Glucose_Gen
                     str = "TargetBG_L"
-                Case GetDBData.MeasureType.Ketone, GetDBData.MeasureType.Ketone_Gen 'Ketone
+                Case GetDBData.MeasureType.Ketone, GetDBData.MeasureType.Ketone_Gen
                     str = "TargetKetone_L"
-                Case GetDBData.MeasureType.CHOL, GetDBData.MeasureType.CHOL_Gen 'CHOL
+                Case GetDBData.MeasureType.CHOL, GetDBData.MeasureType.CHOL_Gen
                     str = "TargetCHOL_L"
-                Case GetDBData.MeasureType.UA, GetDBData.MeasureType.UA_Gen 'UA
+                Case GetDBData.MeasureType.UA, GetDBData.MeasureType.UA_Gen
                     str = "TargetUA_L"
-                Case GetDBData.MeasureType.Lactate, GetDBData.MeasureType.Lactate_Gen 'Lactate
+                Case GetDBData.MeasureType.Lactate, GetDBData.MeasureType.Lactate_Gen
                     str = "TargetLAC_L"
-                Case GetDBData.MeasureType.Hb, GetDBData.MeasureType.Hb_Gen 'HB
+                Case GetDBData.MeasureType.Hb, GetDBData.MeasureType.Hb_Gen
                     str = "TargetHb_L"
                 Case GetDBData.MeasureType.HCT, GetDBData.MeasureType.HCT_Gen
                     str = "TargetHCT_L"
 
                     '---------BP-----None
-                Case GetDBData.MeasureType.Thermo 'IRT
+                Case GetDBData.MeasureType.Thermo
                     str = "TargetIRT_L"
 
                     '-----------IRT-----None
@@ -485,29 +485,29 @@ NotInheritable Class PublicFunction
                     str = "TargetDia_L"
                 Case GetDBData.MeasureType.BP_HR
                     str = "TargetHR_L"
-                Case GetDBData.MeasureType.Glucose_AC 'Glucose_AC
+                Case GetDBData.MeasureType.Glucose_AC
                     str = "TargetBG_AC_L"
-                Case GetDBData.MeasureType.Glucose_PC 'Glucose_PC
+                Case GetDBData.MeasureType.Glucose_PC
                     str = "TargetBG_PC_L"
-                Case GetDBData.MeasureType.Ketone_AC 'Ketone_AC
+                Case GetDBData.MeasureType.Ketone_AC
                     str = "TargetKetone_AC_L"
-                Case GetDBData.MeasureType.Ketone_PC 'Ketone_PC
+                Case GetDBData.MeasureType.Ketone_PC
                     str = "TargetKetone_PC_L"
-                Case GetDBData.MeasureType.CHOL_AC 'CHOL_AC
+                Case GetDBData.MeasureType.CHOL_AC
                     str = "TargetCHOL_AC_L"
-                Case GetDBData.MeasureType.CHOL_PC 'CHOL_PC
+                Case GetDBData.MeasureType.CHOL_PC
                     str = "TargetCHOL_PC_L"
-                Case GetDBData.MeasureType.UA_AC 'UA_AC
+                Case GetDBData.MeasureType.UA_AC
                     str = "TargetUA_AC_L"
-                Case GetDBData.MeasureType.UA_PC 'UA_PC
+                Case GetDBData.MeasureType.UA_PC
                     str = "TargetUA_PC_L"
-                Case GetDBData.MeasureType.Lactate_AC 'Lactate_AC
+                Case GetDBData.MeasureType.Lactate_AC
                     str = "TargetLAC_AC_L"
-                Case GetDBData.MeasureType.Lactate_PC 'Lactate_PC
+                Case GetDBData.MeasureType.Lactate_PC
                     str = "TargetLAC_PC_L"
-                Case GetDBData.MeasureType.Hb_AC 'HB_AC
+                Case GetDBData.MeasureType.Hb_AC
                     str = "TargetHb_AC_L"
-                Case GetDBData.MeasureType.Hb_PC 'HB_PC
+                Case GetDBData.MeasureType.Hb_PC
                     str = "TargetHb_PC_L"
 
                 Case GetDBData.MeasureType.HCT_AC
@@ -519,22 +519,22 @@ NotInheritable Class PublicFunction
         Else
             '---DLL_MP_UserProfile---upper
             Select Case iType
-                Case GetDBData.MeasureType.Glucose, GetDBData.MeasureType.Glucose_Gen 'Glucose
+                Case GetDBData.MeasureType.Glucose, GetDBData.MeasureType.Glucose_Gen
                     str = "TargetBG_U"
-                Case GetDBData.MeasureType.Ketone, GetDBData.MeasureType.Ketone_Gen 'Ketone
+                Case GetDBData.MeasureType.Ketone, GetDBData.MeasureType.Ketone_Gen
                     str = "TargetKetone_U"
-                Case GetDBData.MeasureType.CHOL, GetDBData.MeasureType.CHOL_Gen 'CHOL
+                Case GetDBData.MeasureType.CHOL, GetDBData.MeasureType.CHOL_Gen
                     str = "TargetCHOL_U"
-                Case GetDBData.MeasureType.UA, GetDBData.MeasureType.UA_Gen 'UA
+                Case GetDBData.MeasureType.UA, GetDBData.MeasureType.UA_Gen
                     str = "TargetUA_U"
-                Case GetDBData.MeasureType.Lactate, GetDBData.MeasureType.Lactate_Gen 'Lactate
+                Case GetDBData.MeasureType.Lactate, GetDBData.MeasureType.Lactate_Gen
                     str = "TargetLAC_U"
-                Case GetDBData.MeasureType.Hb, GetDBData.MeasureType.Hb_Gen 'HB
+                Case GetDBData.MeasureType.Hb, GetDBData.MeasureType.Hb_Gen
                     str = "TargetHb_U"
                 Case GetDBData.MeasureType.HCT, GetDBData.MeasureType.HCT_Gen
                     str = "TargetHCT_U"
                     '---------BP-----None
-                Case GetDBData.MeasureType.Thermo 'IRT
+                Case GetDBData.MeasureType.Thermo
                     str = "TargetIRT_U"
                     '-----------IRT-----None
                     '------BP_SYS/DIA/HR
@@ -544,29 +544,29 @@ NotInheritable Class PublicFunction
                     str = "TargetDia_U"
                 Case GetDBData.MeasureType.BP_HR
                     str = "TargetHR_U"
-                Case GetDBData.MeasureType.Glucose_AC 'Glucose_AC
+                Case GetDBData.MeasureType.Glucose_AC
                     str = "TargetBG_AC_U"
-                Case GetDBData.MeasureType.Glucose_PC 'Glucose_PC
+                Case GetDBData.MeasureType.Glucose_PC
                     str = "TargetBG_PC_U"
-                Case GetDBData.MeasureType.Ketone_AC 'Ketone_AC
+                Case GetDBData.MeasureType.Ketone_AC
                     str = "TargetKetone_AC_U"
-                Case GetDBData.MeasureType.Ketone_PC 'Ketone_PC
+                Case GetDBData.MeasureType.Ketone_PC
                     str = "TargetKetone_PC_U"
-                Case GetDBData.MeasureType.CHOL_AC 'CHOL_AC
+                Case GetDBData.MeasureType.CHOL_AC
                     str = "TargetCHOL_AC_U"
-                Case GetDBData.MeasureType.CHOL_PC 'CHOL_PC
+                Case GetDBData.MeasureType.CHOL_PC
                     str = "TargetCHOL_PC_U"
-                Case GetDBData.MeasureType.UA_AC 'UA_AC
+                Case GetDBData.MeasureType.UA_AC
                     str = "TargetUA_AC_U"
-                Case GetDBData.MeasureType.UA_PC 'UA_PC
+                Case GetDBData.MeasureType.UA_PC
                     str = "TargetUA_PC_U"
-                Case GetDBData.MeasureType.Lactate_AC 'Lactate_AC
+                Case GetDBData.MeasureType.Lactate_AC
                     str = "TargetLAC_AC_U"
-                Case GetDBData.MeasureType.Lactate_PC 'Lactate_PC
+                Case GetDBData.MeasureType.Lactate_PC
                     str = "TargetLAC_PC_U"
-                Case GetDBData.MeasureType.Hb_AC 'HB_AC
+                Case GetDBData.MeasureType.Hb_AC
                     str = "TargetHb_AC_U"
-                Case GetDBData.MeasureType.Hb_PC 'HB_PC
+                Case GetDBData.MeasureType.Hb_PC
                     str = "TargetHb_PC_U"
 
                 Case GetDBData.MeasureType.HCT_AC
@@ -1764,9 +1764,9 @@ NotInheritable Class PublicFunction
 
             Case GetDBData.MeasureType.UA, GetDBData.MeasureType.UA_Gen, GetDBData.MeasureType.UA_AC, GetDBData.MeasureType.UA_PC
                 pointOK = True
-            Case GetDBData.MeasureType.Lactate, GetDBData.MeasureType.Lactate_Gen, GetDBData.MeasureType.Lactate_AC, GetDBData.MeasureType.Lactate_PC 'Lactate_PC
+            Case GetDBData.MeasureType.Lactate, GetDBData.MeasureType.Lactate_Gen, GetDBData.MeasureType.Lactate_AC, GetDBData.MeasureType.Lactate_PC
                 pointOK = True
-            Case GetDBData.MeasureType.Hb, GetDBData.MeasureType.Hb_Gen, GetDBData.MeasureType.Hb_AC, GetDBData.MeasureType.Hb_PC 'HB_PC
+            Case GetDBData.MeasureType.Hb, GetDBData.MeasureType.Hb_Gen, GetDBData.MeasureType.Hb_AC, GetDBData.MeasureType.Hb_PC
                 pointOK = True
             Case GetDBData.MeasureType.HCT, GetDBData.MeasureType.HCT_Gen, GetDBData.MeasureType.HCT_AC, GetDBData.MeasureType.HCT_PC
                 pointOK = False
