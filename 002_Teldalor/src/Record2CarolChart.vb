@@ -14,11 +14,11 @@ Public Class stBPchart
 End Class
 Public Class Record2CarolChart
     ''' <summary>
-    ''' Returns the most times any one string occurs in Max, which is the most readings on one day.
+    ''' Returns the most times any one string occurs in dateList, which is the most readings on one day.
     ''' Example: {"B","A","B"} sorts to {"A","B","B"}, the runs give 1, 1, 2, and the result is 2.
     ''' An empty list returns 0.
     ''' </summary>
-    Private Function findListMax(ByVal Max As List(Of String)) As Integer
+    Private Function findListMax(ByVal dateList As List(Of String)) As Integer
 
         Dim returnListCount As New List(Of Integer)
         Dim CountTime As Integer = 0
@@ -27,12 +27,12 @@ Public Class Record2CarolChart
 
         ' Sorting puts equal dates next to each other so a run count works. It also reorders the
         ' caller's list in place.
-        Max.Sort()
-        For Each lstis As String In Max
-            If lstis <> DateTemp Then
+        dateList.Sort()
+        For Each sDate As String In dateList
+            If sDate <> DateTemp Then
                 CountTime = 1
                 returnListCount.Add(CountTime)
-                DateTemp = lstis
+                DateTemp = sDate
             Else
                 CountTime += 1
                 returnListCount.Add(CountTime)
