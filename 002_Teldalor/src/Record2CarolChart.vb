@@ -69,23 +69,23 @@ Public Class Record2CarolChart
             ' count.
             For Each dr As DataRow In findData.Rows
 
-                If Convert.ToInt16(dr("PMeterSlotType")) = 0 Then
+                If Convert.ToInt16(dr("PMeterSlotType")) = MeterSlotType.Gen Then
 
                     GendateList.Add(dr("MDate").ToString())
 
-                ElseIf Convert.ToInt16(dr("PMeterSlotType")) = 1 Then
+                ElseIf Convert.ToInt16(dr("PMeterSlotType")) = MeterSlotType.AC Then
 
                     AcdateList.Add(dr("MDate").ToString())
 
-                ElseIf Convert.ToInt16(dr("PMeterSlotType")) = 2 Then
+                ElseIf Convert.ToInt16(dr("PMeterSlotType")) = MeterSlotType.PC Then
 
                     PcdateList.Add(dr("MDate").ToString())
 
-                ElseIf Convert.ToInt16(dr("PMeterSlotType")) = 4 Then
+                ElseIf Convert.ToInt16(dr("PMeterSlotType")) = MeterSlotType.Exercise Then
 
                     ExcytedateList.Add(dr("MDate").ToString())
 
-                ElseIf Convert.ToInt16(dr("PMeterSlotType")) = 5 Then
+                ElseIf Convert.ToInt16(dr("PMeterSlotType")) = MeterSlotType.BedTime Then
 
                     Bedtimelist.Add(dr("MDate").ToString())
 
@@ -145,7 +145,7 @@ Public Class Record2CarolChart
                     _TOchart.iSStatus = Convert.ToInt16(dr("SMeasuredStatus"))
                     ' Statuses 0, 1 and 2 carry a secondary value. Any other status gets NaN and
                     ' an empty name and unit, so the point holds no secondary reading.
-                    If Convert.ToInt16(dr("SMeasuredStatus")) = 0 OrElse Convert.ToInt16(dr("SMeasuredStatus")) = 2 OrElse Convert.ToInt16(dr("SMeasuredStatus")) = 1 Then
+                    If Convert.ToInt16(dr("SMeasuredStatus")) = EnumSMeasuredStatus.normal OrElse Convert.ToInt16(dr("SMeasuredStatus")) = EnumSMeasuredStatus.overHi OrElse Convert.ToInt16(dr("SMeasuredStatus")) = EnumSMeasuredStatus.underLow Then
                         MP_Value(dr("MeterNo").ToString(), (dr("SMPType").ToString), dr("SValue1"), Convert.ToInt16(dr("PParasType").ToString()), sValue, s_Unit)
                         _TOchart.SValue = sValue
                         _TOchart.sShowSName = getParasTypeName(0, Convert.ToInt16(dr("SMPType")))
@@ -189,7 +189,7 @@ Public Class Record2CarolChart
 
             For Each dr As DataRow In findData.Rows
 
-                If Convert.ToInt16(dr("PMeterSlotType")) = 0 Then
+                If Convert.ToInt16(dr("PMeterSlotType")) = MeterSlotType.Gen Then
                     GendateList.Add(dr("MDate").ToString())
                 End If
 
@@ -215,7 +215,7 @@ Public Class Record2CarolChart
                 _TOchart.PValue = ThermoValueTransfer(Convert.ToSingle(dr("PValue1")), getMeterRound(dr("MeterNo").ToString(), Convert.ToInt16(dr("PParasType").ToString())))
                 ' The unit comes from the user setting, not from the row, so all points share it.
                 p_Unit = getUnitString(My.Settings.Default.SThermoUnit)
-                If Convert.ToInt16(dr("SMeasuredStatus")) = 0 OrElse Convert.ToInt16(dr("SMeasuredStatus")) = 2 OrElse Convert.ToInt16(dr("SMeasuredStatus")) = 1 Then
+                If Convert.ToInt16(dr("SMeasuredStatus")) = EnumSMeasuredStatus.normal OrElse Convert.ToInt16(dr("SMeasuredStatus")) = EnumSMeasuredStatus.overHi OrElse Convert.ToInt16(dr("SMeasuredStatus")) = EnumSMeasuredStatus.underLow Then
 
                     _TOchart.iSStatus = Convert.ToInt16(dr("SMeasuredStatus"))
                     _TOchart.SValue = ThermoValueTransfer(Convert.ToSingle(dr("SValue1")), getMeterRound(dr("MeterNo").ToString(), Convert.ToInt16(dr("SMPType").ToString())))
@@ -265,7 +265,7 @@ Public Class Record2CarolChart
 
             For Each dr As DataRow In findData.Rows
 
-                If Convert.ToInt16(dr("PMeterSlotType")) = 0 Then
+                If Convert.ToInt16(dr("PMeterSlotType")) = MeterSlotType.Gen Then
                     GendateList.Add(dr("MDate").ToString())
                 End If
 

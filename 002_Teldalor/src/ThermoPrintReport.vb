@@ -256,11 +256,11 @@ Public Class ThermoPrintReport
                     sTime = PublicFunction.TimeFormat(dr.Item("MTime").ToString(), MainForm.sTimeFormat)
                     ' Status 0 is a measured value, 1 shows the low label and 2 shows the high
                     ' label. Any other status leaves the value cell empty.
-                    If Convert.ToInt16(dr.Item("PMeasuredStatus")) = 0 Then
+                    If Convert.ToInt16(dr.Item("PMeasuredStatus")) = EnumPMeasuredStatus.normal Then
                         sValue1 = ThermoValueTransfer(Convert.ToSingle(dr.Item("PValue1")), getMeterRound(dr.Item("MeterNo").ToString, Convert.ToInt16(dr.Item("PParasType").ToString))).ToString()
-                    ElseIf Convert.ToInt16(dr.Item("PMeasuredStatus")) = 1 Then
+                    ElseIf Convert.ToInt16(dr.Item("PMeasuredStatus")) = EnumPMeasuredStatus.underLow Then
                         sValue1 = MainForm.Default.rm.GetString("Meter_display_low")
-                    ElseIf Convert.ToInt16(dr.Item("PMeasuredStatus")) = 2 Then
+                    ElseIf Convert.ToInt16(dr.Item("PMeasuredStatus")) = EnumPMeasuredStatus.overHi Then
                         sValue1 = MainForm.Default.rm.GetString("Meter_display_Hi")
                     End If
                     sNote = dr.Item("Note").ToString()
