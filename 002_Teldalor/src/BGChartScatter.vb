@@ -46,7 +46,7 @@ Public Class BGChartScatter
         If panel1.Controls.Count > 0 Then panel1.Controls(0).Dispose()
         panel1.Controls.Clear()
 
-        If Convert.ToInt16(BgDataCondition1.CB_Date_Range.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BgDataCondition1.CB_Date_Range.SelectedValue) <> PublicFunction.DateRange.All Then
             If Not PublicFunction.checkTimeRange(BgDataCondition1.DTP_BGFrom.Value.Date, BgDataCondition1.DTP_BGTo.Value.Date) Then
                 MessageBox.Show(MainForm.Default.rm.GetString("DateRangeWrong"), MainForm.APP_Title)
                 bIsShowMessageBox = True
@@ -85,13 +85,13 @@ Public Class BGChartScatter
 
         End If
 
-        If Convert.ToInt16(BgDataCondition1.CB_Date_Range.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BgDataCondition1.CB_Date_Range.SelectedValue) <> PublicFunction.DateRange.All Then
             ' Both ends of the range are inclusive. MDate is compared as text in the format from
             ' DateTime2String_Date.
             strSQL = strSQL & " and MDate >= '" & PublicFunction.DateTime2String_Date(DateFrom) & "' and MDate <= '" & PublicFunction.DateTime2String_Date(DateTo) & "'"
         End If
 
-        If Convert.ToInt32(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue) <> 99 Then
+        If Convert.ToInt32(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue) <> PublicFunction.MeterSlotType.All Then
             ' For "all" slots, the slot values are used exactly as listed in the combo, without
             ' conversion.
             strSQL = strSQL & " and PMeterSlotType = " & Convert.ToInt32(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue)
@@ -118,7 +118,7 @@ Public Class BGChartScatter
         ' With an "all" date range, the chart spans the first to the last reading date. With no
         ' readings, it falls back to one month back from now. Those two values come from
         ' DateTime.Now without .Date, so they carry the time of day.
-        If Convert.ToInt16(BgDataCondition1.CB_Date_Range.SelectedValue) = 99 Then
+        If Convert.ToInt16(BgDataCondition1.CB_Date_Range.SelectedValue) = PublicFunction.DateRange.All Then
             If dt_Raw.Rows.Count > 0 Then
                 DateFrom = PublicFunction.string2DateTime_Date(dt_Raw.Rows(0).Item("Mdate").ToString)
                 DateTo = PublicFunction.string2DateTime_Date(dt_Raw.Rows(dt_Raw.Rows.Count - 1).Item("Mdate").ToString)
@@ -147,7 +147,7 @@ Public Class BGChartScatter
         Dim pCount As Integer = 1
         ' The slot list also holds the 99 "all" entry, which the loops above skip, so Count - 1 is
         ' the number of real slots. For example, 5 items give pCount = 4.
-        If _timeAllSlot = 99 Then pCount = BgDataCondition1.SlotComboBox1.ComboBox1.Items.Count - 1 '排除空腹跟隨機
+        If _timeAllSlot = PublicFunction.MeterSlotType.All Then pCount = BgDataCondition1.SlotComboBox1.ComboBox1.Items.Count - 1 '排除空腹跟隨機
 
         ' The legend position is computed from the number of series, which is 1 when a single slot
         ' is chosen.

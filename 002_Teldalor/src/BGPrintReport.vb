@@ -63,13 +63,13 @@ Public Class BGPrintReport
                 sqlCmd += ") "
             End If
 
-            If CShort(BgDataCondition1.CB_Date_Range.SelectedValue) <> 99 Then
+            If CShort(BgDataCondition1.CB_Date_Range.SelectedValue) <> PublicFunction.DateRange.All Then
                 ' MDate is compared as text, so the bounds only work if the stored format orders
                 ' the same way as DateTime2String_Date output. Both bounds are inclusive.
                 sqlCmd += " and MDate >= '" + PublicFunction.DateTime2String_Date(dtFrom) + "' and MDate <= '" + PublicFunction.DateTime2String_Date(dtTo) + "'"
             End If
 
-            If CInt(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue) <> 99 Then
+            If CInt(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue) <> PublicFunction.MeterSlotType.All Then
                 sqlCmd += " and PMeterSlotType = " + CInt(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue).ToString
             Else
                 ' Same OR expansion as for types, over the slot combo. The value goes in as the
@@ -106,7 +106,7 @@ Public Class BGPrintReport
             ' With date range "all" (99), the query has no date filter. The chart span is then
             ' taken from the data: the first and last rows' MDate, swapped by sort direction, so
             ' dtFrom is always the earliest date.
-            If CShort(BgDataCondition1.CB_Date_Range.SelectedValue) = 99 Then
+            If CShort(BgDataCondition1.CB_Date_Range.SelectedValue) = PublicFunction.DateRange.All Then
 
                 If findData.Rows.Count > 0 Then
                     If old2new = True Then
@@ -144,7 +144,7 @@ Public Class BGPrintReport
             Dim xLegend As Single = 0.0
             Dim yLegend As Single = 0.0
             Dim iSlotCount As Integer = 1
-            If slotType = 99 Then
+            If slotType = PublicFunction.MeterSlotType.All Then
                 ' Legend size counts the slot entries minus one, leaving out the "all" entry. A
                 ' single slot uses 1.
                 iSlotCount = BgDataCondition1.SlotComboBox1.ComboBox1.Items.Count - 1
@@ -376,7 +376,7 @@ Public Class BGPrintReport
         Me.Focus()
         ' The range check is skipped for "all" dates, because the pickers are not used as a filter
         ' then.
-        If CShort(BgDataCondition1.CB_Date_Range.SelectedValue) <> 99 Then
+        If CShort(BgDataCondition1.CB_Date_Range.SelectedValue) <> PublicFunction.DateRange.All Then
             If PublicFunction.checkTimeRange(BgDataCondition1.DTP_BGFrom.Value.Date, BgDataCondition1.DTP_BGTo.Value.Date) = False Then
                 ' An invalid range stops here, before the cursor changes or any query runs.
                 MessageBox.Show(MainForm.rm.GetString("DateRangeWrong"), MainForm.APP_Title)

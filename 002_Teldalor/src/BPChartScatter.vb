@@ -31,7 +31,7 @@ Public Class BPChartScatter
         ' Selection 99 skips both the date-range check and the MDate filter. The check runs before
         ' the wait cursor and before the panel is cleared, so a failed check leaves the previous
         ' chart and cursor as they were.
-        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> PublicFunction.DateRange.All Then
             '檢查日期區間是否有誤, 放在此以免畫面顯示一半..
             If PublicFunction.checkTimeRange(BpDataCondition1.DTP_BGFrom.Value.Date, BpDataCondition1.DTP_BGTo.Value.Date) = False Then
                 MessageBox.Show(MainForm.Default.rm.GetString("DateRangeWrong"), MainForm.APP_Title)
@@ -52,7 +52,7 @@ Public Class BPChartScatter
 
         Dim Str_x As String = " where UserNo = " & PublicFunction.dr_Now_UserProfile.Item("UserNo").ToString & " and PParasType = " & 1
 
-        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> PublicFunction.DateRange.All Then
             Str_x = Str_x & " and MDate >= '" & PublicFunction.DateTime2String_Date(DTP_From) & _
                            "' and MDate <= '" & PublicFunction.DateTime2String_Date(DTP_To) & "'"
         End If
@@ -76,7 +76,7 @@ Public Class BPChartScatter
         ' With selection 99 the plotted span comes from the first and last returned rows. This
         ' relies on the ascending MDate sort added above. An empty result falls back to the month
         ' ending now, including the current time of day.
-        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) = 99 Then
+        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) = PublicFunction.DateRange.All Then
             If dt.Rows.Count > 0 Then
                 DTP_From = PublicFunction.string2DateTime_Date(dt.Rows(0).Item("Mdate").ToString)
                 DTP_To = PublicFunction.string2DateTime_Date(dt.Rows(dt.Rows.Count - 1).Item("Mdate").ToString)

@@ -55,7 +55,7 @@ Public Class BPPrintReport
             Dim condition As String = " where" & " UserNo = " & PublicFunction.dr_Now_UserProfile.Item("UserNo").ToString() & " and PParasType = " & PublicFunction.ParasType.PressureType
 
             '設定日期區域
-            If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+            If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> PublicFunction.DateRange.All Then
                 ' Both date bounds are inclusive and are compared against MDate as text, so the
                 ' string form from DateTime2String_Date must match how MDate is stored.
                 condition = condition & " and MDate >= '" & PublicFunction.DateTime2String_Date(sDate) & "'" & " and MDate <= '" & PublicFunction.DateTime2String_Date(eDate) & "'"
@@ -84,7 +84,7 @@ Public Class BPPrintReport
             ' A range value of 99 adds no date filter, so the chart's date span is taken from the
             ' data itself; with ascending order row 0 is the earliest day and the last row the
             ' latest.
-            If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) = 99 Then
+            If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) = PublicFunction.DateRange.All Then
                 If findData.Rows.Count > 0 Then
                     sDate = Convert.ToDateTime(findData.Rows(0).Item("Mdate").ToString())
                     eDate = Convert.ToDateTime(findData.Rows(findData.Rows.Count - 1).Item("Mdate").ToString())
@@ -229,7 +229,7 @@ Public Class BPPrintReport
         bIsShowMessageBox = True
         Me.Focus()
         '判斷日期區間選定是否有茄正常
-        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> PublicFunction.DateRange.All Then
             If PublicFunction.checkTimeRange(BpDataCondition1.DTP_BGFrom.Value.Date, BpDataCondition1.DTP_BGTo.Value.Date) = False Then
                 MessageBox.Show(MainForm.Default.rm.GetString("DateRangeWrong"), MainForm.APP_Title)
                 Exit Sub

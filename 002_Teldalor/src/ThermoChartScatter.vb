@@ -41,7 +41,7 @@ Public Class ThermoChartScatter
         Me.Focus()
         ' A range value of 99 skips both the date check and the date filter; the span then comes
         ' from the data itself.
-        If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All Then
             If Not checkTimeRange(ThermoDataCondition1.DTP_BGFrom.Value.Date, ThermoDataCondition1.DTP_BGTo.Value.Date) Then
                 MessageBox.Show(MainForm.Default.rm.GetString("DateRangeWrong"), MainForm.APP_Title)
                 bIsShowMessageBox = True
@@ -60,7 +60,7 @@ Public Class ThermoChartScatter
         ' Only rows of the current user with PParasType 2 and PMeterSlotType other than 3 are
         ' read.
         Dim whereSqlCmd As String = " where UserNo = " & dr_Now_UserProfile("UserNo").ToString & " and PParasType = " & 2
-        If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All Then
             whereSqlCmd = whereSqlCmd & " and MDate >= '" & DateTime2String_Date(dtFromDT) & "' and MDate <= '" & DateTime2String_Date(dtToDT) & "'"
         End If
 
@@ -78,7 +78,7 @@ Public Class ThermoChartScatter
 
         ' For all data, the span runs from the first to the last reading's date; with no readings
         ' it falls back to the month ending now.
-        If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) = 99 Then
+        If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) = DateRange.All Then
             If dtThermoChartData.Rows.Count > 0 Then
                 dtFromDT = Convert.ToDateTime(dtThermoChartData.Rows(0)("Mdate").ToString)
                 dtToDT = Convert.ToDateTime(dtThermoChartData.Rows(dtThermoChartData.Rows.Count - 1)("Mdate").ToString)

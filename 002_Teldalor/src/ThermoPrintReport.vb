@@ -44,7 +44,7 @@ Public Class ThermoPrintReport
 
             ' SelectedValue 99 means no date limit. Any other range adds an inclusive MDate
             ' clause.
-            If (Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) <> 99) Then
+            If (Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All) Then
                 SelectCmd += " and MDate >= '" + DateTime2String_Date(sFrom) + "' and MDate <= '" + DateTime2String_Date(sTo) + "'"
             End If
 
@@ -69,7 +69,7 @@ Public Class ThermoPrintReport
             ' With 99 ("all dates") the query has no date clause, so the chart range comes from
             ' the data. Which row is the earliest depends on the sort: row 0 when old2new is True,
             ' the last row otherwise.
-            If (Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) = 99) Then
+            If (Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) = DateRange.All) Then
                 If findData.Rows.Count > 0 Then
                     If (old2new) Then
                         sFrom = string2DateTime_Date(findData.Rows(0).Item("Mdate").ToString())
@@ -212,7 +212,7 @@ Public Class ThermoPrintReport
         Me.Focus()
 
         '檢查輸入的資料時間範圍
-        If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All Then
             If checkTimeRange(ThermoDataCondition1.DTP_BGFrom.Value.Date, ThermoDataCondition1.DTP_BGTo.Value.Date) = False Then
                 MessageBox.Show(MainForm.Default.rm.GetString("DateRangeWrong"), MainForm.APP_Title)
                 Return
