@@ -183,7 +183,7 @@ Public Class BGChartScatter
                 ' other setting selects the type's alternate unit.
                 Select Case Convert.ToInt16(BgDataCondition1.cb_MP_Type.SelectedValue)
                     Case 0
-                        If Global.Teldalor.My.Settings.Default.GlucoseUnit = 1 Then
+                        If Global.Teldalor.My.Settings.Default.GlucoseUnit = PublicFunction.UnitType.mgdL Then
                             ' Only the date trend chart is given DateFrom and DateTo. The time and
                             ' weekday charts take their range from Para1DataList alone.
                             LT1.ExeQuery(PCLinkMSChart.LTParaEnum.BG, DateFrom, DateTo, CType(0, PCLinkMSChart.MPUnitEnum), Para1_Unit, True)
@@ -193,13 +193,13 @@ Public Class BGChartScatter
                     Case 1
                         LT1.ExeQuery(PCLinkMSChart.LTParaEnum.KE, DateFrom, DateTo, CType(1, PCLinkMSChart.MPUnitEnum), Para1_Unit, True)
                     Case 2
-                        If Global.Teldalor.My.Settings.Default.CHOLUnit = 1 Then
+                        If Global.Teldalor.My.Settings.Default.CHOLUnit = PublicFunction.UnitType.mgdL Then
                             LT1.ExeQuery(PCLinkMSChart.LTParaEnum.CHO, DateFrom, DateTo, CType(0, PCLinkMSChart.MPUnitEnum), Para1_Unit, True)
                         Else
                             LT1.ExeQuery(PCLinkMSChart.LTParaEnum.CHO, DateFrom, DateTo, CType(1, PCLinkMSChart.MPUnitEnum), Para1_Unit, True)
                         End If
                     Case 3
-                        If Global.Teldalor.My.Settings.Default.UAUnit = 1 Then
+                        If Global.Teldalor.My.Settings.Default.UAUnit = PublicFunction.UnitType.mgdL Then
                             LT1.ExeQuery(PCLinkMSChart.LTParaEnum.UA, DateFrom, DateTo, CType(0, PCLinkMSChart.MPUnitEnum), Para1_Unit, True)
                         Else
                             LT1.ExeQuery(PCLinkMSChart.LTParaEnum.UA, DateFrom, DateTo, CType(2, PCLinkMSChart.MPUnitEnum), Para1_Unit, True)
@@ -236,7 +236,7 @@ Public Class BGChartScatter
 
                 Select Case Convert.ToInt16(BgDataCondition1.cb_MP_Type.SelectedValue)
                     Case 0
-                        If Global.Teldalor.My.Settings.Default.GlucoseUnit = 1 Then
+                        If Global.Teldalor.My.Settings.Default.GlucoseUnit = PublicFunction.UnitType.mgdL Then
                             wLT1.ExeQuery(PCLinkMSChart.LTParaEnum.BG, CType(0, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
                         Else
                             wLT1.ExeQuery(PCLinkMSChart.LTParaEnum.BG, CType(1, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
@@ -244,13 +244,13 @@ Public Class BGChartScatter
                     Case 1
                         wLT1.ExeQuery(PCLinkMSChart.LTParaEnum.KE, CType(1, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
                     Case 2
-                        If Global.Teldalor.My.Settings.Default.CHOLUnit = 1 Then
+                        If Global.Teldalor.My.Settings.Default.CHOLUnit = PublicFunction.UnitType.mgdL Then
                             wLT1.ExeQuery(PCLinkMSChart.LTParaEnum.CHO, CType(0, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
                         Else
                             wLT1.ExeQuery(PCLinkMSChart.LTParaEnum.CHO, CType(1, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
                         End If
                     Case 3
-                        If Global.Teldalor.My.Settings.Default.UAUnit = 1 Then
+                        If Global.Teldalor.My.Settings.Default.UAUnit = PublicFunction.UnitType.mgdL Then
                             wLT1.ExeQuery(PCLinkMSChart.LTParaEnum.UA, CType(0, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
                         Else
                             wLT1.ExeQuery(PCLinkMSChart.LTParaEnum.UA, CType(2, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
@@ -303,7 +303,7 @@ Public Class BGChartScatter
 
                 Select Case Convert.ToInt16(BgDataCondition1.cb_MP_Type.SelectedValue)
                     Case 0
-                        If Global.Teldalor.My.Settings.Default.GlucoseUnit = 1 Then
+                        If Global.Teldalor.My.Settings.Default.GlucoseUnit = PublicFunction.UnitType.mgdL Then
                             LTWeek1.ExeQuery(PCLinkMSChart.LTParaEnum.BG, CType(0, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
                         Else
                             LTWeek1.ExeQuery(PCLinkMSChart.LTParaEnum.BG, CType(1, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
@@ -311,13 +311,13 @@ Public Class BGChartScatter
                     Case 1
                         LTWeek1.ExeQuery(PCLinkMSChart.LTParaEnum.KE, CType(1, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
                     Case 2
-                        If Global.Teldalor.My.Settings.Default.CHOLUnit = 1 Then
+                        If Global.Teldalor.My.Settings.Default.CHOLUnit = PublicFunction.UnitType.mgdL Then
                             LTWeek1.ExeQuery(PCLinkMSChart.LTParaEnum.CHO, CType(0, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
                         Else
                             LTWeek1.ExeQuery(PCLinkMSChart.LTParaEnum.CHO, CType(1, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
                         End If
                     Case 3
-                        If Global.Teldalor.My.Settings.Default.UAUnit = 1 Then
+                        If Global.Teldalor.My.Settings.Default.UAUnit = PublicFunction.UnitType.mgdL Then
                             LTWeek1.ExeQuery(PCLinkMSChart.LTParaEnum.UA, CType(0, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
                         Else
                             LTWeek1.ExeQuery(PCLinkMSChart.LTParaEnum.UA, CType(2, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)

@@ -187,7 +187,7 @@ Public Class BGPrintReport
                         Case 0
                             ' A unit setting of 1 selects the mg/dL variant. Any other value uses
                             ' mmol/L. CHOLUnit and UAUnit below follow the same rule.
-                            If My.Settings.GlucoseUnit = 1 Then
+                            If My.Settings.GlucoseUnit = PublicFunction.UnitType.mgdL Then
                                 ltMSChart.ExeQuery(PCLinkMSChart.LTParaEnum.BloodGlucose, dtFrom, dtTo, PCLinkMSChart.MPUnitEnum.BloodGlucose_mg_dl, strUnit, True)
                             Else
                                 ltMSChart.ExeQuery(PCLinkMSChart.LTParaEnum.BloodGlucose, dtFrom, dtTo, PCLinkMSChart.MPUnitEnum.BG_mmol_l, strUnit, True)
@@ -195,13 +195,13 @@ Public Class BGPrintReport
                         Case 1
                             ltMSChart.ExeQuery(PCLinkMSChart.LTParaEnum.KETONES, dtFrom, dtTo, PCLinkMSChart.MPUnitEnum.Ketones, strUnit, True)
                         Case 2
-                            If My.Settings.CHOLUnit = 1 Then
+                            If My.Settings.CHOLUnit = PublicFunction.UnitType.mgdL Then
                                 ltMSChart.ExeQuery(PCLinkMSChart.LTParaEnum.CHOLESTEROL, dtFrom, dtTo, PCLinkMSChart.MPUnitEnum.Cholesterol_mg_dl, strUnit, True)
                             Else
                                 ltMSChart.ExeQuery(PCLinkMSChart.LTParaEnum.CHOLESTEROL, dtFrom, dtTo, PCLinkMSChart.MPUnitEnum.C_mmol_l, strUnit, True)
                             End If
                         Case 3
-                            If My.Settings.UAUnit = 1 Then
+                            If My.Settings.UAUnit = PublicFunction.UnitType.mgdL Then
                                 ltMSChart.ExeQuery(PCLinkMSChart.LTParaEnum.UricAcid, dtFrom, dtTo, PCLinkMSChart.MPUnitEnum.Uric_mg_dl, strUnit, True)
                             Else
                                 ltMSChart.ExeQuery(PCLinkMSChart.LTParaEnum.UricAcid, dtFrom, dtTo, PCLinkMSChart.MPUnitEnum.U_umol_L, strUnit, True)
@@ -251,7 +251,7 @@ Public Class BGPrintReport
 
                     Select Case CShort(BgDataCondition1.cb_MP_Type.SelectedValue)
                         Case 0
-                            If My.Settings.GlucoseUnit = 1 Then
+                            If My.Settings.GlucoseUnit = PublicFunction.UnitType.mgdL Then
                                 ltMSChart_Time.ExeQuery(PCLinkMSChart.LTParaEnum.BloodGlucose, PCLinkMSChart.MPUnitEnum.BloodGlucose_mg_dl, strUnit, True, True)
                             Else
                                 ltMSChart_Time.ExeQuery(PCLinkMSChart.LTParaEnum.BloodGlucose, PCLinkMSChart.MPUnitEnum.BG_mmol_l, strUnit, True, True)
@@ -260,13 +260,13 @@ Public Class BGPrintReport
                             ltMSChart_Time.ExeQuery(PCLinkMSChart.LTParaEnum.KETONES, PCLinkMSChart.MPUnitEnum.Ketones, strUnit, True, True)
                         Case 2
 
-                            If My.Settings.CHOLUnit = 1 Then
+                            If My.Settings.CHOLUnit = PublicFunction.UnitType.mgdL Then
                                 ltMSChart_Time.ExeQuery(PCLinkMSChart.LTParaEnum.CHOLESTEROL, PCLinkMSChart.MPUnitEnum.Cholesterol_mg_dl, strUnit, True, True)
                             Else
                                 ltMSChart_Time.ExeQuery(PCLinkMSChart.LTParaEnum.CHOLESTEROL, PCLinkMSChart.MPUnitEnum.C_mmol_l, strUnit, True, True)
                             End If
                         Case 3
-                            If My.Settings.UAUnit = 1 Then
+                            If My.Settings.UAUnit = PublicFunction.UnitType.mgdL Then
                                 ltMSChart_Time.ExeQuery(PCLinkMSChart.LTParaEnum.UricAcid, PCLinkMSChart.MPUnitEnum.Uric_mg_dl, strUnit, True, True)
                             Else
                                 ltMSChart_Time.ExeQuery(PCLinkMSChart.LTParaEnum.UricAcid, PCLinkMSChart.MPUnitEnum.U_umol_L, strUnit, True, True)
@@ -325,7 +325,7 @@ Public Class BGPrintReport
 
                     Select Case CShort(BgDataCondition1.cb_MP_Type.SelectedValue)
                         Case 0
-                            If My.Settings.GlucoseUnit = 1 Then
+                            If My.Settings.GlucoseUnit = PublicFunction.UnitType.mgdL Then
                                 ltMSChart_Week.ExeQuery(PCLinkMSChart.LTParaEnum.BloodGlucose, PCLinkMSChart.MPUnitEnum.BloodGlucose_mg_dl, strUnit, True, True)
                             Else
                                 ltMSChart_Week.ExeQuery(PCLinkMSChart.LTParaEnum.BloodGlucose, PCLinkMSChart.MPUnitEnum.BG_mmol_l, strUnit, True, True)
@@ -334,13 +334,13 @@ Public Class BGPrintReport
                             ltMSChart_Week.ExeQuery(PCLinkMSChart.LTParaEnum.KETONES, PCLinkMSChart.MPUnitEnum.Ketones, strUnit, True, True)
 
                         Case 2
-                            If My.Settings.CHOLUnit = 1 Then
+                            If My.Settings.CHOLUnit = PublicFunction.UnitType.mgdL Then
                                 ltMSChart_Week.ExeQuery(PCLinkMSChart.LTParaEnum.CHOLESTEROL, PCLinkMSChart.MPUnitEnum.Cholesterol_mg_dl, strUnit, True, True)
                             Else
                                 ltMSChart_Week.ExeQuery(PCLinkMSChart.LTParaEnum.CHOLESTEROL, PCLinkMSChart.MPUnitEnum.C_mmol_l, strUnit, True, True)
                             End If
                         Case 3
-                            If My.Settings.UAUnit = 1 Then
+                            If My.Settings.UAUnit = PublicFunction.UnitType.mgdL Then
                                 ltMSChart_Week.ExeQuery(PCLinkMSChart.LTParaEnum.UricAcid, PCLinkMSChart.MPUnitEnum.Uric_mg_dl, strUnit, True, True)
                             Else
                                 ltMSChart_Week.ExeQuery(PCLinkMSChart.LTParaEnum.UricAcid, PCLinkMSChart.MPUnitEnum.U_umol_L, strUnit, True, True)

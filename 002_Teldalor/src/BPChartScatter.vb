@@ -128,7 +128,7 @@ Public Class BPChartScatter
                 PLTD.setTargetRange(a2, a1, b2, b1, c2, c1, MainForm.Default.rm.GetString("DataGridView_Sys") & " " & MainForm.Default.rm.GetString("TargetRange"), MainForm.Default.rm.GetString("DataGridView_Dia") & " " & MainForm.Default.rm.GetString("TargetRange"), MainForm.Default.rm.GetString("Pulse") & " " & MainForm.Default.rm.GetString("TargetRange"))
                 ' 32 selects the mmHg enum, and every other unit setting selects KPa. The same
                 ' rule repeats in the other two chart types.
-                If My.Settings.Default.SBPUnit = 32 Then
+                If My.Settings.Default.SBPUnit = PublicFunction.SBPUnitEnum.mmHG Then
                     PLTD.ExeQuery(DTP_From, DTP_To, PCLinkMSChart.MPUnitEnum.mmHg, PublicFunction.getUnitString(My.Settings.Default.SBPUnit), MainForm.Default.rm.GetString("BPM"), True)
                 Else
                     PLTD.ExeQuery(DTP_From, DTP_To, PCLinkMSChart.MPUnitEnum.KPa, PublicFunction.getUnitString(My.Settings.Default.SBPUnit), MainForm.Default.rm.GetString("BPM"), True)
@@ -160,7 +160,7 @@ Public Class BPChartScatter
                     PLTT.setLegend(Legend_x, Legend_y)
                 End If
 
-                If My.Settings.Default.SBPUnit = 32 Then
+                If My.Settings.Default.SBPUnit = PublicFunction.SBPUnitEnum.mmHG Then
                     PLTT.ExeQuery(PCLinkMSChart.MPUnitEnum.mmHg, PublicFunction.getUnitString(My.Settings.Default.SBPUnit), True, True, MainForm.Default.rm.GetString("BPM"), True, True)
                 Else
                     PLTT.ExeQuery(PCLinkMSChart.MPUnitEnum.KPa, PublicFunction.getUnitString(My.Settings.Default.SBPUnit), True, True, MainForm.Default.rm.GetString("BPM"), True, True)
@@ -193,7 +193,7 @@ Public Class BPChartScatter
                 PLTW.setPara1TargetRange_Sys(a1, a2, MainForm.Default.rm.GetString("DataGridView_Sys") & " " & MainForm.Default.rm.GetString("TargetRange"))
                 PLTW.setPara1TargetRange_Dia(b1, b2, MainForm.Default.rm.GetString("DataGridView_Dia") & " " & MainForm.Default.rm.GetString("TargetRange"))
                 PLTW.setPara1TargetRange_HR(c1, c2, MainForm.Default.rm.GetString("Pulse") & " " & MainForm.Default.rm.GetString("TargetRange"))
-                If My.Settings.Default.SBPUnit = 32 Then
+                If My.Settings.Default.SBPUnit = PublicFunction.SBPUnitEnum.mmHG Then
                     PLTW.ExeQuery(PCLinkMSChart.MPUnitEnum.mmHg, PublicFunction.getUnitString(My.Settings.Default.SBPUnit), True, False, MainForm.Default.rm.GetString("BPM"), True, False)
                 Else
                     PLTW.ExeQuery(PCLinkMSChart.MPUnitEnum.KPa, PublicFunction.getUnitString(My.Settings.Default.SBPUnit), True, False, MainForm.Default.rm.GetString("BPM"), True, False)

@@ -122,7 +122,7 @@ Public Class ThermoPrintReport
                     k1.setShowP1Para = sShowP1Para
                     k1.setPara1TargetRange(tarMin, tarMax, sShowP1Para + " " + MainForm.Default.rm.GetString("TargetRange"))
                     ' SThermoUnit 128 selects Celsius. Every other setting is drawn as Fahrenheit.
-                    If (My.Settings.Default.SThermoUnit = 128) Then
+                    If (My.Settings.Default.SThermoUnit = UnitType.C) Then
                         ' Only the by-date chart takes sFrom and sTo. The time and weekday charts
                         ' get no date range.
                         k1.ExeQuery(PCLinkMSChart.LTParaEnum.P9, sFrom, sTo, PCLinkMSChart.MPUnitEnum.P8_Celsius, sUnit, True)
@@ -150,7 +150,7 @@ Public Class ThermoPrintReport
                     k2.TimeStyle = PCLinkMSChart.MPTimeTrendEnum.RealTimeTrend
                     k2.setShowAverage = MainForm.Default.rm.GetString("RAVG")
                     k2.setPara1TargetRange(tarMin, tarMax, sShowP1Para + " " + MainForm.Default.rm.GetString("TargetRange"))
-                    If (My.Settings.Default.SThermoUnit = 128) Then
+                    If (My.Settings.Default.SThermoUnit = UnitType.C) Then
                         k2.ExeQuery(PCLinkMSChart.LTParaEnum.P9, PCLinkMSChart.MPUnitEnum.P8_Celsius, sUnit, True, True)
                     Else
                         k2.ExeQuery(PCLinkMSChart.LTParaEnum.P9, PCLinkMSChart.MPUnitEnum.P8_Fahrenheit, sUnit, True, True)
@@ -189,7 +189,7 @@ Public Class ThermoPrintReport
                     k3.setShowAverage = MainForm.Default.rm.GetString("RAVG")
                     k3.setPara1TargetRange(tarMin, tarMax, sShowP1Para + " " + MainForm.Default.rm.GetString("TargetRange"))
 
-                    If (My.Settings.Default.SThermoUnit = 128) Then
+                    If (My.Settings.Default.SThermoUnit = UnitType.C) Then
                         k3.ExeQuery(PCLinkMSChart.LTParaEnum.P9, PCLinkMSChart.MPUnitEnum.P8_Celsius, sUnit, True, True)
                     Else
                         k3.ExeQuery(PCLinkMSChart.LTParaEnum.P9, PCLinkMSChart.MPUnitEnum.P8_Fahrenheit, sUnit, True, True)
@@ -354,13 +354,13 @@ Public Class ThermoPrintReport
             newRow2.Item("Sex") = MainForm.Default.rm.GetString("Sex_F")
         End If
         ' Height 512 shows the stored value in cm. Other settings convert it to feet and inches.
-        If My.Settings.Default.SHeightUnit = 512 Then
+        If My.Settings.Default.SHeightUnit = SHeightUnitEnum.cm Then
             newRow2.Item("Height") = String.Format("{0:F1}", Convert.ToSingle(dr_Now_UserProfile.Item("Height"))) & " " & MainForm.Default.rm.GetString("HeightUnit_cm")
         Else
             newRow2.Item("Height") = String.Format("{0:F1}", chFormValue_Height_Feet(Convert.ToSingle(dr_Now_UserProfile.Item("Height")))) & " " & MainForm.Default.rm.GetString("UserProfile_feet") & " " & String.Format("{0:F1}", chFormValue_Height_Inch(Convert.ToSingle(dr_Now_UserProfile.Item("Height")))) & " " & MainForm.Default.rm.GetString("UserProfile_inch")
         End If
         ' Weight 2048 shows the stored value in kg. Other settings convert it to pounds.
-        If My.Settings.Default.SWeightUnit = 2048 Then
+        If My.Settings.Default.SWeightUnit = SWeightUnitEnum.kg Then
             newRow2.Item("Weight") = String.Format("{0:F1}", Convert.ToSingle(dr_Now_UserProfile.Item("Weight"))) & " " & MainForm.Default.rm.GetString("WeightUnit_kg")
         Else
             newRow2.Item("Weight") = String.Format("{0:F1}", chFormValue_Weight(Convert.ToSingle(dr_Now_UserProfile.Item("Weight")))) & " " & MainForm.Default.rm.GetString("WeightUnit_pound")
