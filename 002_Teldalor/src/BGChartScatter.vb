@@ -156,7 +156,7 @@ Public Class BGChartScatter
         ' The chart style is picked by list position: 0 is the date trend, 1 is the time-of-day
         ' scatter, 2 is the weekday chart.
         Select Case BgDataCondition1.ChartGroupComboBox1.ComboBox1.SelectedIndex
-            Case 0
+            Case PublicFunction.ChartGroup.Serial
 
                 Dim LT1 As New PCLinkMSChart.LinearTrend(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                 LT1.Location = New Point(3, 3)
@@ -214,7 +214,7 @@ Public Class BGChartScatter
 
                 panel1.Controls.Add(LT1)
                 LT1.showChart()
-            Case 1
+            Case PublicFunction.ChartGroup.Average_Time
                 Dim wLT1 As New PCLinkMSChart.LinearTrendByTime(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                 wLT1.Location = New Point(3, 3)
                 wLT1.Para1DataList = sTOc.retList
@@ -267,7 +267,7 @@ Public Class BGChartScatter
                 wLT1.showChart()
 
 
-            Case 2
+            Case PublicFunction.ChartGroup.Average_Week
                 ' The weekday names are handed over starting with WeekDay_2 and ending with
                 ' WeekDay_1. Changing this order changes how the days are listed on the weekday
                 ' chart.

@@ -124,7 +124,7 @@ Public Class BPPrintReport
             ' Index 0 is the linear trend, 1 the trend by time and 2 the trend by week; any other
             ' index draws nothing and returns Nothing.
             Select Case Me.BpDataCondition1.BpChartGroupComboBox1.ComboBox1.SelectedIndex
-                Case 0
+                Case PublicFunction.BPChartGroup.byDay
                     '---BPLinearTrend---
                     Dim newChart As New PCLinkMSChart.PressureLinearTrend(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                     newChart.Location = New System.Drawing.Point(3, 3)
@@ -147,7 +147,7 @@ Public Class BPPrintReport
                     newChart.showChart()
                     imageByte = newChart.getImage
 
-                Case 1
+                Case PublicFunction.BPChartGroup.byTime
                     '---BPLinearTrendByTime---
                     Dim newChart As New PCLinkMSChart.PressureLinearTrendByTime(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                     newChart.Location = New System.Drawing.Point(3, 3)
@@ -174,7 +174,7 @@ Public Class BPPrintReport
                     newChart.showChart()
                     imageByte = newChart.getImage()
 
-                Case 2
+                Case PublicFunction.BPChartGroup.byWeekDay
                     '---BPLinearTrendByWeek---
                     Dim weekList As New List(Of String)
                     ' The week list starts at WeekDay_2 and wraps round to WeekDay_1 last; the

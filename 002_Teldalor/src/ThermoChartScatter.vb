@@ -110,7 +110,7 @@ Public Class ThermoChartScatter
         ' Index 0 groups by date, 1 by time of day and 2 by weekday; any other index leaves panel1
         ' empty.
         Select Case ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.SelectedIndex
-            Case 0
+            Case BPChartGroup.byDay
                 Dim ucTrendChart_LT As New LinearTrend(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                 ucTrendChart_LT.Location = New Point(3, 3)
 
@@ -144,7 +144,7 @@ Public Class ThermoChartScatter
 
                 ucTrendChart_LT.showChart()
 
-            Case 1
+            Case BPChartGroup.byTime
                 Dim ucTrendChart_LT As New LinearTrendByTime(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                 ucTrendChart_LT.Location = New Point(3, 3)
                 ucTrendChart_LT.Para1DataList = stBGTOchartBefore.retList
@@ -172,7 +172,7 @@ Public Class ThermoChartScatter
 
                 ucTrendChart_LT.showChart()
 
-            Case 2
+            Case BPChartGroup.byWeekDay
                 ' The seven names run from WeekDay_2 to WeekDay_7 and then WeekDay_1, and
                 ' setWeekList takes them in this order.
                 Dim listWeek As New List(Of String)

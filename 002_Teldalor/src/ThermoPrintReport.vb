@@ -102,7 +102,7 @@ Public Class ThermoPrintReport
             ' Index 0 is trend by date, 1 is by time of day and 2 is by weekday. Any other index
             ' leaves BGByte as Nothing.
             Select Case ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.SelectedIndex
-                Case 0
+                Case BPChartGroup.byDay
                     Dim k1 As New LinearTrend(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                     k1.Location = New Point(3, 3)
                     k1.Para1DataList = sChange.retList
@@ -131,7 +131,7 @@ Public Class ThermoPrintReport
                     End If
                     k1.showChart()
                     BGByte = k1.getImage()
-                Case 1
+                Case BPChartGroup.byTime
                     Dim k2 As New LinearTrendByTime(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                     k2.Location = New Point(3, 3)
                     k2.Para1DataList = sChange.retList
@@ -157,7 +157,7 @@ Public Class ThermoPrintReport
                     End If
                     k2.showChart()
                     BGByte = k2.getImage()
-                Case 2
+                Case BPChartGroup.byWeekDay
                     ' The list starts with WeekDay_2 and ends with WeekDay_1. The chart receives
                     ' the names in this order, so reordering the keys shifts the weekday labels.
                     Dim sWeek As New List(Of String)
