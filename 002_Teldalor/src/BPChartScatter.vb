@@ -93,9 +93,9 @@ Public Class BPChartScatter
         Dim c1 As Single = 0
         Dim c2 As Single = 0
 
-        PublicFunction.getTarget(a1, a2, 9)
-        PublicFunction.getTarget(b1, b2, 10)
-        PublicFunction.getTarget(c1, c2, 11)
+        PublicFunction.getTarget(a1, a2, PublicFunction.ParasType.BP1_Sys_Target)
+        PublicFunction.getTarget(b1, b2, PublicFunction.ParasType.BP1_Dia_Target)
+        PublicFunction.getTarget(c1, c2, PublicFunction.ParasType.BP1_HR_Target)
 
         ' Built once from dt and shared by whichever chart type is drawn.
         Dim tmp As stBPchart = R2CC.setSource2BP(dt)
