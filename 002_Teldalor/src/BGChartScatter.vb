@@ -168,11 +168,11 @@ Public Class BGChartScatter
                 LT1.Para1MaxRecordCountByDate = sTOc.i1DayMaxCount
                 LT1.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
                 If Global.Teldalor.My.Settings.Default.SLang = 9 Or Global.Teldalor.My.Settings.Default.SLang = 20 Then
-                    LT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -6, 3, 3, 3, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
+                    LT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -6, 3, 3, 3, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
                 ElseIf Global.Teldalor.My.Settings.Default.SLang = 14 Or Global.Teldalor.My.Settings.Default.SLang = 17 Then
-                    LT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 5)
+                    LT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 5)
                 Else
-                    LT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
+                    LT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
                 End If
                 LT1.setShowP1Para = strPara1Type
 
@@ -222,11 +222,11 @@ Public Class BGChartScatter
                 wLT1.setSeries(wlstSI)
                 wLT1.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
                 If Global.Teldalor.My.Settings.Default.SLang = 20 Then
-                    wLT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -4, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
+                    wLT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -4, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
                 ElseIf Global.Teldalor.My.Settings.Default.SLang = 14 Or Global.Teldalor.My.Settings.Default.SLang = 17 Then
-                    wLT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 5)
+                    wLT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 5)
                 Else
-                    wLT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
+                    wLT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
                 End If
                 wLT1.setShowP1Para = strPara1Type
                 wLT1.TimeStyle = PCLinkMSChart.MPTimeTrendEnum.Scatter
@@ -290,11 +290,11 @@ Public Class BGChartScatter
                 LTWeek1.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
                 ' These language codes differ from the ones used by the other two chart styles.
                 If Global.Teldalor.My.Settings.Default.SLang = 11 Or Global.Teldalor.My.Settings.Default.SLang = 9 Then
-                    LTWeek1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -6, 3, 3, 3, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
+                    LTWeek1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -6, 3, 3, 3, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
                 ElseIf Global.Teldalor.My.Settings.Default.SLang = 14 Or Global.Teldalor.My.Settings.Default.SLang = 17 Then
-                    LTWeek1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -4, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 5)
+                    LTWeek1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -4, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 5)
                 Else
-                    LTWeek1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
+                    LTWeek1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
                 End If
                 LTWeek1.setShowP1Para = strPara1Type
                 LTWeek1.setShowAverage = MainForm.Default.rm.GetString("RAVG")

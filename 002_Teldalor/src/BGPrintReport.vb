@@ -169,13 +169,13 @@ Public Class BGPrintReport
                     ' language list, so a change here does not carry over to the Time and Week
                     ' branches.
                     If My.Settings.SLang = PublicFunction.CultureLanguage.Russia Then
-                        ltMSChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -6, 3, 3, 3, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
+                        ltMSChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -6, 3, 3, 3, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
                     ElseIf My.Settings.SLang = PublicFunction.CultureLanguage.Cyprus Then
-                        ltMSChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -6, 3, 3, 3, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
+                        ltMSChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -6, 3, 3, 3, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
                     ElseIf My.Settings.SLang = PublicFunction.CultureLanguage.Bulgaria OrElse My.Settings.SLang = PublicFunction.CultureLanguage.Greek Then
-                        ltMSChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 5)
+                        ltMSChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 5)
                     Else
-                        ltMSChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
+                        ltMSChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
                     End If
 
                     ltMSChart.setShowP1Para = strItem
@@ -232,11 +232,11 @@ Public Class BGPrintReport
 
                     ltMSChart_Time.setHiLoName({MainForm.rm.GetString("Meter_display_low"), MainForm.rm.GetString("Meter_display_Hi")})
                     If My.Settings.SLang = PublicFunction.CultureLanguage.Cyprus Then
-                        ltMSChart_Time.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -6, 3, 3, 3, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
+                        ltMSChart_Time.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -6, 3, 3, 3, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
                     ElseIf My.Settings.SLang = PublicFunction.CultureLanguage.Bulgaria OrElse My.Settings.SLang = PublicFunction.CultureLanguage.Greek Then
-                        ltMSChart_Time.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 5)
+                        ltMSChart_Time.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 5)
                     Else
-                        ltMSChart_Time.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
+                        ltMSChart_Time.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
                     End If
 
 
@@ -309,11 +309,11 @@ Public Class BGPrintReport
                     ltMSChart_Week.setHiLoName({MainForm.rm.GetString("Meter_display_low"), MainForm.rm.GetString("Meter_display_Hi")})
 
                     If My.Settings.SLang = PublicFunction.CultureLanguage.Polish OrElse My.Settings.SLang = PublicFunction.CultureLanguage.Russia Then
-                        ltMSChart_Week.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -6, 3, 3, 3, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
+                        ltMSChart_Week.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -6, 3, 3, 3, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
                     ElseIf My.Settings.SLang = PublicFunction.CultureLanguage.Bulgaria OrElse My.Settings.SLang = PublicFunction.CultureLanguage.Greek Then
-                        ltMSChart_Week.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -4, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 5)
+                        ltMSChart_Week.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -4, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 5)
                     Else
-                        ltMSChart_Week.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
+                        ltMSChart_Week.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
                     End If
 
                     ltMSChart_Week.setShowP1Para = strItem

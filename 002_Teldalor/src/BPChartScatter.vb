@@ -59,7 +59,7 @@ Public Class BPChartScatter
 
         ' The time filter applies only when the time-range index is not 0. It is independent of
         ' the date filter, so it also applies under selection 99.
-        If Convert.ToInt16(BpDataCondition1.CB_TimeRange.SelectedIndex) <> 0 Then
+        If BpDataCondition1.CB_TimeRange.SelectedIndex <> 0 Then
             Str_x = Str_x & " and MTime >= '" & PublicFunction.DateTime2String_Time(DTP_From_Time) & _
                            "' and MTime <= '" & PublicFunction.DateTime2String_Time(DTP_To_Time) & "'"
         End If
@@ -144,7 +144,7 @@ Public Class BPChartScatter
                 PLTT.Para1DataList = tmp.retList
                 PLTT.setSlotName(New String() {MainForm.Default.rm.GetString("DataGridView_Sys"), MainForm.Default.rm.GetString("DataGridView_Dia"), MainForm.Default.rm.GetString("Pulse")})
                 PLTT.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
-                PLTT.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString, 0, 0, 0, 0, MainForm.Default.rm.GetString("BP") & " (" & PublicFunction.getUnitString(My.Settings.Default.SBPUnit) & ")", 0, 0, 0, 0, MainForm.Default.rm.GetString("UserProfile_Heartrate") & " (" & MainForm.Default.rm.GetString("BPM") & ")", 0, 0, 0, 0)
+                PLTT.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, 0, 0, 0, 0, MainForm.Default.rm.GetString("BP") & " (" & PublicFunction.getUnitString(My.Settings.Default.SBPUnit) & ")", 0, 0, 0, 0, MainForm.Default.rm.GetString("UserProfile_Heartrate") & " (" & MainForm.Default.rm.GetString("BPM") & ")", 0, 0, 0, 0)
                 PLTT.TimeStyle = PCLinkMSChart.MPTimeTrendEnum.Scatter
                 PLTT.setShowAverage = MainForm.Default.rm.GetString("RAVG")
                 PLTT.setPara1TargetRange_Sys(a1, a2, MainForm.Default.rm.GetString("DataGridView_Sys") & " " & MainForm.Default.rm.GetString("TargetRange"))
@@ -188,7 +188,7 @@ Public Class BPChartScatter
                 PLTW.Para1DataList = tmp.retList
                 PLTW.setSlotName(New String() {MainForm.Default.rm.GetString("DataGridView_Sys"), MainForm.Default.rm.GetString("DataGridView_Dia"), MainForm.Default.rm.GetString("Pulse")})
                 PLTW.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
-                PLTW.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString, 0, 0, 0, 0, MainForm.Default.rm.GetString("BP") & " (" & PublicFunction.getUnitString(My.Settings.Default.SBPUnit) & ")", 0, 0, 0, 0, MainForm.Default.rm.GetString("UserProfile_Heartrate") & " (" & MainForm.Default.rm.GetString("BPM") & ")", 0, 0, 0, 0)
+                PLTW.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, 0, 0, 0, 0, MainForm.Default.rm.GetString("BP") & " (" & PublicFunction.getUnitString(My.Settings.Default.SBPUnit) & ")", 0, 0, 0, 0, MainForm.Default.rm.GetString("UserProfile_Heartrate") & " (" & MainForm.Default.rm.GetString("BPM") & ")", 0, 0, 0, 0)
                 PLTW.setShowAverage = MainForm.Default.rm.GetString("RAVG")
                 PLTW.setPara1TargetRange_Sys(a1, a2, MainForm.Default.rm.GetString("DataGridView_Sys") & " " & MainForm.Default.rm.GetString("TargetRange"))
                 PLTW.setPara1TargetRange_Dia(b1, b2, MainForm.Default.rm.GetString("DataGridView_Dia") & " " & MainForm.Default.rm.GetString("TargetRange"))

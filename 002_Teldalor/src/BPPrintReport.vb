@@ -62,7 +62,7 @@ Public Class BPPrintReport
             End If
 
             '設定時間數狀態為(全部),不設定時間區域
-            If Convert.ToInt16(BpDataCondition1.CB_TimeRange.SelectedIndex) <> 0 Then
+            If BpDataCondition1.CB_TimeRange.SelectedIndex <> 0 Then
                 ' The time window is applied to each day independently and is inclusive at both
                 ' ends; a start time later than the end time matches no rows.
                 condition = condition & " and MTime >= '" & PublicFunction.DateTime2String_Time(sTime) & "'" & " and MTime <= '" & PublicFunction.DateTime2String_Time(eTime) & "'"
@@ -155,7 +155,7 @@ Public Class BPPrintReport
                     newChart.setSlotName(New String() {MainForm.Default.rm.GetString("DataGridView_Sys"), MainForm.Default.rm.GetString("DataGridView_Dia"), MainForm.Default.rm.GetString("Pulse")})
                     newChart.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")}) '設定 低壓與高壓
 
-                    newChart.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString(), 0, 0, 0, 0,
+                    newChart.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, 0, 0, 0, 0,
                                     MainForm.Default.rm.GetString("BP") & " (" & PublicFunction.getUnitString(My.Settings.Default.SBPUnit) & ")", 0, 0, 0, 0,
                                     MainForm.Default.rm.GetString("UserProfile_Heartrate") & " (" & MainForm.Default.rm.GetString("BPM") & ")", 0, 0, 0, 0)
                     newChart.TimeStyle = 0 'MPTimeTrendEnum.Upper_Down_time
@@ -194,7 +194,7 @@ Public Class BPPrintReport
                     newChart.Para1DataList = mstBPchart.retList
                     newChart.setSlotName(New String() {MainForm.Default.rm.GetString("DataGridView_Sys"), MainForm.Default.rm.GetString("DataGridView_Dia"), MainForm.Default.rm.GetString("Pulse")})
                     newChart.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")}) '設定 低壓與高壓
-                    newChart.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString(), 0, 0, 0, 0,
+                    newChart.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, 0, 0, 0, 0,
                                           MainForm.Default.rm.GetString("BP") & " (" & PublicFunction.getUnitString(My.Settings.Default.SBPUnit) & ")", 0, 0, 0, 0,
                                           MainForm.Default.rm.GetString("UserProfile_Heartrate") & " (" & MainForm.Default.rm.GetString("BPM") & ")", 0, 0, 0, 0)
                     newChart.setShowAverage = MainForm.Default.rm.GetString("RAVG")

@@ -66,7 +66,7 @@ Public Class ThermoChartScatter
 
         ' Time index 0 applies no time-of-day filter; otherwise the inclusive window applies to
         ' every day in range.
-        If Convert.ToInt16(ThermoDataCondition1.CB_TimeRange.SelectedIndex) <> 0 Then
+        If ThermoDataCondition1.CB_TimeRange.SelectedIndex <> 0 Then
             whereSqlCmd = whereSqlCmd & " and MTime >= '" & DateTime2String_Time(dtFromTime) & "' and MTime <= '" & DateTime2String_Time(dtToTime) & "'"
         End If
         whereSqlCmd = whereSqlCmd & " and PMeterSlotType != " & 3
@@ -88,7 +88,7 @@ Public Class ThermoChartScatter
             End If
         End If
 
-        If Convert.ToInt16(ThermoDataCondition1.CB_TimeRange.SelectedIndex) = 0 Then
+        If ThermoDataCondition1.CB_TimeRange.SelectedIndex = 0 Then
             dtFromTime = Convert.ToDateTime("2017/10/14 00:00:00")
             dtToTime = Convert.ToDateTime("2017/10/14 23:59:59")
         End If
@@ -106,7 +106,7 @@ Public Class ThermoChartScatter
         Dim fP1Target1 As Single = 0
         Dim fP1Target2 As Single = 0
         ' getTarget fills both bounds by reference; every chart type shows the same target range.
-        getTarget(fP1Target1, fP1Target2, Convert.ToInt16(DB_MPType.IRT))
+        getTarget(fP1Target1, fP1Target2, DB_MPType.IRT)
         ' Index 0 groups by date, 1 by time of day and 2 by weekday; any other index leaves panel1
         ' empty.
         Select Case ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.SelectedIndex
@@ -124,9 +124,9 @@ Public Class ThermoChartScatter
 
                 ' Language setting 20 uses an x-title offset of -6 instead of -2.
                 If My.Settings.SLang = 20 Then
-                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString, -6, 5, 0, 0, sFucName & " (" & sUnit & ")", 0, 0, 0, 0)
+                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -6, 5, 0, 0, sFucName & " (" & sUnit & ")", 0, 0, 0, 0)
                 Else
-                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, sFucName & " (" & sUnit & ")", 0, 0, 0, 0)
+                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sFucName & " (" & sUnit & ")", 0, 0, 0, 0)
                 End If
                 ucTrendChart_LT.setShowP1Para = sFucName
                 ucTrendChart_LT.setPara1TargetRange(fP1Target1, fP1Target2, sFucName & " " & MainForm.Default.rm.GetString("TargetRange"))
@@ -154,9 +154,9 @@ Public Class ThermoChartScatter
                 ucTrendChart_LT.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
 
                 If My.Settings.SLang = 20 Then
-                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString, -4, 5, 0, 0, sFucName & " (" & sUnit & ")", 0, 0, 0, 0)
+                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -4, 5, 0, 0, sFucName & " (" & sUnit & ")", 0, 0, 0, 0)
                 Else
-                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, sFucName & " (" & sUnit & ")", 0, 0, 0, 0)
+                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sFucName & " (" & sUnit & ")", 0, 0, 0, 0)
                 End If
                 ucTrendChart_LT.setShowP1Para = sFucName
                 ucTrendChart_LT.TimeStyle = MPTimeTrendEnum.AM
@@ -192,7 +192,7 @@ Public Class ThermoChartScatter
 
                 ucTrendChart_LT.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
 
-                ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, sFucName & " (" & sUnit & ")", 0, 0, 0, 0)
+                ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sFucName & " (" & sUnit & ")", 0, 0, 0, 0)
                 ucTrendChart_LT.setShowP1Para = sFucName
                 ucTrendChart_LT.setShowAverage = MainForm.Default.rm.GetString("RAVG")
                 ucTrendChart_LT.setPara1TargetRange(fP1Target1, fP1Target2, sFucName & " " & MainForm.Default.rm.GetString("TargetRange"))

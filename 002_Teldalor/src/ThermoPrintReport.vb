@@ -51,7 +51,7 @@ Public Class ThermoPrintReport
 
             ' Time range index 0 means any time of day. Other choices add an inclusive MTime
             ' clause.
-            If (Convert.ToInt16(ThermoDataCondition1.CB_TimeRange.SelectedIndex) <> 0) Then
+            If (ThermoDataCondition1.CB_TimeRange.SelectedIndex <> 0) Then
                 SelectCmd += " and MTime >= '" + DateTime2String_Time(sTimeFrom) + "' and MTime <= '" + DateTime2String_Time(sTimeTo) + "'"
             End If
 
@@ -97,7 +97,7 @@ Public Class ThermoPrintReport
             Dim tarMin As Single = 0
             Dim tarMax As Single = 0
 
-            PublicFunction.getTarget(tarMin, tarMax, Convert.ToInt16(DB_MPType.IRT))
+            PublicFunction.getTarget(tarMin, tarMax, DB_MPType.IRT)
 
             ' Index 0 is trend by date, 1 is by time of day and 2 is by weekday. Any other index
             ' leaves BGByte as Nothing.
@@ -114,9 +114,9 @@ Public Class ThermoPrintReport
                     ' SLang 20 uses different axis title offsets. The other arguments match the
                     ' Else branch.
                     If (My.Settings.Default.SLang = 20) Then
-                        k1.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString(), -6, 3, 3, 3, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
+                        k1.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -6, 3, 3, 3, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
                     Else
-                        k1.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString(), -2, 5, 0, 0, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
+                        k1.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
                     End If
 
                     k1.setShowP1Para = sShowP1Para
@@ -141,9 +141,9 @@ Public Class ThermoPrintReport
 
                     k2.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
                     If (My.Settings.Default.SLang = 20) Then
-                        k2.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString(), -6, 3, 3, 3, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
+                        k2.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -6, 3, 3, 3, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
                     Else
-                        k2.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString(), -2, 5, 0, 0, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
+                        k2.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
                     End If
 
                     k2.setShowP1Para = sShowP1Para
@@ -180,9 +180,9 @@ Public Class ThermoPrintReport
 
                     k3.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
                     If (My.Settings.Default.SLang = 20) Then
-                        k3.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString(), -2, 3, 0, 0, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
+                        k3.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 3, 0, 0, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
                     Else
-                        k3.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString(), -2, 5, 0, 0, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
+                        k3.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
                     End If
 
                     k3.setShowP1Para = sShowP1Para
