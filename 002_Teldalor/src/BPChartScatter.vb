@@ -50,28 +50,28 @@ Public Class BPChartScatter
         Dim DTP_From_Time As DateTime = BpDataCondition1.DateTimePicker1.Value
         Dim DTP_To_Time As DateTime = BpDataCondition1.DateTimePicker2.Value
 
-        Dim Str_x As String = " where UserNo = " & PublicFunction.dr_Now_UserProfile.Item("UserNo").ToString & " and PParasType = " & 1
+        Dim strSQL As String = " where UserNo = " & PublicFunction.dr_Now_UserProfile.Item("UserNo").ToString & " and PParasType = " & 1
 
         If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> PublicFunction.DateRange.All Then
-            Str_x = Str_x & " and MDate >= '" & PublicFunction.DateTime2String_Date(DTP_From) & _
+            strSQL = strSQL & " and MDate >= '" & PublicFunction.DateTime2String_Date(DTP_From) & _
                            "' and MDate <= '" & PublicFunction.DateTime2String_Date(DTP_To) & "'"
         End If
 
         ' The time filter applies only when the time-range index is not 0. It is independent of
         ' the date filter, so it also applies under selection 99.
         If BpDataCondition1.CB_TimeRange.SelectedIndex <> 0 Then
-            Str_x = Str_x & " and MTime >= '" & PublicFunction.DateTime2String_Time(DTP_From_Time) & _
+            strSQL = strSQL & " and MTime >= '" & PublicFunction.DateTime2String_Time(DTP_From_Time) & _
                            "' and MTime <= '" & PublicFunction.DateTime2String_Time(DTP_To_Time) & "'"
         End If
 
         '要排除掉手動輸入的數值
-        Str_x &= " and PMeterSlotType != " & 3
+        strSQL &= " and PMeterSlotType != " & 3
 
         ' Keep this sort. The 99 case below reads the first and last rows as the earliest and
         ' latest dates.
-        Str_x &= " Order by MDate Asc,MTime Asc"
+        strSQL &= " Order by MDate Asc,MTime Asc"
 
-        Dim dt As DataTable = PublicFunction.findData_MResult(Str_x)
+        Dim dt As DataTable = PublicFunction.findData_MResult(strSQL)
 
         ' With selection 99 the plotted span comes from the first and last returned rows. This
         ' relies on the ascending MDate sort added above. An empty result falls back to the month
@@ -86,19 +86,19 @@ Public Class BPChartScatter
             End If
         End If
 
-        Dim a1 As Single = 0
-        Dim a2 As Single = 0
-        Dim b1 As Single = 0
-        Dim b2 As Single = 0
-        Dim c1 As Single = 0
-        Dim c2 As Single = 0
+        Dim fSysUpper As Single = 0
+        Dim fSysLower As Single = 0
+        Dim fDiaUpper As Single = 0
+        Dim fDiaLower As Single = 0
+        Dim fHRUpper As Single = 0
+        Dim fHRLower As Single = 0
 
-        PublicFunction.getTarget(a1, a2, PublicFunction.ParasType.BP1_Sys_Target)
-        PublicFunction.getTarget(b1, b2, PublicFunction.ParasType.BP1_Dia_Target)
-        PublicFunction.getTarget(c1, c2, PublicFunction.ParasType.BP1_HR_Target)
+        PublicFunction.getTarget(fSysUpper, fSysLower, PublicFunction.ParasType.BP1_Sys_Target)
+        PublicFunction.getTarget(fDiaUpper, fDiaLower, PublicFunction.ParasType.BP1_Dia_Target)
+        PublicFunction.getTarget(fHRUpper, fHRLower, PublicFunction.ParasType.BP1_HR_Target)
 
         ' Built once from dt and shared by whichever chart type is drawn.
-        Dim tmp As stBPchart = R2CC.setSource2BP(dt)
+        Dim stBP As stBPchart = R2CC.setSource2BP(dt)
 
 
         'Location.X, Location.Y
@@ -117,15 +117,15 @@ Public Class BPChartScatter
                 Dim PLTD As New PCLinkMSChart.PressureLinearTrend(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                 PLTD.Location = New Point(3, 3)
                 '------------设置数据--------------------------
-                PLTD.BPDataList = tmp.retList
+                PLTD.BPDataList = stBP.retList
                 ' Only the by-day chart uses the per-day maximum count.
-                PLTD.BPMaxRecordCountByDate = tmp.i1DayMaxCount
+                PLTD.BPMaxRecordCountByDate = stBP.i1DayMaxCount
                 PLTD.setLegends(MainForm.Default.rm.GetString("DataGridView_Sys"), MainForm.Default.rm.GetString("DataGridView_Dia"), MainForm.Default.rm.GetString("Pulse"))
                 PLTD.setAxisTitle(MainForm.Default.rm.GetString("Date"), 0, 0, 0, 0, MainForm.Default.rm.GetString("BP") & " (" & PublicFunction.getUnitString(My.Settings.Default.SBPUnit) & ")", 0, 0, 0, 0, MainForm.Default.rm.GetString("UserProfile_Heartrate") & " (" & MainForm.Default.rm.GetString("BPM") & ")", 0, 0, 0, 0)
-                ' This setter takes each target pair with the second value first (a2, a1). The
-                ' by-time and by-week setters take a1, a2. Keep each call's order when changing
-                ' either.
-                PLTD.setTargetRange(a2, a1, b2, b1, c2, c1, MainForm.Default.rm.GetString("DataGridView_Sys") & " " & MainForm.Default.rm.GetString("TargetRange"), MainForm.Default.rm.GetString("DataGridView_Dia") & " " & MainForm.Default.rm.GetString("TargetRange"), MainForm.Default.rm.GetString("Pulse") & " " & MainForm.Default.rm.GetString("TargetRange"))
+                ' This setter takes each target pair with the second value first (fSysLower,
+                ' fSysUpper). The by-time and by-week setters take fSysUpper, fSysLower. Keep each
+                ' call's order when changing either.
+                PLTD.setTargetRange(fSysLower, fSysUpper, fDiaLower, fDiaUpper, fHRLower, fHRUpper, MainForm.Default.rm.GetString("DataGridView_Sys") & " " & MainForm.Default.rm.GetString("TargetRange"), MainForm.Default.rm.GetString("DataGridView_Dia") & " " & MainForm.Default.rm.GetString("TargetRange"), MainForm.Default.rm.GetString("Pulse") & " " & MainForm.Default.rm.GetString("TargetRange"))
                 ' 32 selects the mmHg enum, and every other unit setting selects KPa. The same
                 ' rule repeats in the other two chart types.
                 If My.Settings.Default.SBPUnit = PublicFunction.SBPUnitEnum.mmHG Then
@@ -141,15 +141,15 @@ Public Class BPChartScatter
                 Dim PLTT As New PCLinkMSChart.PressureLinearTrendByTime(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                 PLTT.Location = New Point(3, 3)
                 '------------设置数据--------------------------
-                PLTT.Para1DataList = tmp.retList
+                PLTT.Para1DataList = stBP.retList
                 PLTT.setSlotName(New String() {MainForm.Default.rm.GetString("DataGridView_Sys"), MainForm.Default.rm.GetString("DataGridView_Dia"), MainForm.Default.rm.GetString("Pulse")})
                 PLTT.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
                 PLTT.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, 0, 0, 0, 0, MainForm.Default.rm.GetString("BP") & " (" & PublicFunction.getUnitString(My.Settings.Default.SBPUnit) & ")", 0, 0, 0, 0, MainForm.Default.rm.GetString("UserProfile_Heartrate") & " (" & MainForm.Default.rm.GetString("BPM") & ")", 0, 0, 0, 0)
                 PLTT.TimeStyle = PCLinkMSChart.MPTimeTrendEnum.Scatter
                 PLTT.setShowAverage = MainForm.Default.rm.GetString("RAVG")
-                PLTT.setPara1TargetRange_Sys(a1, a2, MainForm.Default.rm.GetString("DataGridView_Sys") & " " & MainForm.Default.rm.GetString("TargetRange"))
-                PLTT.setPara1TargetRange_Dia(b1, b2, MainForm.Default.rm.GetString("DataGridView_Dia") & " " & MainForm.Default.rm.GetString("TargetRange"))
-                PLTT.setPara1TargetRange_HR(c1, c2, MainForm.Default.rm.GetString("Pulse") & " " & MainForm.Default.rm.GetString("TargetRange"))
+                PLTT.setPara1TargetRange_Sys(fSysUpper, fSysLower, MainForm.Default.rm.GetString("DataGridView_Sys") & " " & MainForm.Default.rm.GetString("TargetRange"))
+                PLTT.setPara1TargetRange_Dia(fDiaUpper, fDiaLower, MainForm.Default.rm.GetString("DataGridView_Dia") & " " & MainForm.Default.rm.GetString("TargetRange"))
+                PLTT.setPara1TargetRange_HR(fHRUpper, fHRLower, MainForm.Default.rm.GetString("Pulse") & " " & MainForm.Default.rm.GetString("TargetRange"))
 
                 ' For language settings 19 and 20 the legend moves 5 left and 10 down from the
                 ' converted position.
@@ -185,14 +185,14 @@ Public Class BPChartScatter
                 PLTW.setWeekList = myWeekList
                 PLTW.Location = New Point(3, 3)
                 '------------设置数据--------------------------
-                PLTW.Para1DataList = tmp.retList
+                PLTW.Para1DataList = stBP.retList
                 PLTW.setSlotName(New String() {MainForm.Default.rm.GetString("DataGridView_Sys"), MainForm.Default.rm.GetString("DataGridView_Dia"), MainForm.Default.rm.GetString("Pulse")})
                 PLTW.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
                 PLTW.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, 0, 0, 0, 0, MainForm.Default.rm.GetString("BP") & " (" & PublicFunction.getUnitString(My.Settings.Default.SBPUnit) & ")", 0, 0, 0, 0, MainForm.Default.rm.GetString("UserProfile_Heartrate") & " (" & MainForm.Default.rm.GetString("BPM") & ")", 0, 0, 0, 0)
                 PLTW.setShowAverage = MainForm.Default.rm.GetString("RAVG")
-                PLTW.setPara1TargetRange_Sys(a1, a2, MainForm.Default.rm.GetString("DataGridView_Sys") & " " & MainForm.Default.rm.GetString("TargetRange"))
-                PLTW.setPara1TargetRange_Dia(b1, b2, MainForm.Default.rm.GetString("DataGridView_Dia") & " " & MainForm.Default.rm.GetString("TargetRange"))
-                PLTW.setPara1TargetRange_HR(c1, c2, MainForm.Default.rm.GetString("Pulse") & " " & MainForm.Default.rm.GetString("TargetRange"))
+                PLTW.setPara1TargetRange_Sys(fSysUpper, fSysLower, MainForm.Default.rm.GetString("DataGridView_Sys") & " " & MainForm.Default.rm.GetString("TargetRange"))
+                PLTW.setPara1TargetRange_Dia(fDiaUpper, fDiaLower, MainForm.Default.rm.GetString("DataGridView_Dia") & " " & MainForm.Default.rm.GetString("TargetRange"))
+                PLTW.setPara1TargetRange_HR(fHRUpper, fHRLower, MainForm.Default.rm.GetString("Pulse") & " " & MainForm.Default.rm.GetString("TargetRange"))
                 If My.Settings.Default.SBPUnit = PublicFunction.SBPUnitEnum.mmHG Then
                     PLTW.ExeQuery(PCLinkMSChart.MPUnitEnum.mmHg, PublicFunction.getUnitString(My.Settings.Default.SBPUnit), True, False, MainForm.Default.rm.GetString("BPM"), True, False)
                 Else
