@@ -62,7 +62,7 @@ Public Class BGChartScatter
         Dim DateTo As DateTime = BgDataCondition1.DTP_BGTo.Value.Date
         ' Kept as a number because 99 here also decides the legend count and which series get
         ' built.
-        Dim _timeAllSlot As Integer = Convert.ToInt32(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue)
+        Dim iSelectedSlot As Integer = Convert.ToInt32(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue)
 
         Dim strSQL As String = " where UserNo = " & PublicFunction.dr_Now_UserProfile.Item("UserNo").ToString & _
                                 " and (PParasType = 3 or PParasType = 0)"
@@ -136,18 +136,18 @@ Public Class BGChartScatter
         panel1.Controls.Clear()
         Dim strPara1Type As String = PublicFunction.getParasTypeName2(0, Convert.ToInt16(BgDataCondition1.cb_MP_Type.SelectedValue))
 
-        Dim para1Low As Single = 0
-        Dim para1High As Single = 0
-        ' The target range comes from the selected type and the slot combo. para1Low and para1High
-        ' start at 0 before getTarget runs.
-        PublicFunction.getTarget(para1Low, para1High, Convert.ToInt16(BgDataCondition1.cb_MP_Type.SelectedValue), BgDataCondition1.SlotComboBox1.ComboBox1)
+        Dim para1Upper As Single = 0
+        Dim para1Lower As Single = 0
+        ' The target range comes from the selected type and the slot combo. para1Upper and
+        ' para1Lower start at 0 before getTarget runs.
+        PublicFunction.getTarget(para1Upper, para1Lower, Convert.ToInt16(BgDataCondition1.cb_MP_Type.SelectedValue), BgDataCondition1.SlotComboBox1.ComboBox1)
 
         Dim p1Left As Single = 0
         Dim p1Top As Single = 0
         Dim pCount As Integer = 1
         ' The slot list also holds the 99 "all" entry, which the loops above skip, so Count - 1 is
         ' the number of real slots. For example, 5 items give pCount = 4.
-        If _timeAllSlot = PublicFunction.MeterSlotType.All Then pCount = BgDataCondition1.SlotComboBox1.ComboBox1.Items.Count - 1 '排除空腹跟隨機
+        If iSelectedSlot = PublicFunction.MeterSlotType.All Then pCount = BgDataCondition1.SlotComboBox1.ComboBox1.Items.Count - 1 '排除空腹跟隨機
 
         ' The legend position is computed from the number of series, which is 1 when a single slot
         ' is chosen.
@@ -162,7 +162,7 @@ Public Class BGChartScatter
                 LT1.Location = New Point(3, 3)
                 LT1.Para1DataList = sTOc.retList
 
-                Dim lstSeries_infomation_Linear As List(Of PCLinkMSChart.Series_infomation_Linear) = PublicFunction.getSeries_infomation_Linear(_timeAllSlot, BgDataCondition1.SlotComboBox1.ComboBox1)
+                Dim lstSeries_infomation_Linear As List(Of PCLinkMSChart.Series_infomation_Linear) = PublicFunction.getSeries_infomation_Linear(iSelectedSlot, BgDataCondition1.SlotComboBox1.ComboBox1)
                 LT1.setSeries(lstSeries_infomation_Linear)
 
                 LT1.Para1MaxRecordCountByDate = sTOc.i1DayMaxCount
@@ -176,7 +176,7 @@ Public Class BGChartScatter
                 End If
                 LT1.setShowP1Para = strPara1Type
 
-                LT1.setPara1TargetRange(para1Low, para1High, strPara1Type & " " & MainForm.Default.rm.GetString("TargetRange"))
+                LT1.setPara1TargetRange(para1Upper, para1Lower, strPara1Type & " " & MainForm.Default.rm.GetString("TargetRange"))
 
                 ' The measurement type code picks the chart parameter and the unit. For glucose,
                 ' cholesterol and uric acid, a user unit setting of 1 selects unit 0, and any
@@ -218,7 +218,7 @@ Public Class BGChartScatter
                 Dim wLT1 As New PCLinkMSChart.LinearTrendByTime(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                 wLT1.Location = New Point(3, 3)
                 wLT1.Para1DataList = sTOc.retList
-                Dim wlstSI As List(Of PCLinkMSChart.Series_infomation_Time) = PublicFunction.getSeries_infomation_Time(_timeAllSlot, BgDataCondition1.SlotComboBox1.ComboBox1)
+                Dim wlstSI As List(Of PCLinkMSChart.Series_infomation_Time) = PublicFunction.getSeries_infomation_Time(iSelectedSlot, BgDataCondition1.SlotComboBox1.ComboBox1)
                 wLT1.setSeries(wlstSI)
                 wLT1.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
                 If Global.Teldalor.My.Settings.Default.SLang = 20 Then
@@ -231,7 +231,7 @@ Public Class BGChartScatter
                 wLT1.setShowP1Para = strPara1Type
                 wLT1.TimeStyle = PCLinkMSChart.MPTimeTrendEnum.Scatter
                 wLT1.setShowAverage = MainForm.Default.rm.GetString("RAVG")
-                wLT1.setPara1TargetRange(para1Low, para1High, strPara1Type & " " & MainForm.Default.rm.GetString("TargetRange"))
+                wLT1.setPara1TargetRange(para1Upper, para1Lower, strPara1Type & " " & MainForm.Default.rm.GetString("TargetRange"))
                 wLT1.setLegend(p1Left, p1Top)
 
                 Select Case Convert.ToInt16(BgDataCondition1.cb_MP_Type.SelectedValue)
@@ -285,7 +285,7 @@ Public Class BGChartScatter
                 LTWeek1.setWeekList = lstWeek2
                 LTWeek1.Location = New Point(3, 3)
                 LTWeek1.Para1DataList = sTOc.retList
-                Dim lstSeries_infomation_Week As List(Of PCLinkMSChart.Series_infomation_Week) = PublicFunction.getSeries_infomation_Week(_timeAllSlot, BgDataCondition1.SlotComboBox1.ComboBox1)
+                Dim lstSeries_infomation_Week As List(Of PCLinkMSChart.Series_infomation_Week) = PublicFunction.getSeries_infomation_Week(iSelectedSlot, BgDataCondition1.SlotComboBox1.ComboBox1)
                 LTWeek1.setSeries(lstSeries_infomation_Week)
                 LTWeek1.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
                 ' These language codes differ from the ones used by the other two chart styles.
@@ -298,7 +298,7 @@ Public Class BGChartScatter
                 End If
                 LTWeek1.setShowP1Para = strPara1Type
                 LTWeek1.setShowAverage = MainForm.Default.rm.GetString("RAVG")
-                LTWeek1.setPara1TargetRange(para1Low, para1High, strPara1Type & " " & MainForm.Default.rm.GetString("TargetRange"))
+                LTWeek1.setPara1TargetRange(para1Upper, para1Lower, strPara1Type & " " & MainForm.Default.rm.GetString("TargetRange"))
                 LTWeek1.setLegend(p1Left, p1Top)
 
                 Select Case Convert.ToInt16(BgDataCondition1.cb_MP_Type.SelectedValue)
