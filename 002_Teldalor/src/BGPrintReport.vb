@@ -135,11 +135,11 @@ Public Class BGPrintReport
             Dim strUnit As String = PublicFunction.getUserSetting_Unit_Name(CShort(BgDataCondition1.cb_MP_Type.SelectedValue))
             Dim strItem As String = PublicFunction.getParasTypeName2(PublicFunction.ParasType.BG, CShort(BgDataCondition1.cb_MP_Type.SelectedValue))
 
-            Dim P1Min As Single = 0.0
-            Dim P1Max As Single = 0.0
+            Dim P1Upper As Single = 0.0
+            Dim P1Lower As Single = 0.0
             ' The target range depends on both the type and the selected slot, so changing the
             ' slot can move the target band.
-            PublicFunction.getTarget(P1Min, P1Max, CShort(BgDataCondition1.cb_MP_Type.SelectedValue), BgDataCondition1.SlotComboBox1.ComboBox1)
+            PublicFunction.getTarget(P1Upper, P1Lower, CShort(BgDataCondition1.cb_MP_Type.SelectedValue), BgDataCondition1.SlotComboBox1.ComboBox1)
 
             Dim xLegend As Single = 0.0
             Dim yLegend As Single = 0.0
@@ -180,7 +180,7 @@ Public Class BGPrintReport
 
                     ltMSChart.setShowP1Para = strItem
 
-                    ltMSChart.setPara1TargetRange(P1Min, P1Max, strItem + " " + MainForm.rm.GetString("TargetRange"))
+                    ltMSChart.setPara1TargetRange(P1Upper, P1Lower, strItem + " " + MainForm.rm.GetString("TargetRange"))
                     ' Only type values 0 to 6 run a query. Any other value still shows and returns
                     ' an image, but ExeQuery is never called.
                     Select Case CShort(BgDataCondition1.cb_MP_Type.SelectedValue)
@@ -246,7 +246,7 @@ Public Class BGPrintReport
 
                     ltMSChart_Time.setShowAverage = MainForm.rm.GetString("RAVG")
 
-                    ltMSChart_Time.setPara1TargetRange(P1Min, P1Max, strItem + " " + MainForm.rm.GetString("TargetRange"))
+                    ltMSChart_Time.setPara1TargetRange(P1Upper, P1Lower, strItem + " " + MainForm.rm.GetString("TargetRange"))
                     ltMSChart_Time.setLegend(xLegend, yLegend)
 
                     Select Case CShort(BgDataCondition1.cb_MP_Type.SelectedValue)
@@ -320,7 +320,7 @@ Public Class BGPrintReport
                     ltMSChart_Week.setShowAverage = MainForm.rm.GetString("RAVG")
 
 
-                    ltMSChart_Week.setPara1TargetRange(P1Min, P1Max, strItem + " " + MainForm.rm.GetString("TargetRange"))
+                    ltMSChart_Week.setPara1TargetRange(P1Upper, P1Lower, strItem + " " + MainForm.rm.GetString("TargetRange"))
                     ltMSChart_Week.setLegend(xLegend, yLegend)
 
                     Select Case CShort(BgDataCondition1.cb_MP_Type.SelectedValue)
@@ -429,7 +429,7 @@ Public Class BGPrintReport
         Dim strTitle As String
         strTitle = BgDataCondition1.cb_MP_Type.Text  ' "BG"
 
-        Dim setMin, setMax As Double
+        Dim setUpper, setLower As Double
         Dim nTemp, nRemmber As Integer
         Dim strN1, strAVG1, strMax1, strMin1, strSD1 As String
         Dim strN2, strAVG2, strMax2, strMin2, strSD2 As String
@@ -605,17 +605,17 @@ Public Class BGPrintReport
         ' Both targets are rounded to one decimal through text. For example, 70.04 becomes "70.0"
         ' and then 70. ToString and CDbl both use the current culture, so the round trip keeps the
         ' decimal separator.
-        setMin = CDbl(dTraget.ToString("f1"))
-        setMax = CDbl(dLtraget.ToString("f1"))
-        ' UTraget takes setMin, the first value getTarget fills. LTraget takes setMax, the second.
-        ld_Row.Item("UTraget") = setMin.ToString
-        ld_Row.Item("LTraget") = setMax.ToString
+        setUpper = CDbl(dTraget.ToString("f1"))
+        setLower = CDbl(dLtraget.ToString("f1"))
+        ' UTraget takes setUpper, the first value getTarget fills. LTraget takes setLower, the second.
+        ld_Row.Item("UTraget") = setUpper.ToString
+        ld_Row.Item("LTraget") = setLower.ToString
         ld_Row.Item("BG_Unit") = PublicFunction.getUserSetting_Unit_Name(CShort(BgDataCondition1.cb_MP_Type.SelectedValue))
 
         nRemmber = 0
 
         'Get All
-        PublicFunction.MPreportValue(findData, setMin, setMax, strN1, strAVG1, strMax1, strMin1, strSD1, _
+        PublicFunction.MPreportValue(findData, setUpper, setLower, strN1, strAVG1, strMax1, strMin1, strSD1, _
                                             strN2, strAVG2, strMax2, strMin2, strSD2, _
                                             strN3, strAVG3, strMax3, strMin3, strSD3, _
                                             strN4, strAVG4, strMax4, strMin4, strSD4)
