@@ -495,7 +495,7 @@ Public Class BPPrintReport
         dr_BP.Item("HR_Unit") = MainForm.Default.rm.GetString("BPM")
         '//S_N
         Dim i_ALL As Integer
-        Dim BP1Rounddecimal As Integer = 0
+        Dim iGroupCount As Integer = 0
         Dim sN1, sAVG1, sMax1, sMin1, sSD1, sN2, sAVG2, sMax2, sMin2, sSD2, sN3, sAVG3, sMax3, sMin3, sSD3, sN4, sAVG4, sMax4, sMin4, sSD4 As String
         ' BPreportValue fills four groups of count, average, max, min and SD for the systolic
         ' values against the systolic targets; group 1's count is the total every share below is
@@ -505,9 +505,9 @@ Public Class BPPrintReport
         ' i_ALL stays the denominator for all four groups of this measure, and the group 1 share
         ' is its count against itself.
         i_ALL = Convert.ToInt32(sN1)
-        ' BP1Rounddecimal holds the count of the group being written, which PercentValue sets
+        ' iGroupCount holds the count of the group being written, which PercentValue sets
         ' against i_ALL.
-        BP1Rounddecimal = Convert.ToInt32(sN1)
+        iGroupCount = Convert.ToInt32(sN1)
         dr_BP.Item("S_N1") = sN1
 
         ' The returned strings must be numeric text with '.' as the decimal separator, because
@@ -517,100 +517,100 @@ Public Class BPPrintReport
         dr_BP.Item("S_Max1") = Math.Round(Single.Parse(sMax1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_Min1") = Math.Round(Single.Parse(sMin1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_SD1") = Math.Round(Single.Parse(sSD1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("S_P1") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
+        dr_BP.Item("S_P1") = PublicFunction.PercentValue(i_ALL, iGroupCount)
 
-        BP1Rounddecimal = Convert.ToInt32(sN2)
+        iGroupCount = Convert.ToInt32(sN2)
 
         dr_BP.Item("S_N2") = sN2
         dr_BP.Item("S_AVG2") = Math.Round(Single.Parse(sAVG2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_Max2") = Math.Round(Single.Parse(sMax2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_Min2") = Math.Round(Single.Parse(sMin2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_SD2") = Math.Round(Single.Parse(sSD2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("S_P2") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
-        BP1Rounddecimal = Convert.ToInt32(sN3)
+        dr_BP.Item("S_P2") = PublicFunction.PercentValue(i_ALL, iGroupCount)
+        iGroupCount = Convert.ToInt32(sN3)
         dr_BP.Item("S_N3") = sN3
         dr_BP.Item("S_AVG3") = Math.Round(Single.Parse(sAVG3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_Max3") = Math.Round(Single.Parse(sMax3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_Min3") = Math.Round(Single.Parse(sMin3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_SD3") = Math.Round(Single.Parse(sSD3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("S_P3") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
-        BP1Rounddecimal = Convert.ToInt32(sN4)
+        dr_BP.Item("S_P3") = PublicFunction.PercentValue(i_ALL, iGroupCount)
+        iGroupCount = Convert.ToInt32(sN4)
         dr_BP.Item("S_N4") = sN4
         dr_BP.Item("S_AVG4") = Math.Round(Single.Parse(sAVG4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_Max4") = Math.Round(Single.Parse(sMax4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_Min4") = Math.Round(Single.Parse(sMin4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_SD4") = Math.Round(Single.Parse(sSD4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("S_P4") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
+        dr_BP.Item("S_P4") = PublicFunction.PercentValue(i_ALL, iGroupCount)
 
 
         ' The same output variables are reused for the diastolic values against the diastolic
         ' targets, so i_ALL and each count must be read again before use.
         PublicFunction.BPreportValue(2, findData, BP2UpperTrget, BP2LowerTrget, sN1, sAVG1, sMax1, sMin1, sSD1, sN2, sAVG2, sMax2, sMin2, sSD2, sN3, sAVG3, sMax3, sMin3, sSD3, sN4, sAVG4, sMax4, sMin4, sSD4)
         i_ALL = Convert.ToInt32(sN1)
-        BP1Rounddecimal = Convert.ToInt32(sN1)
+        iGroupCount = Convert.ToInt32(sN1)
         dr_BP.Item("D_N1") = sN1
 
         dr_BP.Item("D_AVG1") = Math.Round(Single.Parse(sAVG1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_Max1") = Math.Round(Single.Parse(sMax1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_Min1") = Math.Round(Single.Parse(sMin1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_SD1") = Math.Round(Single.Parse(sSD1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("D_P1") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
+        dr_BP.Item("D_P1") = PublicFunction.PercentValue(i_ALL, iGroupCount)
 
-        BP1Rounddecimal = Convert.ToInt32(sN2)
+        iGroupCount = Convert.ToInt32(sN2)
         dr_BP.Item("D_N2") = sN2
         dr_BP.Item("D_AVG2") = Math.Round(Single.Parse(sAVG2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_Max2") = Math.Round(Single.Parse(sMax2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_Min2") = Math.Round(Single.Parse(sMin2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_SD2") = Math.Round(Single.Parse(sSD2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("D_P2") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
-        BP1Rounddecimal = Convert.ToInt32(sN3)
+        dr_BP.Item("D_P2") = PublicFunction.PercentValue(i_ALL, iGroupCount)
+        iGroupCount = Convert.ToInt32(sN3)
         dr_BP.Item("D_N3") = sN3
         dr_BP.Item("D_AVG3") = Math.Round(Single.Parse(sAVG3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_Max3") = Math.Round(Single.Parse(sMax3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_Min3") = Math.Round(Single.Parse(sMin3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_SD3") = Math.Round(Single.Parse(sSD3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("D_P3") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
-        BP1Rounddecimal = Convert.ToInt32(sN4)
+        dr_BP.Item("D_P3") = PublicFunction.PercentValue(i_ALL, iGroupCount)
+        iGroupCount = Convert.ToInt32(sN4)
         dr_BP.Item("D_N4") = sN4
         dr_BP.Item("D_AVG4") = Math.Round(Single.Parse(sAVG4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_Max4") = Math.Round(Single.Parse(sMax4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_Min4") = Math.Round(Single.Parse(sMin4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_SD4") = Math.Round(Single.Parse(sSD4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("D_P4") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
+        dr_BP.Item("D_P4") = PublicFunction.PercentValue(i_ALL, iGroupCount)
 
         ' The third pass covers pulse against the heart-rate targets, with the same four-group
         ' layout as above.
         PublicFunction.BPreportValue(3, findData, BP3UpperTrget, BP3LowerTrget, sN1, sAVG1, sMax1, sMin1, sSD1, sN2, sAVG2, sMax2, sMin2, sSD2, sN3, sAVG3, sMax3, sMin3, sSD3, sN4, sAVG4, sMax4, sMin4, sSD4)
         i_ALL = Convert.ToInt32(sN1)
-        BP1Rounddecimal = Convert.ToInt32(sN1)
+        iGroupCount = Convert.ToInt32(sN1)
         dr_BP.Item("H_N1") = sN1
 
         dr_BP.Item("H_AVG1") = Math.Round(Single.Parse(sAVG1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_Max1") = Math.Round(Single.Parse(sMax1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_Min1") = Math.Round(Single.Parse(sMin1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_SD1") = Math.Round(Single.Parse(sSD1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("H_P1") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
-        BP1Rounddecimal = Convert.ToInt32(sN2)
+        dr_BP.Item("H_P1") = PublicFunction.PercentValue(i_ALL, iGroupCount)
+        iGroupCount = Convert.ToInt32(sN2)
         dr_BP.Item("H_N2") = sN2
         dr_BP.Item("H_AVG2") = Math.Round(Single.Parse(sAVG2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_Max2") = Math.Round(Single.Parse(sMax2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_Min2") = Math.Round(Single.Parse(sMin2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_SD2") = Math.Round(Single.Parse(sSD2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("H_P2") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
-        BP1Rounddecimal = Convert.ToInt32(sN3)
+        dr_BP.Item("H_P2") = PublicFunction.PercentValue(i_ALL, iGroupCount)
+        iGroupCount = Convert.ToInt32(sN3)
         dr_BP.Item("H_N3") = sN3
         dr_BP.Item("H_AVG3") = Math.Round(Single.Parse(sAVG3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_Max3") = Math.Round(Single.Parse(sMax3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_Min3") = Math.Round(Single.Parse(sMin3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_SD3") = Math.Round(Single.Parse(sSD3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("H_P3") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
-        BP1Rounddecimal = Convert.ToInt32(sN4)
+        dr_BP.Item("H_P3") = PublicFunction.PercentValue(i_ALL, iGroupCount)
+        iGroupCount = Convert.ToInt32(sN4)
         dr_BP.Item("H_N4") = sN4
         dr_BP.Item("H_AVG4") = Math.Round(Single.Parse(sAVG4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_Max4") = Math.Round(Single.Parse(sMax4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_Min4") = Math.Round(Single.Parse(sMin4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_SD4") = Math.Round(Single.Parse(sSD4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("H_P4") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
+        dr_BP.Item("H_P4") = PublicFunction.PercentValue(i_ALL, iGroupCount)
 
 
         dr_BP.Item("TID") = MainForm.Default.rm.GetString("UserProfile_UserID")
