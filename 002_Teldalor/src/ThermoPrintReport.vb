@@ -28,8 +28,8 @@ Public Class ThermoPrintReport
     ''' be missing, and callers must check for that.
     ''' </summary>
     Public Function getChart(ByRef findData As DataTable, ByVal old2new As Boolean) As Byte()
-        Dim k As New Record2CarolChart
-        Dim BGByte() As Byte = Nothing
+        Dim chartRecord As New Record2CarolChart
+        Dim retChartImage() As Byte = Nothing
 
         Try
             '設定搜尋條件
@@ -89,74 +89,74 @@ Public Class ThermoPrintReport
 
             End If
 
-            Dim sChange As stTOchart = k.setSource2IRT(findData)
+            Dim stIRT As stTOchart = chartRecord.setSource2IRT(findData)
             Dim sUnit As String = PublicFunction.getUserSetting_Unit_Name(8)
             Dim sShowP1Para As String = MainForm.Default.rm.GetString("Thermo")
 
 
-            Dim tarMin As Single = 0
-            Dim tarMax As Single = 0
+            Dim tarUpper As Single = 0
+            Dim tarLower As Single = 0
 
-            PublicFunction.getTarget(tarMin, tarMax, DB_MPType.IRT)
+            PublicFunction.getTarget(tarUpper, tarLower, DB_MPType.IRT)
 
             ' Index 0 is trend by date, 1 is by time of day and 2 is by weekday. Any other index
-            ' leaves BGByte as Nothing.
+            ' leaves retChartImage as Nothing.
             Select Case ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.SelectedIndex
                 Case BPChartGroup.byDay
-                    Dim k1 As New LinearTrend(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
-                    k1.Location = New Point(3, 3)
-                    k1.Para1DataList = sChange.retList
-                    Dim s As List(Of Series_infomation_Linear) = PublicFunction.getSeries_infomation_Linear(MainForm.Default.rm.GetString("Thermo"), 0)
-                    k1.setSeries(s)
-                    k1.Para1MaxRecordCountByDate = sChange.i1DayMaxCount
+                    Dim ltMSChart As New LinearTrend(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
+                    ltMSChart.Location = New Point(3, 3)
+                    ltMSChart.Para1DataList = stIRT.retList
+                    Dim series_infomation As List(Of Series_infomation_Linear) = PublicFunction.getSeries_infomation_Linear(MainForm.Default.rm.GetString("Thermo"), 0)
+                    ltMSChart.setSeries(series_infomation)
+                    ltMSChart.Para1MaxRecordCountByDate = stIRT.i1DayMaxCount
 
-                    k1.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
+                    ltMSChart.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
                     ' SLang 20 uses different axis title offsets. The other arguments match the
                     ' Else branch.
                     If (My.Settings.Default.SLang = 20) Then
-                        k1.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -6, 3, 3, 3, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
+                        ltMSChart.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -6, 3, 3, 3, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
                     Else
-                        k1.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
+                        ltMSChart.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
                     End If
 
-                    k1.setShowP1Para = sShowP1Para
-                    k1.setPara1TargetRange(tarMin, tarMax, sShowP1Para + " " + MainForm.Default.rm.GetString("TargetRange"))
+                    ltMSChart.setShowP1Para = sShowP1Para
+                    ltMSChart.setPara1TargetRange(tarUpper, tarLower, sShowP1Para + " " + MainForm.Default.rm.GetString("TargetRange"))
                     ' SThermoUnit 128 selects Celsius. Every other setting is drawn as Fahrenheit.
                     If (My.Settings.Default.SThermoUnit = UnitType.C) Then
                         ' Only the by-date chart takes sFrom and sTo. The time and weekday charts
                         ' get no date range.
-                        k1.ExeQuery(PCLinkMSChart.LTParaEnum.P9, sFrom, sTo, PCLinkMSChart.MPUnitEnum.P8_Celsius, sUnit, True)
+                        ltMSChart.ExeQuery(PCLinkMSChart.LTParaEnum.P9, sFrom, sTo, PCLinkMSChart.MPUnitEnum.P8_Celsius, sUnit, True)
                     Else
-                        k1.ExeQuery(PCLinkMSChart.LTParaEnum.P9, sFrom, sTo, PCLinkMSChart.MPUnitEnum.P8_Fahrenheit, sUnit, True)
+                        ltMSChart.ExeQuery(PCLinkMSChart.LTParaEnum.P9, sFrom, sTo, PCLinkMSChart.MPUnitEnum.P8_Fahrenheit, sUnit, True)
                     End If
-                    k1.showChart()
-                    BGByte = k1.getImage()
+                    ltMSChart.showChart()
+                    retChartImage = ltMSChart.getImage()
                 Case BPChartGroup.byTime
-                    Dim k2 As New LinearTrendByTime(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
-                    k2.Location = New Point(3, 3)
-                    k2.Para1DataList = sChange.retList
-                    Dim s As List(Of Series_infomation_Time) = PublicFunction.getSeries_infomation_Time(MainForm.Default.rm.GetString("Thermo"), 0)
-                    k2.setSeries(s)
+                    Dim ltMSChart_Time As New LinearTrendByTime(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
+                    ltMSChart_Time.Location = New Point(3, 3)
+                    ltMSChart_Time.Para1DataList = stIRT.retList
+                    Dim series_infomation As List(Of Series_infomation_Time) = PublicFunction.getSeries_infomation_Time(MainForm.Default.rm.GetString("Thermo"), 0)
+                    ltMSChart_Time.setSeries(series_infomation)
 
 
-                    k2.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
+                    ltMSChart_Time.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
                     If (My.Settings.Default.SLang = 20) Then
-                        k2.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -6, 3, 3, 3, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
+                        ltMSChart_Time.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -6, 3, 3, 3, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
                     Else
-                        k2.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
+                        ltMSChart_Time.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
                     End If
 
-                    k2.setShowP1Para = sShowP1Para
-                    k2.TimeStyle = PCLinkMSChart.MPTimeTrendEnum.RealTimeTrend
-                    k2.setShowAverage = MainForm.Default.rm.GetString("RAVG")
-                    k2.setPara1TargetRange(tarMin, tarMax, sShowP1Para + " " + MainForm.Default.rm.GetString("TargetRange"))
+                    ltMSChart_Time.setShowP1Para = sShowP1Para
+                    ltMSChart_Time.TimeStyle = PCLinkMSChart.MPTimeTrendEnum.RealTimeTrend
+                    ltMSChart_Time.setShowAverage = MainForm.Default.rm.GetString("RAVG")
+                    ltMSChart_Time.setPara1TargetRange(tarUpper, tarLower, sShowP1Para + " " + MainForm.Default.rm.GetString("TargetRange"))
                     If (My.Settings.Default.SThermoUnit = UnitType.C) Then
-                        k2.ExeQuery(PCLinkMSChart.LTParaEnum.P9, PCLinkMSChart.MPUnitEnum.P8_Celsius, sUnit, True, True)
+                        ltMSChart_Time.ExeQuery(PCLinkMSChart.LTParaEnum.P9, PCLinkMSChart.MPUnitEnum.P8_Celsius, sUnit, True, True)
                     Else
-                        k2.ExeQuery(PCLinkMSChart.LTParaEnum.P9, PCLinkMSChart.MPUnitEnum.P8_Fahrenheit, sUnit, True, True)
+                        ltMSChart_Time.ExeQuery(PCLinkMSChart.LTParaEnum.P9, PCLinkMSChart.MPUnitEnum.P8_Fahrenheit, sUnit, True, True)
                     End If
-                    k2.showChart()
-                    BGByte = k2.getImage()
+                    ltMSChart_Time.showChart()
+                    retChartImage = ltMSChart_Time.getImage()
                 Case BPChartGroup.byWeekDay
                     ' The list starts with WeekDay_2 and ends with WeekDay_1. The chart receives
                     ' the names in this order, so reordering the keys shifts the weekday labels.
@@ -169,35 +169,35 @@ Public Class ThermoPrintReport
                     sWeek.Add(MainForm.Default.rm.GetString("WeekDay_7"))
                     sWeek.Add(MainForm.Default.rm.GetString("WeekDay_1"))
 
-                    Dim k3 As New LinearTrendByWeek(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
+                    Dim ltMSChart_Week As New LinearTrendByWeek(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
 
 
-                    k3.setWeekList = sWeek
-                    k3.Location = New Point(3, 3)
-                    k3.Para1DataList = sChange.retList
-                    Dim s As List(Of Series_infomation_Week) = PublicFunction.getSeries_infomation_Week(MainForm.Default.rm.GetString("Thermo"), 0)
-                    k3.setSeries(s)
+                    ltMSChart_Week.setWeekList = sWeek
+                    ltMSChart_Week.Location = New Point(3, 3)
+                    ltMSChart_Week.Para1DataList = stIRT.retList
+                    Dim series_infomation As List(Of Series_infomation_Week) = PublicFunction.getSeries_infomation_Week(MainForm.Default.rm.GetString("Thermo"), 0)
+                    ltMSChart_Week.setSeries(series_infomation)
 
-                    k3.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
+                    ltMSChart_Week.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
                     If (My.Settings.Default.SLang = 20) Then
-                        k3.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 3, 0, 0, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
+                        ltMSChart_Week.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 3, 0, 0, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
                     Else
-                        k3.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
+                        ltMSChart_Week.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sShowP1Para + " (" + sUnit + ")", 0, 0, 0, 0)
                     End If
 
-                    k3.setShowP1Para = sShowP1Para
-                    k3.setShowAverage = MainForm.Default.rm.GetString("RAVG")
-                    k3.setPara1TargetRange(tarMin, tarMax, sShowP1Para + " " + MainForm.Default.rm.GetString("TargetRange"))
+                    ltMSChart_Week.setShowP1Para = sShowP1Para
+                    ltMSChart_Week.setShowAverage = MainForm.Default.rm.GetString("RAVG")
+                    ltMSChart_Week.setPara1TargetRange(tarUpper, tarLower, sShowP1Para + " " + MainForm.Default.rm.GetString("TargetRange"))
 
                     If (My.Settings.Default.SThermoUnit = UnitType.C) Then
-                        k3.ExeQuery(PCLinkMSChart.LTParaEnum.P9, PCLinkMSChart.MPUnitEnum.P8_Celsius, sUnit, True, True)
+                        ltMSChart_Week.ExeQuery(PCLinkMSChart.LTParaEnum.P9, PCLinkMSChart.MPUnitEnum.P8_Celsius, sUnit, True, True)
                     Else
-                        k3.ExeQuery(PCLinkMSChart.LTParaEnum.P9, PCLinkMSChart.MPUnitEnum.P8_Fahrenheit, sUnit, True, True)
+                        ltMSChart_Week.ExeQuery(PCLinkMSChart.LTParaEnum.P9, PCLinkMSChart.MPUnitEnum.P8_Fahrenheit, sUnit, True, True)
                     End If
-                    k3.showChart()
-                    BGByte = k3.getImage()
+                    ltMSChart_Week.showChart()
+                    retChartImage = ltMSChart_Week.getImage()
             End Select
-            Return BGByte
+            Return retChartImage
         Catch ex As Exception
             MessageBox.Show(ex.Message)
             Return Nothing
@@ -376,7 +376,7 @@ Public Class ThermoPrintReport
         newRow2.Item("LTraget") = PublicFunction.getUserProfil_TargerRange(8, False)
         newRow2.Item("BG_Unit") = PublicFunction.getUserSetting_Unit_Name(8)
 
-        Dim iAllcount As Integer = 0
+        Dim iGroupCount As Integer = 0
         Dim sN1 As String
         Dim sAVG1 As String
         Dim sMax1 As String
@@ -400,14 +400,14 @@ Public Class ThermoPrintReport
         Dim sMax4 As String
         Dim sMin4 As String
         Dim sSD4 As String
-        iAllcount = 0
+        iGroupCount = 0
         ' Fills four groups of count, average, max, min and SD as strings. Each is parsed with the
         ' invariant culture, so a "." decimal point is expected whatever the machine's locale is.
         PublicFunction.IRTreportValue(dt, dTmpTarger, dTmpTarger2, sN1, sAVG1, sMax1, sMin1, sSD1, sN2, sAVG2, sMax2, sMin2, sSD2, sN3, sAVG3, sMax3, sMin3, sSD3, sN4, sAVG4, sMax4, sMin4, sSD4)
-        ' tmpheighInt keeps the group-1 count as the base for every percentage. iAllcount is reset
+        ' iTotalCount keeps the group-1 count as the base for every percentage. iGroupCount is reset
         ' to each group's own count before that group's PercentValue call.
-        Dim tmpheighInt As Integer = Convert.ToInt32(sN1)
-        iAllcount = Convert.ToInt32(sN1)
+        Dim iTotalCount As Integer = Convert.ToInt32(sN1)
+        iGroupCount = Convert.ToInt32(sN1)
         newRow2.Item("N1") = Single.Parse(sN1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat)
         ' The value is rounded to two places, then formatted with "f2" in the current culture. For
         ' example, 36.456 becomes "36.46", or "36,46" where the decimal separator is a comma.
@@ -415,8 +415,8 @@ Public Class ThermoPrintReport
         newRow2.Item("Max1") = Math.Round(Single.Parse(sMax1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         newRow2.Item("Min1") = Math.Round(Single.Parse(sMin1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         newRow2.Item("SD1") = Math.Round(Single.Parse(sSD1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        newRow2.Item("P1") = PercentValue(tmpheighInt, iAllcount)
-        iAllcount = Convert.ToInt32(sN2)
+        newRow2.Item("P1") = PercentValue(iTotalCount, iGroupCount)
+        iGroupCount = Convert.ToInt32(sN2)
 
 
         newRow2.Item("N2") = Single.Parse(sN2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat)
@@ -424,21 +424,21 @@ Public Class ThermoPrintReport
         newRow2.Item("Max2") = Math.Round(Single.Parse(sMax2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         newRow2.Item("Min2") = Math.Round(Single.Parse(sMin2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         newRow2.Item("SD2") = Math.Round(Single.Parse(sSD2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        newRow2.Item("P2") = PercentValue(tmpheighInt, iAllcount)
-        iAllcount = Convert.ToInt32(sN3)
+        newRow2.Item("P2") = PercentValue(iTotalCount, iGroupCount)
+        iGroupCount = Convert.ToInt32(sN3)
         newRow2.Item("N3") = Single.Parse(sN3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat)
         newRow2.Item("AVG3") = Math.Round(Single.Parse(sAVG3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         newRow2.Item("Max3") = Math.Round(Single.Parse(sMax3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         newRow2.Item("Min3") = Math.Round(Single.Parse(sMin3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         newRow2.Item("SD3") = Math.Round(Single.Parse(sSD3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        newRow2.Item("P3") = PercentValue(tmpheighInt, iAllcount)
-        iAllcount = Convert.ToInt32(sN4)
+        newRow2.Item("P3") = PercentValue(iTotalCount, iGroupCount)
+        iGroupCount = Convert.ToInt32(sN4)
         newRow2.Item("N4") = Single.Parse(sN4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat)
         newRow2.Item("AVG4") = Math.Round(Single.Parse(sAVG4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         newRow2.Item("Max4") = Math.Round(Single.Parse(sMax4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         newRow2.Item("Min4") = Math.Round(Single.Parse(sMin4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         newRow2.Item("SD4") = Math.Round(Single.Parse(sSD4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        newRow2.Item("P4") = PercentValue(tmpheighInt, iAllcount)
+        newRow2.Item("P4") = PercentValue(iTotalCount, iGroupCount)
 
         newRow2.Item("TID") = MainForm.Default.rm.GetString("UserProfile_UserID")
         newRow2.Item("TName") = MainForm.Default.rm.GetString("UserName")
