@@ -80,7 +80,7 @@ Partial Class ThermoChartScatter
         Me.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
         Me.Name = "ThermoChartScatter"
         Me.Size = New System.Drawing.Size(718, 554)
-        AddHandler Load, New System.EventHandler(AddressOf Me.BGChart_Load)
+        AddHandler Load, New System.EventHandler(AddressOf Me.ThermoChartScatter_Load)
         CType(Me.PB_OK, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 

@@ -25,7 +25,7 @@ Public Class ThermoChartScatter
     ''' <summary>
     ''' The condition combo boxes are filled first because ApplyChart reads their selections.
     ''' </summary>
-    Private Sub BGChart_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ThermoChartScatter_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ThermoDataCondition1.addComboBoxData()
         ApplyChart()
         Call setToolTip()

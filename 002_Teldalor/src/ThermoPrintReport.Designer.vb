@@ -61,7 +61,7 @@ Partial Class ThermoPrintReport
         Me.Margin = New System.Windows.Forms.Padding(3, 4, 3, 4)
         Me.Name = "ThermoPrintReport"
         Me.Size = New System.Drawing.Size(718, 584)
-        AddHandler Load, New System.EventHandler(AddressOf Me.BGPrintReport_Load)
+        AddHandler Load, New System.EventHandler(AddressOf Me.ThermoPrintReport_Load)
         CType(Me.PB_OK, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 

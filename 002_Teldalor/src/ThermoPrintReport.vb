@@ -13,7 +13,7 @@ Public Class ThermoPrintReport
         InitializeComponent()
     End Sub
 
-    Private Sub BGPrintReport_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ThermoPrintReport_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ' The combo boxes are filled on load, before any query reads their selections.
         ThermoDataCondition1.addComboBoxData()
         setToolTip()
