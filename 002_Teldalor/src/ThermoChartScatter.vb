@@ -93,16 +93,16 @@ Public Class ThermoChartScatter
             dtToTime = Convert.ToDateTime("2017/10/14 23:59:59")
         End If
 
-        Dim stBGTOchartBefore As stTOchart
+        Dim stIRT As stTOchart
         ' The date chart also uses i1DayMaxCount from this result; the other charts use only
         ' retList.
-        stBGTOchartBefore = R2CC.setSource2IRT(dtThermoChartData)
+        stIRT = R2CC.setSource2IRT(dtThermoChartData)
         Dim sUnit As String = getUserSetting_Unit_Name(8)
 
         ' Removes and disposes the previous chart so panel1 holds only the one built below.
         If panel1.Controls.Count > 0 Then panel1.Controls(0).Dispose()
         panel1.Controls.Clear()
-        Dim sFucName As String = MainForm.Default.rm.GetString("Thermo")
+        Dim sShowP1Para As String = MainForm.Default.rm.GetString("Thermo")
         Dim fP1Target1 As Single = 0
         Dim fP1Target2 As Single = 0
         ' getTarget fills both bounds by reference; every chart type shows the same target range.
@@ -114,22 +114,22 @@ Public Class ThermoChartScatter
                 Dim ucTrendChart_LT As New LinearTrend(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                 ucTrendChart_LT.Location = New Point(3, 3)
 
-                ucTrendChart_LT.Para1DataList = stBGTOchartBefore.retList
+                ucTrendChart_LT.Para1DataList = stIRT.retList
                 Dim listSeries_LT As List(Of PCLinkMSChart.Series_infomation_Linear) = getSeries_infomation_Linear(MainForm.Default.rm.GetString("Thermo"), 0)
                 ucTrendChart_LT.setSeries(listSeries_LT)
 
-                ucTrendChart_LT.Para1MaxRecordCountByDate = stBGTOchartBefore.i1DayMaxCount
+                ucTrendChart_LT.Para1MaxRecordCountByDate = stIRT.i1DayMaxCount
 
                 ucTrendChart_LT.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
 
                 ' Language setting 20 uses an x-title offset of -6 instead of -2.
                 If My.Settings.SLang = 20 Then
-                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -6, 5, 0, 0, sFucName & " (" & sUnit & ")", 0, 0, 0, 0)
+                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -6, 5, 0, 0, sShowP1Para & " (" & sUnit & ")", 0, 0, 0, 0)
                 Else
-                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sFucName & " (" & sUnit & ")", 0, 0, 0, 0)
+                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sShowP1Para & " (" & sUnit & ")", 0, 0, 0, 0)
                 End If
-                ucTrendChart_LT.setShowP1Para = sFucName
-                ucTrendChart_LT.setPara1TargetRange(fP1Target1, fP1Target2, sFucName & " " & MainForm.Default.rm.GetString("TargetRange"))
+                ucTrendChart_LT.setShowP1Para = sShowP1Para
+                ucTrendChart_LT.setPara1TargetRange(fP1Target1, fP1Target2, sShowP1Para & " " & MainForm.Default.rm.GetString("TargetRange"))
                 ' SThermoUnit 128 selects Fahrenheit and any other value Celsius, while sUnit
                 ' comes from user setting 8 in both cases.
                 If My.Settings.SThermoUnit = 128 Then
@@ -147,21 +147,21 @@ Public Class ThermoChartScatter
             Case BPChartGroup.byTime
                 Dim ucTrendChart_LT As New LinearTrendByTime(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                 ucTrendChart_LT.Location = New Point(3, 3)
-                ucTrendChart_LT.Para1DataList = stBGTOchartBefore.retList
+                ucTrendChart_LT.Para1DataList = stIRT.retList
                 Dim listSeries_LT As List(Of PCLinkMSChart.Series_infomation_Time) = getSeries_infomation_Time(MainForm.Default.rm.GetString("Thermo"), 0)
                 ucTrendChart_LT.setSeries(listSeries_LT)
 
                 ucTrendChart_LT.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
 
                 If My.Settings.SLang = 20 Then
-                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -4, 5, 0, 0, sFucName & " (" & sUnit & ")", 0, 0, 0, 0)
+                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -4, 5, 0, 0, sShowP1Para & " (" & sUnit & ")", 0, 0, 0, 0)
                 Else
-                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sFucName & " (" & sUnit & ")", 0, 0, 0, 0)
+                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sShowP1Para & " (" & sUnit & ")", 0, 0, 0, 0)
                 End If
-                ucTrendChart_LT.setShowP1Para = sFucName
+                ucTrendChart_LT.setShowP1Para = sShowP1Para
                 ucTrendChart_LT.TimeStyle = MPTimeTrendEnum.AM
                 ucTrendChart_LT.setShowAverage = MainForm.Default.rm.GetString("RAVG")
-                ucTrendChart_LT.setPara1TargetRange(fP1Target1, fP1Target2, sFucName & " " & MainForm.Default.rm.GetString("TargetRange"))
+                ucTrendChart_LT.setPara1TargetRange(fP1Target1, fP1Target2, sShowP1Para & " " & MainForm.Default.rm.GetString("TargetRange"))
                 If My.Settings.SThermoUnit = 128 Then
                     ucTrendChart_LT.ExeQuery(LTParaEnum.Thermo, MPUnitEnum.Fahrenheit, sUnit, True, True)
                 Else
@@ -186,16 +186,16 @@ Public Class ThermoChartScatter
                 Dim ucTrendChart_LT As New LinearTrendByWeek(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                 ucTrendChart_LT.setWeekList = listWeek
                 ucTrendChart_LT.Location = New Point(3, 3)
-                ucTrendChart_LT.Para1DataList = stBGTOchartBefore.retList
+                ucTrendChart_LT.Para1DataList = stIRT.retList
                 Dim listSeries_LT As List(Of PCLinkMSChart.Series_infomation_Week) = getSeries_infomation_Week(MainForm.Default.rm.GetString("Thermo"), 0)
                 ucTrendChart_LT.setSeries(listSeries_LT)
 
                 ucTrendChart_LT.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
 
-                ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sFucName & " (" & sUnit & ")", 0, 0, 0, 0)
-                ucTrendChart_LT.setShowP1Para = sFucName
+                ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sShowP1Para & " (" & sUnit & ")", 0, 0, 0, 0)
+                ucTrendChart_LT.setShowP1Para = sShowP1Para
                 ucTrendChart_LT.setShowAverage = MainForm.Default.rm.GetString("RAVG")
-                ucTrendChart_LT.setPara1TargetRange(fP1Target1, fP1Target2, sFucName & " " & MainForm.Default.rm.GetString("TargetRange"))
+                ucTrendChart_LT.setPara1TargetRange(fP1Target1, fP1Target2, sShowP1Para & " " & MainForm.Default.rm.GetString("TargetRange"))
                 If My.Settings.SThermoUnit = 128 Then
                     ucTrendChart_LT.ExeQuery(LTParaEnum.Thermo, MPUnitEnum.Fahrenheit, sUnit, True, True)
                 Else
