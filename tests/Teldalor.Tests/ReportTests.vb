@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports Microsoft.Reporting.WinForms
 
 ''' <summary>
-''' Reports (issue 7): each print screen, run for a user with a few readings, hands its viewer the
+''' Each print screen, run for a user with a few readings, hands its viewer the
 ''' statistics it computed and the readings in the chosen range. The viewer is the ReportViewer
 ''' stand-in, so the test reads what it shows: a "Name: value" line per report parameter, then per
 ''' data source its name in brackets, a header and one " | "-separated line per row.
