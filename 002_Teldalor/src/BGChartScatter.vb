@@ -46,7 +46,7 @@ Public Class BGChartScatter
         If panel1.Controls.Count > 0 Then panel1.Controls(0).Dispose()
         panel1.Controls.Clear()
 
-        If Convert.ToInt16(BgDataCondition1.CB_Date_Range.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BgDataCondition1.CB_Date_Range.SelectedValue) <> PublicFunction.DateRange.All Then
             If Not PublicFunction.checkTimeRange(BgDataCondition1.DTP_BGFrom.Value.Date, BgDataCondition1.DTP_BGTo.Value.Date) Then
                 MessageBox.Show(MainForm.Default.rm.GetString("DateRangeWrong"), MainForm.APP_Title)
                 bIsShowMessageBox = True
@@ -62,7 +62,7 @@ Public Class BGChartScatter
         Dim DateTo As DateTime = BgDataCondition1.DTP_BGTo.Value.Date
         ' Kept as a number because 99 here also decides the legend count and which series get
         ' built.
-        Dim _timeAllSlot As Integer = Convert.ToInt32(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue)
+        Dim iSelectedSlot As Integer = Convert.ToInt32(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue)
 
         Dim strSQL As String = " where UserNo = " & PublicFunction.dr_Now_UserProfile.Item("UserNo").ToString & _
                                 " and (PParasType = 3 or PParasType = 0)"
@@ -85,13 +85,13 @@ Public Class BGChartScatter
 
         End If
 
-        If Convert.ToInt16(BgDataCondition1.CB_Date_Range.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BgDataCondition1.CB_Date_Range.SelectedValue) <> PublicFunction.DateRange.All Then
             ' Both ends of the range are inclusive. MDate is compared as text in the format from
             ' DateTime2String_Date.
             strSQL = strSQL & " and MDate >= '" & PublicFunction.DateTime2String_Date(DateFrom) & "' and MDate <= '" & PublicFunction.DateTime2String_Date(DateTo) & "'"
         End If
 
-        If Convert.ToInt32(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue) <> 99 Then
+        If Convert.ToInt32(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue) <> PublicFunction.MeterSlotType.All Then
             ' For "all" slots, the slot values are used exactly as listed in the combo, without
             ' conversion.
             strSQL = strSQL & " and PMeterSlotType = " & Convert.ToInt32(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue)
@@ -118,7 +118,7 @@ Public Class BGChartScatter
         ' With an "all" date range, the chart spans the first to the last reading date. With no
         ' readings, it falls back to one month back from now. Those two values come from
         ' DateTime.Now without .Date, so they carry the time of day.
-        If Convert.ToInt16(BgDataCondition1.CB_Date_Range.SelectedValue) = 99 Then
+        If Convert.ToInt16(BgDataCondition1.CB_Date_Range.SelectedValue) = PublicFunction.DateRange.All Then
             If dt_Raw.Rows.Count > 0 Then
                 DateFrom = PublicFunction.string2DateTime_Date(dt_Raw.Rows(0).Item("Mdate").ToString)
                 DateTo = PublicFunction.string2DateTime_Date(dt_Raw.Rows(dt_Raw.Rows.Count - 1).Item("Mdate").ToString)
@@ -136,18 +136,18 @@ Public Class BGChartScatter
         panel1.Controls.Clear()
         Dim strPara1Type As String = PublicFunction.getParasTypeName2(0, Convert.ToInt16(BgDataCondition1.cb_MP_Type.SelectedValue))
 
-        Dim para1Low As Single = 0
-        Dim para1High As Single = 0
-        ' The target range comes from the selected type and the slot combo. para1Low and para1High
-        ' start at 0 before getTarget runs.
-        PublicFunction.getTarget(para1Low, para1High, Convert.ToInt16(BgDataCondition1.cb_MP_Type.SelectedValue), BgDataCondition1.SlotComboBox1.ComboBox1)
+        Dim para1Upper As Single = 0
+        Dim para1Lower As Single = 0
+        ' The target range comes from the selected type and the slot combo. para1Upper and
+        ' para1Lower start at 0 before getTarget runs.
+        PublicFunction.getTarget(para1Upper, para1Lower, Convert.ToInt16(BgDataCondition1.cb_MP_Type.SelectedValue), BgDataCondition1.SlotComboBox1.ComboBox1)
 
         Dim p1Left As Single = 0
         Dim p1Top As Single = 0
         Dim pCount As Integer = 1
         ' The slot list also holds the 99 "all" entry, which the loops above skip, so Count - 1 is
         ' the number of real slots. For example, 5 items give pCount = 4.
-        If _timeAllSlot = 99 Then pCount = BgDataCondition1.SlotComboBox1.ComboBox1.Items.Count - 1 '排除空腹跟隨機
+        If iSelectedSlot = PublicFunction.MeterSlotType.All Then pCount = BgDataCondition1.SlotComboBox1.ComboBox1.Items.Count - 1 '排除空腹跟隨機
 
         ' The legend position is computed from the number of series, which is 1 when a single slot
         ' is chosen.
@@ -156,34 +156,34 @@ Public Class BGChartScatter
         ' The chart style is picked by list position: 0 is the date trend, 1 is the time-of-day
         ' scatter, 2 is the weekday chart.
         Select Case BgDataCondition1.ChartGroupComboBox1.ComboBox1.SelectedIndex
-            Case 0
+            Case PublicFunction.ChartGroup.Serial
 
                 Dim LT1 As New PCLinkMSChart.LinearTrend(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                 LT1.Location = New Point(3, 3)
                 LT1.Para1DataList = sTOc.retList
 
-                Dim lstSeries_infomation_Linear As List(Of PCLinkMSChart.Series_infomation_Linear) = PublicFunction.getSeries_infomation_Linear(_timeAllSlot, BgDataCondition1.SlotComboBox1.ComboBox1)
+                Dim lstSeries_infomation_Linear As List(Of PCLinkMSChart.Series_infomation_Linear) = PublicFunction.getSeries_infomation_Linear(iSelectedSlot, BgDataCondition1.SlotComboBox1.ComboBox1)
                 LT1.setSeries(lstSeries_infomation_Linear)
 
                 LT1.Para1MaxRecordCountByDate = sTOc.i1DayMaxCount
                 LT1.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
                 If Global.Teldalor.My.Settings.Default.SLang = 9 Or Global.Teldalor.My.Settings.Default.SLang = 20 Then
-                    LT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -6, 3, 3, 3, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
+                    LT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -6, 3, 3, 3, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
                 ElseIf Global.Teldalor.My.Settings.Default.SLang = 14 Or Global.Teldalor.My.Settings.Default.SLang = 17 Then
-                    LT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 5)
+                    LT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 5)
                 Else
-                    LT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
+                    LT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
                 End If
                 LT1.setShowP1Para = strPara1Type
 
-                LT1.setPara1TargetRange(para1Low, para1High, strPara1Type & " " & MainForm.Default.rm.GetString("TargetRange"))
+                LT1.setPara1TargetRange(para1Upper, para1Lower, strPara1Type & " " & MainForm.Default.rm.GetString("TargetRange"))
 
                 ' The measurement type code picks the chart parameter and the unit. For glucose,
                 ' cholesterol and uric acid, a user unit setting of 1 selects unit 0, and any
                 ' other setting selects the type's alternate unit.
                 Select Case Convert.ToInt16(BgDataCondition1.cb_MP_Type.SelectedValue)
                     Case 0
-                        If Global.Teldalor.My.Settings.Default.GlucoseUnit = 1 Then
+                        If Global.Teldalor.My.Settings.Default.GlucoseUnit = PublicFunction.UnitType.mgdL Then
                             ' Only the date trend chart is given DateFrom and DateTo. The time and
                             ' weekday charts take their range from Para1DataList alone.
                             LT1.ExeQuery(PCLinkMSChart.LTParaEnum.BG, DateFrom, DateTo, CType(0, PCLinkMSChart.MPUnitEnum), Para1_Unit, True)
@@ -193,13 +193,13 @@ Public Class BGChartScatter
                     Case 1
                         LT1.ExeQuery(PCLinkMSChart.LTParaEnum.KE, DateFrom, DateTo, CType(1, PCLinkMSChart.MPUnitEnum), Para1_Unit, True)
                     Case 2
-                        If Global.Teldalor.My.Settings.Default.CHOLUnit = 1 Then
+                        If Global.Teldalor.My.Settings.Default.CHOLUnit = PublicFunction.UnitType.mgdL Then
                             LT1.ExeQuery(PCLinkMSChart.LTParaEnum.CHO, DateFrom, DateTo, CType(0, PCLinkMSChart.MPUnitEnum), Para1_Unit, True)
                         Else
                             LT1.ExeQuery(PCLinkMSChart.LTParaEnum.CHO, DateFrom, DateTo, CType(1, PCLinkMSChart.MPUnitEnum), Para1_Unit, True)
                         End If
                     Case 3
-                        If Global.Teldalor.My.Settings.Default.UAUnit = 1 Then
+                        If Global.Teldalor.My.Settings.Default.UAUnit = PublicFunction.UnitType.mgdL Then
                             LT1.ExeQuery(PCLinkMSChart.LTParaEnum.UA, DateFrom, DateTo, CType(0, PCLinkMSChart.MPUnitEnum), Para1_Unit, True)
                         Else
                             LT1.ExeQuery(PCLinkMSChart.LTParaEnum.UA, DateFrom, DateTo, CType(2, PCLinkMSChart.MPUnitEnum), Para1_Unit, True)
@@ -214,29 +214,29 @@ Public Class BGChartScatter
 
                 panel1.Controls.Add(LT1)
                 LT1.showChart()
-            Case 1
+            Case PublicFunction.ChartGroup.Average_Time
                 Dim wLT1 As New PCLinkMSChart.LinearTrendByTime(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                 wLT1.Location = New Point(3, 3)
                 wLT1.Para1DataList = sTOc.retList
-                Dim wlstSI As List(Of PCLinkMSChart.Series_infomation_Time) = PublicFunction.getSeries_infomation_Time(_timeAllSlot, BgDataCondition1.SlotComboBox1.ComboBox1)
+                Dim wlstSI As List(Of PCLinkMSChart.Series_infomation_Time) = PublicFunction.getSeries_infomation_Time(iSelectedSlot, BgDataCondition1.SlotComboBox1.ComboBox1)
                 wLT1.setSeries(wlstSI)
                 wLT1.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
                 If Global.Teldalor.My.Settings.Default.SLang = 20 Then
-                    wLT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -4, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
+                    wLT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -4, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
                 ElseIf Global.Teldalor.My.Settings.Default.SLang = 14 Or Global.Teldalor.My.Settings.Default.SLang = 17 Then
-                    wLT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 5)
+                    wLT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 5)
                 Else
-                    wLT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
+                    wLT1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
                 End If
                 wLT1.setShowP1Para = strPara1Type
                 wLT1.TimeStyle = PCLinkMSChart.MPTimeTrendEnum.Scatter
                 wLT1.setShowAverage = MainForm.Default.rm.GetString("RAVG")
-                wLT1.setPara1TargetRange(para1Low, para1High, strPara1Type & " " & MainForm.Default.rm.GetString("TargetRange"))
+                wLT1.setPara1TargetRange(para1Upper, para1Lower, strPara1Type & " " & MainForm.Default.rm.GetString("TargetRange"))
                 wLT1.setLegend(p1Left, p1Top)
 
                 Select Case Convert.ToInt16(BgDataCondition1.cb_MP_Type.SelectedValue)
                     Case 0
-                        If Global.Teldalor.My.Settings.Default.GlucoseUnit = 1 Then
+                        If Global.Teldalor.My.Settings.Default.GlucoseUnit = PublicFunction.UnitType.mgdL Then
                             wLT1.ExeQuery(PCLinkMSChart.LTParaEnum.BG, CType(0, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
                         Else
                             wLT1.ExeQuery(PCLinkMSChart.LTParaEnum.BG, CType(1, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
@@ -244,13 +244,13 @@ Public Class BGChartScatter
                     Case 1
                         wLT1.ExeQuery(PCLinkMSChart.LTParaEnum.KE, CType(1, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
                     Case 2
-                        If Global.Teldalor.My.Settings.Default.CHOLUnit = 1 Then
+                        If Global.Teldalor.My.Settings.Default.CHOLUnit = PublicFunction.UnitType.mgdL Then
                             wLT1.ExeQuery(PCLinkMSChart.LTParaEnum.CHO, CType(0, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
                         Else
                             wLT1.ExeQuery(PCLinkMSChart.LTParaEnum.CHO, CType(1, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
                         End If
                     Case 3
-                        If Global.Teldalor.My.Settings.Default.UAUnit = 1 Then
+                        If Global.Teldalor.My.Settings.Default.UAUnit = PublicFunction.UnitType.mgdL Then
                             wLT1.ExeQuery(PCLinkMSChart.LTParaEnum.UA, CType(0, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
                         Else
                             wLT1.ExeQuery(PCLinkMSChart.LTParaEnum.UA, CType(2, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
@@ -267,7 +267,7 @@ Public Class BGChartScatter
                 wLT1.showChart()
 
 
-            Case 2
+            Case PublicFunction.ChartGroup.Average_Week
                 ' The weekday names are handed over starting with WeekDay_2 and ending with
                 ' WeekDay_1. Changing this order changes how the days are listed on the weekday
                 ' chart.
@@ -285,25 +285,25 @@ Public Class BGChartScatter
                 LTWeek1.setWeekList = lstWeek2
                 LTWeek1.Location = New Point(3, 3)
                 LTWeek1.Para1DataList = sTOc.retList
-                Dim lstSeries_infomation_Week As List(Of PCLinkMSChart.Series_infomation_Week) = PublicFunction.getSeries_infomation_Week(_timeAllSlot, BgDataCondition1.SlotComboBox1.ComboBox1)
+                Dim lstSeries_infomation_Week As List(Of PCLinkMSChart.Series_infomation_Week) = PublicFunction.getSeries_infomation_Week(iSelectedSlot, BgDataCondition1.SlotComboBox1.ComboBox1)
                 LTWeek1.setSeries(lstSeries_infomation_Week)
                 LTWeek1.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
                 ' These language codes differ from the ones used by the other two chart styles.
                 If Global.Teldalor.My.Settings.Default.SLang = 11 Or Global.Teldalor.My.Settings.Default.SLang = 9 Then
-                    LTWeek1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -6, 3, 3, 3, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
+                    LTWeek1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -6, 3, 3, 3, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
                 ElseIf Global.Teldalor.My.Settings.Default.SLang = 14 Or Global.Teldalor.My.Settings.Default.SLang = 17 Then
-                    LTWeek1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -4, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 5)
+                    LTWeek1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -4, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 5)
                 Else
-                    LTWeek1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
+                    LTWeek1.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, strPara1Type & " (" & Para1_Unit & ")", 0, 0, 0, 0)
                 End If
                 LTWeek1.setShowP1Para = strPara1Type
                 LTWeek1.setShowAverage = MainForm.Default.rm.GetString("RAVG")
-                LTWeek1.setPara1TargetRange(para1Low, para1High, strPara1Type & " " & MainForm.Default.rm.GetString("TargetRange"))
+                LTWeek1.setPara1TargetRange(para1Upper, para1Lower, strPara1Type & " " & MainForm.Default.rm.GetString("TargetRange"))
                 LTWeek1.setLegend(p1Left, p1Top)
 
                 Select Case Convert.ToInt16(BgDataCondition1.cb_MP_Type.SelectedValue)
                     Case 0
-                        If Global.Teldalor.My.Settings.Default.GlucoseUnit = 1 Then
+                        If Global.Teldalor.My.Settings.Default.GlucoseUnit = PublicFunction.UnitType.mgdL Then
                             LTWeek1.ExeQuery(PCLinkMSChart.LTParaEnum.BG, CType(0, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
                         Else
                             LTWeek1.ExeQuery(PCLinkMSChart.LTParaEnum.BG, CType(1, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
@@ -311,13 +311,13 @@ Public Class BGChartScatter
                     Case 1
                         LTWeek1.ExeQuery(PCLinkMSChart.LTParaEnum.KE, CType(1, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
                     Case 2
-                        If Global.Teldalor.My.Settings.Default.CHOLUnit = 1 Then
+                        If Global.Teldalor.My.Settings.Default.CHOLUnit = PublicFunction.UnitType.mgdL Then
                             LTWeek1.ExeQuery(PCLinkMSChart.LTParaEnum.CHO, CType(0, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
                         Else
                             LTWeek1.ExeQuery(PCLinkMSChart.LTParaEnum.CHO, CType(1, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
                         End If
                     Case 3
-                        If Global.Teldalor.My.Settings.Default.UAUnit = 1 Then
+                        If Global.Teldalor.My.Settings.Default.UAUnit = PublicFunction.UnitType.mgdL Then
                             LTWeek1.ExeQuery(PCLinkMSChart.LTParaEnum.UA, CType(0, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)
                         Else
                             LTWeek1.ExeQuery(PCLinkMSChart.LTParaEnum.UA, CType(2, PCLinkMSChart.MPUnitEnum), Para1_Unit, True, True)

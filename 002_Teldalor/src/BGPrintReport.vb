@@ -63,13 +63,13 @@ Public Class BGPrintReport
                 sqlCmd += ") "
             End If
 
-            If CShort(BgDataCondition1.CB_Date_Range.SelectedValue) <> 99 Then
+            If CShort(BgDataCondition1.CB_Date_Range.SelectedValue) <> PublicFunction.DateRange.All Then
                 ' MDate is compared as text, so the bounds only work if the stored format orders
                 ' the same way as DateTime2String_Date output. Both bounds are inclusive.
                 sqlCmd += " and MDate >= '" + PublicFunction.DateTime2String_Date(dtFrom) + "' and MDate <= '" + PublicFunction.DateTime2String_Date(dtTo) + "'"
             End If
 
-            If CInt(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue) <> 99 Then
+            If CInt(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue) <> PublicFunction.MeterSlotType.All Then
                 sqlCmd += " and PMeterSlotType = " + CInt(BgDataCondition1.SlotComboBox1.ComboBox1.SelectedValue).ToString
             Else
                 ' Same OR expansion as for types, over the slot combo. The value goes in as the
@@ -106,7 +106,7 @@ Public Class BGPrintReport
             ' With date range "all" (99), the query has no date filter. The chart span is then
             ' taken from the data: the first and last rows' MDate, swapped by sort direction, so
             ' dtFrom is always the earliest date.
-            If CShort(BgDataCondition1.CB_Date_Range.SelectedValue) = 99 Then
+            If CShort(BgDataCondition1.CB_Date_Range.SelectedValue) = PublicFunction.DateRange.All Then
 
                 If findData.Rows.Count > 0 Then
                     If old2new = True Then
@@ -135,16 +135,16 @@ Public Class BGPrintReport
             Dim strUnit As String = PublicFunction.getUserSetting_Unit_Name(CShort(BgDataCondition1.cb_MP_Type.SelectedValue))
             Dim strItem As String = PublicFunction.getParasTypeName2(PublicFunction.ParasType.BG, CShort(BgDataCondition1.cb_MP_Type.SelectedValue))
 
-            Dim P1Min As Single = 0.0
-            Dim P1Max As Single = 0.0
+            Dim P1Upper As Single = 0.0
+            Dim P1Lower As Single = 0.0
             ' The target range depends on both the type and the selected slot, so changing the
             ' slot can move the target band.
-            PublicFunction.getTarget(P1Min, P1Max, CShort(BgDataCondition1.cb_MP_Type.SelectedValue), BgDataCondition1.SlotComboBox1.ComboBox1)
+            PublicFunction.getTarget(P1Upper, P1Lower, CShort(BgDataCondition1.cb_MP_Type.SelectedValue), BgDataCondition1.SlotComboBox1.ComboBox1)
 
             Dim xLegend As Single = 0.0
             Dim yLegend As Single = 0.0
             Dim iSlotCount As Integer = 1
-            If slotType = 99 Then
+            If slotType = PublicFunction.MeterSlotType.All Then
                 ' Legend size counts the slot entries minus one, leaving out the "all" entry. A
                 ' single slot uses 1.
                 iSlotCount = BgDataCondition1.SlotComboBox1.ComboBox1.Items.Count - 1
@@ -169,25 +169,25 @@ Public Class BGPrintReport
                     ' language list, so a change here does not carry over to the Time and Week
                     ' branches.
                     If My.Settings.SLang = PublicFunction.CultureLanguage.Russia Then
-                        ltMSChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -6, 3, 3, 3, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
+                        ltMSChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -6, 3, 3, 3, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
                     ElseIf My.Settings.SLang = PublicFunction.CultureLanguage.Cyprus Then
-                        ltMSChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -6, 3, 3, 3, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
+                        ltMSChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -6, 3, 3, 3, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
                     ElseIf My.Settings.SLang = PublicFunction.CultureLanguage.Bulgaria OrElse My.Settings.SLang = PublicFunction.CultureLanguage.Greek Then
-                        ltMSChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 5)
+                        ltMSChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 5)
                     Else
-                        ltMSChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
+                        ltMSChart.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
                     End If
 
                     ltMSChart.setShowP1Para = strItem
 
-                    ltMSChart.setPara1TargetRange(P1Min, P1Max, strItem + " " + MainForm.rm.GetString("TargetRange"))
+                    ltMSChart.setPara1TargetRange(P1Upper, P1Lower, strItem + " " + MainForm.rm.GetString("TargetRange"))
                     ' Only type values 0 to 6 run a query. Any other value still shows and returns
                     ' an image, but ExeQuery is never called.
                     Select Case CShort(BgDataCondition1.cb_MP_Type.SelectedValue)
                         Case 0
                             ' A unit setting of 1 selects the mg/dL variant. Any other value uses
                             ' mmol/L. CHOLUnit and UAUnit below follow the same rule.
-                            If My.Settings.GlucoseUnit = 1 Then
+                            If My.Settings.GlucoseUnit = PublicFunction.UnitType.mgdL Then
                                 ltMSChart.ExeQuery(PCLinkMSChart.LTParaEnum.BloodGlucose, dtFrom, dtTo, PCLinkMSChart.MPUnitEnum.BloodGlucose_mg_dl, strUnit, True)
                             Else
                                 ltMSChart.ExeQuery(PCLinkMSChart.LTParaEnum.BloodGlucose, dtFrom, dtTo, PCLinkMSChart.MPUnitEnum.BG_mmol_l, strUnit, True)
@@ -195,13 +195,13 @@ Public Class BGPrintReport
                         Case 1
                             ltMSChart.ExeQuery(PCLinkMSChart.LTParaEnum.KETONES, dtFrom, dtTo, PCLinkMSChart.MPUnitEnum.Ketones, strUnit, True)
                         Case 2
-                            If My.Settings.CHOLUnit = 1 Then
+                            If My.Settings.CHOLUnit = PublicFunction.UnitType.mgdL Then
                                 ltMSChart.ExeQuery(PCLinkMSChart.LTParaEnum.CHOLESTEROL, dtFrom, dtTo, PCLinkMSChart.MPUnitEnum.Cholesterol_mg_dl, strUnit, True)
                             Else
                                 ltMSChart.ExeQuery(PCLinkMSChart.LTParaEnum.CHOLESTEROL, dtFrom, dtTo, PCLinkMSChart.MPUnitEnum.C_mmol_l, strUnit, True)
                             End If
                         Case 3
-                            If My.Settings.UAUnit = 1 Then
+                            If My.Settings.UAUnit = PublicFunction.UnitType.mgdL Then
                                 ltMSChart.ExeQuery(PCLinkMSChart.LTParaEnum.UricAcid, dtFrom, dtTo, PCLinkMSChart.MPUnitEnum.Uric_mg_dl, strUnit, True)
                             Else
                                 ltMSChart.ExeQuery(PCLinkMSChart.LTParaEnum.UricAcid, dtFrom, dtTo, PCLinkMSChart.MPUnitEnum.U_umol_L, strUnit, True)
@@ -232,11 +232,11 @@ Public Class BGPrintReport
 
                     ltMSChart_Time.setHiLoName({MainForm.rm.GetString("Meter_display_low"), MainForm.rm.GetString("Meter_display_Hi")})
                     If My.Settings.SLang = PublicFunction.CultureLanguage.Cyprus Then
-                        ltMSChart_Time.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -6, 3, 3, 3, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
+                        ltMSChart_Time.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -6, 3, 3, 3, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
                     ElseIf My.Settings.SLang = PublicFunction.CultureLanguage.Bulgaria OrElse My.Settings.SLang = PublicFunction.CultureLanguage.Greek Then
-                        ltMSChart_Time.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 5)
+                        ltMSChart_Time.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 5)
                     Else
-                        ltMSChart_Time.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
+                        ltMSChart_Time.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
                     End If
 
 
@@ -246,12 +246,12 @@ Public Class BGPrintReport
 
                     ltMSChart_Time.setShowAverage = MainForm.rm.GetString("RAVG")
 
-                    ltMSChart_Time.setPara1TargetRange(P1Min, P1Max, strItem + " " + MainForm.rm.GetString("TargetRange"))
+                    ltMSChart_Time.setPara1TargetRange(P1Upper, P1Lower, strItem + " " + MainForm.rm.GetString("TargetRange"))
                     ltMSChart_Time.setLegend(xLegend, yLegend)
 
                     Select Case CShort(BgDataCondition1.cb_MP_Type.SelectedValue)
                         Case 0
-                            If My.Settings.GlucoseUnit = 1 Then
+                            If My.Settings.GlucoseUnit = PublicFunction.UnitType.mgdL Then
                                 ltMSChart_Time.ExeQuery(PCLinkMSChart.LTParaEnum.BloodGlucose, PCLinkMSChart.MPUnitEnum.BloodGlucose_mg_dl, strUnit, True, True)
                             Else
                                 ltMSChart_Time.ExeQuery(PCLinkMSChart.LTParaEnum.BloodGlucose, PCLinkMSChart.MPUnitEnum.BG_mmol_l, strUnit, True, True)
@@ -260,13 +260,13 @@ Public Class BGPrintReport
                             ltMSChart_Time.ExeQuery(PCLinkMSChart.LTParaEnum.KETONES, PCLinkMSChart.MPUnitEnum.Ketones, strUnit, True, True)
                         Case 2
 
-                            If My.Settings.CHOLUnit = 1 Then
+                            If My.Settings.CHOLUnit = PublicFunction.UnitType.mgdL Then
                                 ltMSChart_Time.ExeQuery(PCLinkMSChart.LTParaEnum.CHOLESTEROL, PCLinkMSChart.MPUnitEnum.Cholesterol_mg_dl, strUnit, True, True)
                             Else
                                 ltMSChart_Time.ExeQuery(PCLinkMSChart.LTParaEnum.CHOLESTEROL, PCLinkMSChart.MPUnitEnum.C_mmol_l, strUnit, True, True)
                             End If
                         Case 3
-                            If My.Settings.UAUnit = 1 Then
+                            If My.Settings.UAUnit = PublicFunction.UnitType.mgdL Then
                                 ltMSChart_Time.ExeQuery(PCLinkMSChart.LTParaEnum.UricAcid, PCLinkMSChart.MPUnitEnum.Uric_mg_dl, strUnit, True, True)
                             Else
                                 ltMSChart_Time.ExeQuery(PCLinkMSChart.LTParaEnum.UricAcid, PCLinkMSChart.MPUnitEnum.U_umol_L, strUnit, True, True)
@@ -309,23 +309,23 @@ Public Class BGPrintReport
                     ltMSChart_Week.setHiLoName({MainForm.rm.GetString("Meter_display_low"), MainForm.rm.GetString("Meter_display_Hi")})
 
                     If My.Settings.SLang = PublicFunction.CultureLanguage.Polish OrElse My.Settings.SLang = PublicFunction.CultureLanguage.Russia Then
-                        ltMSChart_Week.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -6, 3, 3, 3, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
+                        ltMSChart_Week.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -6, 3, 3, 3, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
                     ElseIf My.Settings.SLang = PublicFunction.CultureLanguage.Bulgaria OrElse My.Settings.SLang = PublicFunction.CultureLanguage.Greek Then
-                        ltMSChart_Week.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -4, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 5)
+                        ltMSChart_Week.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -4, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 5)
                     Else
-                        ltMSChart_Week.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
+                        ltMSChart_Week.setAxisTitle(BgDataCondition1.ChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, strItem + " (" + strUnit + ")", 0, 0, 0, 0)
                     End If
 
                     ltMSChart_Week.setShowP1Para = strItem
                     ltMSChart_Week.setShowAverage = MainForm.rm.GetString("RAVG")
 
 
-                    ltMSChart_Week.setPara1TargetRange(P1Min, P1Max, strItem + " " + MainForm.rm.GetString("TargetRange"))
+                    ltMSChart_Week.setPara1TargetRange(P1Upper, P1Lower, strItem + " " + MainForm.rm.GetString("TargetRange"))
                     ltMSChart_Week.setLegend(xLegend, yLegend)
 
                     Select Case CShort(BgDataCondition1.cb_MP_Type.SelectedValue)
                         Case 0
-                            If My.Settings.GlucoseUnit = 1 Then
+                            If My.Settings.GlucoseUnit = PublicFunction.UnitType.mgdL Then
                                 ltMSChart_Week.ExeQuery(PCLinkMSChart.LTParaEnum.BloodGlucose, PCLinkMSChart.MPUnitEnum.BloodGlucose_mg_dl, strUnit, True, True)
                             Else
                                 ltMSChart_Week.ExeQuery(PCLinkMSChart.LTParaEnum.BloodGlucose, PCLinkMSChart.MPUnitEnum.BG_mmol_l, strUnit, True, True)
@@ -334,13 +334,13 @@ Public Class BGPrintReport
                             ltMSChart_Week.ExeQuery(PCLinkMSChart.LTParaEnum.KETONES, PCLinkMSChart.MPUnitEnum.Ketones, strUnit, True, True)
 
                         Case 2
-                            If My.Settings.CHOLUnit = 1 Then
+                            If My.Settings.CHOLUnit = PublicFunction.UnitType.mgdL Then
                                 ltMSChart_Week.ExeQuery(PCLinkMSChart.LTParaEnum.CHOLESTEROL, PCLinkMSChart.MPUnitEnum.Cholesterol_mg_dl, strUnit, True, True)
                             Else
                                 ltMSChart_Week.ExeQuery(PCLinkMSChart.LTParaEnum.CHOLESTEROL, PCLinkMSChart.MPUnitEnum.C_mmol_l, strUnit, True, True)
                             End If
                         Case 3
-                            If My.Settings.UAUnit = 1 Then
+                            If My.Settings.UAUnit = PublicFunction.UnitType.mgdL Then
                                 ltMSChart_Week.ExeQuery(PCLinkMSChart.LTParaEnum.UricAcid, PCLinkMSChart.MPUnitEnum.Uric_mg_dl, strUnit, True, True)
                             Else
                                 ltMSChart_Week.ExeQuery(PCLinkMSChart.LTParaEnum.UricAcid, PCLinkMSChart.MPUnitEnum.U_umol_L, strUnit, True, True)
@@ -376,7 +376,7 @@ Public Class BGPrintReport
         Me.Focus()
         ' The range check is skipped for "all" dates, because the pickers are not used as a filter
         ' then.
-        If CShort(BgDataCondition1.CB_Date_Range.SelectedValue) <> 99 Then
+        If CShort(BgDataCondition1.CB_Date_Range.SelectedValue) <> PublicFunction.DateRange.All Then
             If PublicFunction.checkTimeRange(BgDataCondition1.DTP_BGFrom.Value.Date, BgDataCondition1.DTP_BGTo.Value.Date) = False Then
                 ' An invalid range stops here, before the cursor changes or any query runs.
                 MessageBox.Show(MainForm.rm.GetString("DateRangeWrong"), MainForm.APP_Title)
@@ -429,7 +429,7 @@ Public Class BGPrintReport
         Dim strTitle As String
         strTitle = BgDataCondition1.cb_MP_Type.Text  ' "BG"
 
-        Dim setMin, setMax As Double
+        Dim setUpper, setLower As Double
         Dim nTemp, nRemmber As Integer
         Dim strN1, strAVG1, strMax1, strMin1, strSD1 As String
         Dim strN2, strAVG2, strMax2, strMin2, strSD2 As String
@@ -605,17 +605,17 @@ Public Class BGPrintReport
         ' Both targets are rounded to one decimal through text. For example, 70.04 becomes "70.0"
         ' and then 70. ToString and CDbl both use the current culture, so the round trip keeps the
         ' decimal separator.
-        setMin = CDbl(dTraget.ToString("f1"))
-        setMax = CDbl(dLtraget.ToString("f1"))
-        ' UTraget takes setMin, the first value getTarget fills. LTraget takes setMax, the second.
-        ld_Row.Item("UTraget") = setMin.ToString
-        ld_Row.Item("LTraget") = setMax.ToString
+        setUpper = CDbl(dTraget.ToString("f1"))
+        setLower = CDbl(dLtraget.ToString("f1"))
+        ' UTraget takes setUpper, the first value getTarget fills. LTraget takes setLower, the second.
+        ld_Row.Item("UTraget") = setUpper.ToString
+        ld_Row.Item("LTraget") = setLower.ToString
         ld_Row.Item("BG_Unit") = PublicFunction.getUserSetting_Unit_Name(CShort(BgDataCondition1.cb_MP_Type.SelectedValue))
 
         nRemmber = 0
 
         'Get All
-        PublicFunction.MPreportValue(findData, setMin, setMax, strN1, strAVG1, strMax1, strMin1, strSD1, _
+        PublicFunction.MPreportValue(findData, setUpper, setLower, strN1, strAVG1, strMax1, strMin1, strSD1, _
                                             strN2, strAVG2, strMax2, strMin2, strSD2, _
                                             strN3, strAVG3, strMax3, strMin3, strSD3, _
                                             strN4, strAVG4, strMax4, strMin4, strSD4)

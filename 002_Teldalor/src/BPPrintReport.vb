@@ -55,14 +55,14 @@ Public Class BPPrintReport
             Dim condition As String = " where" & " UserNo = " & PublicFunction.dr_Now_UserProfile.Item("UserNo").ToString() & " and PParasType = " & PublicFunction.ParasType.PressureType
 
             '設定日期區域
-            If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+            If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> PublicFunction.DateRange.All Then
                 ' Both date bounds are inclusive and are compared against MDate as text, so the
                 ' string form from DateTime2String_Date must match how MDate is stored.
                 condition = condition & " and MDate >= '" & PublicFunction.DateTime2String_Date(sDate) & "'" & " and MDate <= '" & PublicFunction.DateTime2String_Date(eDate) & "'"
             End If
 
             '設定時間數狀態為(全部),不設定時間區域
-            If Convert.ToInt16(BpDataCondition1.CB_TimeRange.SelectedIndex) <> 0 Then
+            If BpDataCondition1.CB_TimeRange.SelectedIndex <> 0 Then
                 ' The time window is applied to each day independently and is inclusive at both
                 ' ends; a start time later than the end time matches no rows.
                 condition = condition & " and MTime >= '" & PublicFunction.DateTime2String_Time(sTime) & "'" & " and MTime <= '" & PublicFunction.DateTime2String_Time(eTime) & "'"
@@ -84,7 +84,7 @@ Public Class BPPrintReport
             ' A range value of 99 adds no date filter, so the chart's date span is taken from the
             ' data itself; with ascending order row 0 is the earliest day and the last row the
             ' latest.
-            If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) = 99 Then
+            If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) = PublicFunction.DateRange.All Then
                 If findData.Rows.Count > 0 Then
                     sDate = Convert.ToDateTime(findData.Rows(0).Item("Mdate").ToString())
                     eDate = Convert.ToDateTime(findData.Rows(findData.Rows.Count - 1).Item("Mdate").ToString())
@@ -124,7 +124,7 @@ Public Class BPPrintReport
             ' Index 0 is the linear trend, 1 the trend by time and 2 the trend by week; any other
             ' index draws nothing and returns Nothing.
             Select Case Me.BpDataCondition1.BpChartGroupComboBox1.ComboBox1.SelectedIndex
-                Case 0
+                Case PublicFunction.BPChartGroup.byDay
                     '---BPLinearTrend---
                     Dim newChart As New PCLinkMSChart.PressureLinearTrend(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                     newChart.Location = New System.Drawing.Point(3, 3)
@@ -147,7 +147,7 @@ Public Class BPPrintReport
                     newChart.showChart()
                     imageByte = newChart.getImage
 
-                Case 1
+                Case PublicFunction.BPChartGroup.byTime
                     '---BPLinearTrendByTime---
                     Dim newChart As New PCLinkMSChart.PressureLinearTrendByTime(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                     newChart.Location = New System.Drawing.Point(3, 3)
@@ -155,7 +155,7 @@ Public Class BPPrintReport
                     newChart.setSlotName(New String() {MainForm.Default.rm.GetString("DataGridView_Sys"), MainForm.Default.rm.GetString("DataGridView_Dia"), MainForm.Default.rm.GetString("Pulse")})
                     newChart.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")}) '設定 低壓與高壓
 
-                    newChart.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString(), 0, 0, 0, 0,
+                    newChart.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, 0, 0, 0, 0,
                                     MainForm.Default.rm.GetString("BP") & " (" & PublicFunction.getUnitString(My.Settings.Default.SBPUnit) & ")", 0, 0, 0, 0,
                                     MainForm.Default.rm.GetString("UserProfile_Heartrate") & " (" & MainForm.Default.rm.GetString("BPM") & ")", 0, 0, 0, 0)
                     newChart.TimeStyle = 0 'MPTimeTrendEnum.Upper_Down_time
@@ -174,7 +174,7 @@ Public Class BPPrintReport
                     newChart.showChart()
                     imageByte = newChart.getImage()
 
-                Case 2
+                Case PublicFunction.BPChartGroup.byWeekDay
                     '---BPLinearTrendByWeek---
                     Dim weekList As New List(Of String)
                     ' The week list starts at WeekDay_2 and wraps round to WeekDay_1 last; the
@@ -194,7 +194,7 @@ Public Class BPPrintReport
                     newChart.Para1DataList = mstBPchart.retList
                     newChart.setSlotName(New String() {MainForm.Default.rm.GetString("DataGridView_Sys"), MainForm.Default.rm.GetString("DataGridView_Dia"), MainForm.Default.rm.GetString("Pulse")})
                     newChart.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")}) '設定 低壓與高壓
-                    newChart.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString(), 0, 0, 0, 0,
+                    newChart.setAxisTitle(BpDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, 0, 0, 0, 0,
                                           MainForm.Default.rm.GetString("BP") & " (" & PublicFunction.getUnitString(My.Settings.Default.SBPUnit) & ")", 0, 0, 0, 0,
                                           MainForm.Default.rm.GetString("UserProfile_Heartrate") & " (" & MainForm.Default.rm.GetString("BPM") & ")", 0, 0, 0, 0)
                     newChart.setShowAverage = MainForm.Default.rm.GetString("RAVG")
@@ -229,7 +229,7 @@ Public Class BPPrintReport
         bIsShowMessageBox = True
         Me.Focus()
         '判斷日期區間選定是否有茄正常
-        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(BpDataCondition1.CB_DataRange.SelectedValue) <> PublicFunction.DateRange.All Then
             If PublicFunction.checkTimeRange(BpDataCondition1.DTP_BGFrom.Value.Date, BpDataCondition1.DTP_BGTo.Value.Date) = False Then
                 MessageBox.Show(MainForm.Default.rm.GetString("DateRangeWrong"), MainForm.APP_Title)
                 Exit Sub
@@ -495,7 +495,7 @@ Public Class BPPrintReport
         dr_BP.Item("HR_Unit") = MainForm.Default.rm.GetString("BPM")
         '//S_N
         Dim i_ALL As Integer
-        Dim BP1Rounddecimal As Integer = 0
+        Dim iGroupCount As Integer = 0
         Dim sN1, sAVG1, sMax1, sMin1, sSD1, sN2, sAVG2, sMax2, sMin2, sSD2, sN3, sAVG3, sMax3, sMin3, sSD3, sN4, sAVG4, sMax4, sMin4, sSD4 As String
         ' BPreportValue fills four groups of count, average, max, min and SD for the systolic
         ' values against the systolic targets; group 1's count is the total every share below is
@@ -505,9 +505,9 @@ Public Class BPPrintReport
         ' i_ALL stays the denominator for all four groups of this measure, and the group 1 share
         ' is its count against itself.
         i_ALL = Convert.ToInt32(sN1)
-        ' BP1Rounddecimal holds the count of the group being written, which PercentValue sets
+        ' iGroupCount holds the count of the group being written, which PercentValue sets
         ' against i_ALL.
-        BP1Rounddecimal = Convert.ToInt32(sN1)
+        iGroupCount = Convert.ToInt32(sN1)
         dr_BP.Item("S_N1") = sN1
 
         ' The returned strings must be numeric text with '.' as the decimal separator, because
@@ -517,100 +517,100 @@ Public Class BPPrintReport
         dr_BP.Item("S_Max1") = Math.Round(Single.Parse(sMax1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_Min1") = Math.Round(Single.Parse(sMin1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_SD1") = Math.Round(Single.Parse(sSD1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("S_P1") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
+        dr_BP.Item("S_P1") = PublicFunction.PercentValue(i_ALL, iGroupCount)
 
-        BP1Rounddecimal = Convert.ToInt32(sN2)
+        iGroupCount = Convert.ToInt32(sN2)
 
         dr_BP.Item("S_N2") = sN2
         dr_BP.Item("S_AVG2") = Math.Round(Single.Parse(sAVG2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_Max2") = Math.Round(Single.Parse(sMax2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_Min2") = Math.Round(Single.Parse(sMin2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_SD2") = Math.Round(Single.Parse(sSD2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("S_P2") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
-        BP1Rounddecimal = Convert.ToInt32(sN3)
+        dr_BP.Item("S_P2") = PublicFunction.PercentValue(i_ALL, iGroupCount)
+        iGroupCount = Convert.ToInt32(sN3)
         dr_BP.Item("S_N3") = sN3
         dr_BP.Item("S_AVG3") = Math.Round(Single.Parse(sAVG3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_Max3") = Math.Round(Single.Parse(sMax3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_Min3") = Math.Round(Single.Parse(sMin3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_SD3") = Math.Round(Single.Parse(sSD3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("S_P3") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
-        BP1Rounddecimal = Convert.ToInt32(sN4)
+        dr_BP.Item("S_P3") = PublicFunction.PercentValue(i_ALL, iGroupCount)
+        iGroupCount = Convert.ToInt32(sN4)
         dr_BP.Item("S_N4") = sN4
         dr_BP.Item("S_AVG4") = Math.Round(Single.Parse(sAVG4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_Max4") = Math.Round(Single.Parse(sMax4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_Min4") = Math.Round(Single.Parse(sMin4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("S_SD4") = Math.Round(Single.Parse(sSD4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("S_P4") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
+        dr_BP.Item("S_P4") = PublicFunction.PercentValue(i_ALL, iGroupCount)
 
 
         ' The same output variables are reused for the diastolic values against the diastolic
         ' targets, so i_ALL and each count must be read again before use.
         PublicFunction.BPreportValue(2, findData, BP2UpperTrget, BP2LowerTrget, sN1, sAVG1, sMax1, sMin1, sSD1, sN2, sAVG2, sMax2, sMin2, sSD2, sN3, sAVG3, sMax3, sMin3, sSD3, sN4, sAVG4, sMax4, sMin4, sSD4)
         i_ALL = Convert.ToInt32(sN1)
-        BP1Rounddecimal = Convert.ToInt32(sN1)
+        iGroupCount = Convert.ToInt32(sN1)
         dr_BP.Item("D_N1") = sN1
 
         dr_BP.Item("D_AVG1") = Math.Round(Single.Parse(sAVG1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_Max1") = Math.Round(Single.Parse(sMax1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_Min1") = Math.Round(Single.Parse(sMin1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_SD1") = Math.Round(Single.Parse(sSD1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("D_P1") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
+        dr_BP.Item("D_P1") = PublicFunction.PercentValue(i_ALL, iGroupCount)
 
-        BP1Rounddecimal = Convert.ToInt32(sN2)
+        iGroupCount = Convert.ToInt32(sN2)
         dr_BP.Item("D_N2") = sN2
         dr_BP.Item("D_AVG2") = Math.Round(Single.Parse(sAVG2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_Max2") = Math.Round(Single.Parse(sMax2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_Min2") = Math.Round(Single.Parse(sMin2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_SD2") = Math.Round(Single.Parse(sSD2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("D_P2") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
-        BP1Rounddecimal = Convert.ToInt32(sN3)
+        dr_BP.Item("D_P2") = PublicFunction.PercentValue(i_ALL, iGroupCount)
+        iGroupCount = Convert.ToInt32(sN3)
         dr_BP.Item("D_N3") = sN3
         dr_BP.Item("D_AVG3") = Math.Round(Single.Parse(sAVG3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_Max3") = Math.Round(Single.Parse(sMax3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_Min3") = Math.Round(Single.Parse(sMin3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_SD3") = Math.Round(Single.Parse(sSD3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("D_P3") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
-        BP1Rounddecimal = Convert.ToInt32(sN4)
+        dr_BP.Item("D_P3") = PublicFunction.PercentValue(i_ALL, iGroupCount)
+        iGroupCount = Convert.ToInt32(sN4)
         dr_BP.Item("D_N4") = sN4
         dr_BP.Item("D_AVG4") = Math.Round(Single.Parse(sAVG4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_Max4") = Math.Round(Single.Parse(sMax4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_Min4") = Math.Round(Single.Parse(sMin4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("D_SD4") = Math.Round(Single.Parse(sSD4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("D_P4") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
+        dr_BP.Item("D_P4") = PublicFunction.PercentValue(i_ALL, iGroupCount)
 
         ' The third pass covers pulse against the heart-rate targets, with the same four-group
         ' layout as above.
         PublicFunction.BPreportValue(3, findData, BP3UpperTrget, BP3LowerTrget, sN1, sAVG1, sMax1, sMin1, sSD1, sN2, sAVG2, sMax2, sMin2, sSD2, sN3, sAVG3, sMax3, sMin3, sSD3, sN4, sAVG4, sMax4, sMin4, sSD4)
         i_ALL = Convert.ToInt32(sN1)
-        BP1Rounddecimal = Convert.ToInt32(sN1)
+        iGroupCount = Convert.ToInt32(sN1)
         dr_BP.Item("H_N1") = sN1
 
         dr_BP.Item("H_AVG1") = Math.Round(Single.Parse(sAVG1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_Max1") = Math.Round(Single.Parse(sMax1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_Min1") = Math.Round(Single.Parse(sMin1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_SD1") = Math.Round(Single.Parse(sSD1, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("H_P1") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
-        BP1Rounddecimal = Convert.ToInt32(sN2)
+        dr_BP.Item("H_P1") = PublicFunction.PercentValue(i_ALL, iGroupCount)
+        iGroupCount = Convert.ToInt32(sN2)
         dr_BP.Item("H_N2") = sN2
         dr_BP.Item("H_AVG2") = Math.Round(Single.Parse(sAVG2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_Max2") = Math.Round(Single.Parse(sMax2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_Min2") = Math.Round(Single.Parse(sMin2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_SD2") = Math.Round(Single.Parse(sSD2, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("H_P2") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
-        BP1Rounddecimal = Convert.ToInt32(sN3)
+        dr_BP.Item("H_P2") = PublicFunction.PercentValue(i_ALL, iGroupCount)
+        iGroupCount = Convert.ToInt32(sN3)
         dr_BP.Item("H_N3") = sN3
         dr_BP.Item("H_AVG3") = Math.Round(Single.Parse(sAVG3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_Max3") = Math.Round(Single.Parse(sMax3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_Min3") = Math.Round(Single.Parse(sMin3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_SD3") = Math.Round(Single.Parse(sSD3, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("H_P3") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
-        BP1Rounddecimal = Convert.ToInt32(sN4)
+        dr_BP.Item("H_P3") = PublicFunction.PercentValue(i_ALL, iGroupCount)
+        iGroupCount = Convert.ToInt32(sN4)
         dr_BP.Item("H_N4") = sN4
         dr_BP.Item("H_AVG4") = Math.Round(Single.Parse(sAVG4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_Max4") = Math.Round(Single.Parse(sMax4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_Min4") = Math.Round(Single.Parse(sMin4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
         dr_BP.Item("H_SD4") = Math.Round(Single.Parse(sSD4, System.Globalization.CultureInfo.InvariantCulture.NumberFormat), 2).ToString("f2")
-        dr_BP.Item("H_P4") = PublicFunction.PercentValue(i_ALL, BP1Rounddecimal)
+        dr_BP.Item("H_P4") = PublicFunction.PercentValue(i_ALL, iGroupCount)
 
 
         dr_BP.Item("TID") = MainForm.Default.rm.GetString("UserProfile_UserID")

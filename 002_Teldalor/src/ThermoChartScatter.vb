@@ -25,7 +25,7 @@ Public Class ThermoChartScatter
     ''' <summary>
     ''' The condition combo boxes are filled first because ApplyChart reads their selections.
     ''' </summary>
-    Private Sub BGChart_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ThermoChartScatter_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
         ThermoDataCondition1.addComboBoxData()
         ApplyChart()
         Call setToolTip()
@@ -41,7 +41,7 @@ Public Class ThermoChartScatter
         Me.Focus()
         ' A range value of 99 skips both the date check and the date filter; the span then comes
         ' from the data itself.
-        If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All Then
             If Not checkTimeRange(ThermoDataCondition1.DTP_BGFrom.Value.Date, ThermoDataCondition1.DTP_BGTo.Value.Date) Then
                 MessageBox.Show(MainForm.Default.rm.GetString("DateRangeWrong"), MainForm.APP_Title)
                 bIsShowMessageBox = True
@@ -60,13 +60,13 @@ Public Class ThermoChartScatter
         ' Only rows of the current user with PParasType 2 and PMeterSlotType other than 3 are
         ' read.
         Dim whereSqlCmd As String = " where UserNo = " & dr_Now_UserProfile("UserNo").ToString & " and PParasType = " & 2
-        If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) <> 99 Then
+        If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) <> DateRange.All Then
             whereSqlCmd = whereSqlCmd & " and MDate >= '" & DateTime2String_Date(dtFromDT) & "' and MDate <= '" & DateTime2String_Date(dtToDT) & "'"
         End If
 
         ' Time index 0 applies no time-of-day filter; otherwise the inclusive window applies to
         ' every day in range.
-        If Convert.ToInt16(ThermoDataCondition1.CB_TimeRange.SelectedIndex) <> 0 Then
+        If ThermoDataCondition1.CB_TimeRange.SelectedIndex <> 0 Then
             whereSqlCmd = whereSqlCmd & " and MTime >= '" & DateTime2String_Time(dtFromTime) & "' and MTime <= '" & DateTime2String_Time(dtToTime) & "'"
         End If
         whereSqlCmd = whereSqlCmd & " and PMeterSlotType != " & 3
@@ -78,7 +78,7 @@ Public Class ThermoChartScatter
 
         ' For all data, the span runs from the first to the last reading's date; with no readings
         ' it falls back to the month ending now.
-        If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) = 99 Then
+        If Convert.ToInt16(ThermoDataCondition1.CB_DataRange.SelectedValue) = DateRange.All Then
             If dtThermoChartData.Rows.Count > 0 Then
                 dtFromDT = Convert.ToDateTime(dtThermoChartData.Rows(0)("Mdate").ToString)
                 dtToDT = Convert.ToDateTime(dtThermoChartData.Rows(dtThermoChartData.Rows.Count - 1)("Mdate").ToString)
@@ -88,48 +88,48 @@ Public Class ThermoChartScatter
             End If
         End If
 
-        If Convert.ToInt16(ThermoDataCondition1.CB_TimeRange.SelectedIndex) = 0 Then
+        If ThermoDataCondition1.CB_TimeRange.SelectedIndex = 0 Then
             dtFromTime = Convert.ToDateTime("2017/10/14 00:00:00")
             dtToTime = Convert.ToDateTime("2017/10/14 23:59:59")
         End If
 
-        Dim stBGTOchartBefore As stTOchart
+        Dim stIRT As stTOchart
         ' The date chart also uses i1DayMaxCount from this result; the other charts use only
         ' retList.
-        stBGTOchartBefore = R2CC.setSource2IRT(dtThermoChartData)
+        stIRT = R2CC.setSource2IRT(dtThermoChartData)
         Dim sUnit As String = getUserSetting_Unit_Name(8)
 
         ' Removes and disposes the previous chart so panel1 holds only the one built below.
         If panel1.Controls.Count > 0 Then panel1.Controls(0).Dispose()
         panel1.Controls.Clear()
-        Dim sFucName As String = MainForm.Default.rm.GetString("Thermo")
+        Dim sShowP1Para As String = MainForm.Default.rm.GetString("Thermo")
         Dim fP1Target1 As Single = 0
         Dim fP1Target2 As Single = 0
         ' getTarget fills both bounds by reference; every chart type shows the same target range.
-        getTarget(fP1Target1, fP1Target2, Convert.ToInt16(DB_MPType.IRT))
+        getTarget(fP1Target1, fP1Target2, DB_MPType.IRT)
         ' Index 0 groups by date, 1 by time of day and 2 by weekday; any other index leaves panel1
         ' empty.
         Select Case ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.SelectedIndex
-            Case 0
+            Case BPChartGroup.byDay
                 Dim ucTrendChart_LT As New LinearTrend(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                 ucTrendChart_LT.Location = New Point(3, 3)
 
-                ucTrendChart_LT.Para1DataList = stBGTOchartBefore.retList
+                ucTrendChart_LT.Para1DataList = stIRT.retList
                 Dim listSeries_LT As List(Of PCLinkMSChart.Series_infomation_Linear) = getSeries_infomation_Linear(MainForm.Default.rm.GetString("Thermo"), 0)
                 ucTrendChart_LT.setSeries(listSeries_LT)
 
-                ucTrendChart_LT.Para1MaxRecordCountByDate = stBGTOchartBefore.i1DayMaxCount
+                ucTrendChart_LT.Para1MaxRecordCountByDate = stIRT.i1DayMaxCount
 
                 ucTrendChart_LT.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
 
                 ' Language setting 20 uses an x-title offset of -6 instead of -2.
                 If My.Settings.SLang = 20 Then
-                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString, -6, 5, 0, 0, sFucName & " (" & sUnit & ")", 0, 0, 0, 0)
+                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -6, 5, 0, 0, sShowP1Para & " (" & sUnit & ")", 0, 0, 0, 0)
                 Else
-                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, sFucName & " (" & sUnit & ")", 0, 0, 0, 0)
+                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sShowP1Para & " (" & sUnit & ")", 0, 0, 0, 0)
                 End If
-                ucTrendChart_LT.setShowP1Para = sFucName
-                ucTrendChart_LT.setPara1TargetRange(fP1Target1, fP1Target2, sFucName & " " & MainForm.Default.rm.GetString("TargetRange"))
+                ucTrendChart_LT.setShowP1Para = sShowP1Para
+                ucTrendChart_LT.setPara1TargetRange(fP1Target1, fP1Target2, sShowP1Para & " " & MainForm.Default.rm.GetString("TargetRange"))
                 ' SThermoUnit 128 selects Fahrenheit and any other value Celsius, while sUnit
                 ' comes from user setting 8 in both cases.
                 If My.Settings.SThermoUnit = 128 Then
@@ -144,24 +144,24 @@ Public Class ThermoChartScatter
 
                 ucTrendChart_LT.showChart()
 
-            Case 1
+            Case BPChartGroup.byTime
                 Dim ucTrendChart_LT As New LinearTrendByTime(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                 ucTrendChart_LT.Location = New Point(3, 3)
-                ucTrendChart_LT.Para1DataList = stBGTOchartBefore.retList
+                ucTrendChart_LT.Para1DataList = stIRT.retList
                 Dim listSeries_LT As List(Of PCLinkMSChart.Series_infomation_Time) = getSeries_infomation_Time(MainForm.Default.rm.GetString("Thermo"), 0)
                 ucTrendChart_LT.setSeries(listSeries_LT)
 
                 ucTrendChart_LT.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
 
                 If My.Settings.SLang = 20 Then
-                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString, -4, 5, 0, 0, sFucName & " (" & sUnit & ")", 0, 0, 0, 0)
+                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -4, 5, 0, 0, sShowP1Para & " (" & sUnit & ")", 0, 0, 0, 0)
                 Else
-                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, sFucName & " (" & sUnit & ")", 0, 0, 0, 0)
+                    ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sShowP1Para & " (" & sUnit & ")", 0, 0, 0, 0)
                 End If
-                ucTrendChart_LT.setShowP1Para = sFucName
+                ucTrendChart_LT.setShowP1Para = sShowP1Para
                 ucTrendChart_LT.TimeStyle = MPTimeTrendEnum.AM
                 ucTrendChart_LT.setShowAverage = MainForm.Default.rm.GetString("RAVG")
-                ucTrendChart_LT.setPara1TargetRange(fP1Target1, fP1Target2, sFucName & " " & MainForm.Default.rm.GetString("TargetRange"))
+                ucTrendChart_LT.setPara1TargetRange(fP1Target1, fP1Target2, sShowP1Para & " " & MainForm.Default.rm.GetString("TargetRange"))
                 If My.Settings.SThermoUnit = 128 Then
                     ucTrendChart_LT.ExeQuery(LTParaEnum.Thermo, MPUnitEnum.Fahrenheit, sUnit, True, True)
                 Else
@@ -172,7 +172,7 @@ Public Class ThermoChartScatter
 
                 ucTrendChart_LT.showChart()
 
-            Case 2
+            Case BPChartGroup.byWeekDay
                 ' The seven names run from WeekDay_2 to WeekDay_7 and then WeekDay_1, and
                 ' setWeekList takes them in this order.
                 Dim listWeek As New List(Of String)
@@ -186,16 +186,16 @@ Public Class ThermoChartScatter
                 Dim ucTrendChart_LT As New LinearTrendByWeek(MainForm.sDateFormat, MainForm.sTimeFormat, MainForm.MSChart_color)
                 ucTrendChart_LT.setWeekList = listWeek
                 ucTrendChart_LT.Location = New Point(3, 3)
-                ucTrendChart_LT.Para1DataList = stBGTOchartBefore.retList
+                ucTrendChart_LT.Para1DataList = stIRT.retList
                 Dim listSeries_LT As List(Of PCLinkMSChart.Series_infomation_Week) = getSeries_infomation_Week(MainForm.Default.rm.GetString("Thermo"), 0)
                 ucTrendChart_LT.setSeries(listSeries_LT)
 
                 ucTrendChart_LT.setHiLoName(New String() {MainForm.Default.rm.GetString("Meter_display_low"), MainForm.Default.rm.GetString("Meter_display_Hi")})
 
-                ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text.ToString, -2, 5, 0, 0, sFucName & " (" & sUnit & ")", 0, 0, 0, 0)
-                ucTrendChart_LT.setShowP1Para = sFucName
+                ucTrendChart_LT.setAxisTitle(ThermoDataCondition1.BpChartGroupComboBox1.ComboBox1.Text, -2, 5, 0, 0, sShowP1Para & " (" & sUnit & ")", 0, 0, 0, 0)
+                ucTrendChart_LT.setShowP1Para = sShowP1Para
                 ucTrendChart_LT.setShowAverage = MainForm.Default.rm.GetString("RAVG")
-                ucTrendChart_LT.setPara1TargetRange(fP1Target1, fP1Target2, sFucName & " " & MainForm.Default.rm.GetString("TargetRange"))
+                ucTrendChart_LT.setPara1TargetRange(fP1Target1, fP1Target2, sShowP1Para & " " & MainForm.Default.rm.GetString("TargetRange"))
                 If My.Settings.SThermoUnit = 128 Then
                     ucTrendChart_LT.ExeQuery(LTParaEnum.Thermo, MPUnitEnum.Fahrenheit, sUnit, True, True)
                 Else
