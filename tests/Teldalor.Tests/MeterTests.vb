@@ -1,7 +1,7 @@
 Imports System.IO
 
 ''' <summary>
-''' Meters (issue 4): the program's own connection code reads the meter stand-in over the wired
+''' The program's own connection code reads the meter stand-in over the wired
 ''' (HID) path and the wireless (serial) one, folds its QC reading into the reading before it, sets
 ''' its clock (the library has no clock read, so the stand-in's report is checked) and clears it.
 ''' </summary>
