@@ -1405,16 +1405,16 @@ Public Class PCLinkLib_Connect
         Dim k As Integer = 0
         ' Reloads MPShow before Rows(0) is read below.
         PublicFunction.getSoftwareSetting("MPShow")
-        Dim bisE As String = Convert.ToString(Convert.ToInt32(PublicFunction.dt_SoftSetting.Rows(0)("MPShow").ToString()), 2)
-        Do While bisE.Length > 0
+        Dim mpShowBits As String = Convert.ToString(Convert.ToInt32(PublicFunction.dt_SoftSetting.Rows(0)("MPShow").ToString()), 2)
+        Do While mpShowBits.Length > 0
 
-            If bisE.Substring(bisE.Length - 1, 1) = "1" Then
-                Dim mmea As GetDBData.Meter_Measure = PublicFunction.DB2LocalResource("MPShow", k)
-                If mmea.Name Is Nothing OrElse mmea.Name = String.Empty Then
+            If mpShowBits.Substring(mpShowBits.Length - 1, 1) = "1" Then
+                Dim measure As GetDBData.Meter_Measure = PublicFunction.DB2LocalResource("MPShow", k)
+                If measure.Name Is Nothing OrElse measure.Name = String.Empty Then
                 Else
                     ' Only these seven measure kinds have target ranges read; others are skipped.
                     Dim bSupport As Boolean = True
-                    Select Case mmea.measureType
+                    Select Case measure.measureType
                         Case GetDBData.MeasureType.Glucose
                         Case GetDBData.MeasureType.Ketone
                         Case GetDBData.MeasureType.CHOL
@@ -1434,12 +1434,12 @@ Public Class PCLinkLib_Connect
                         Do While timeFlag >= 0
                             Dim high As Integer = 0
                             Dim low As Integer = 0
-                            Dim mmmea As GetDBData.Meter_Measure = PublicFunction.DB2LocalResource_2(mmea.measureType, timeFlag, False)
-                            If mmmea.Name Is Nothing OrElse mmmea.Name = String.Empty Then
+                            Dim slotMeasure As GetDBData.Meter_Measure = PublicFunction.DB2LocalResource_2(measure.measureType, timeFlag, False)
+                            If slotMeasure.Name Is Nothing OrElse slotMeasure.Name = String.Empty Then
                             Else
-                                Select Case ReadBGTargetRange(mmmea.measureType, low, high)
+                                Select Case ReadBGTargetRange(slotMeasure.measureType, low, high)
                                     Case PublicFunction.ReadWriteTargetRange.pass
-                                        PublicFunction.SaveUserProfile(getUserProfileParameters_TargetRange(mmmea.measureType, low, high))
+                                        PublicFunction.SaveUserProfile(getUserProfileParameters_TargetRange(slotMeasure.measureType, low, high))
                                     Case PublicFunction.ReadWriteTargetRange.fail
                                         'read error
                                     Case PublicFunction.ReadWriteTargetRange.NoSupport
@@ -1451,7 +1451,7 @@ Public Class PCLinkLib_Connect
                     End If
                 End If
             End If
-            bisE = bisE.Substring(0, bisE.Length - 1)
+            mpShowBits = mpShowBits.Substring(0, mpShowBits.Length - 1)
             k += 1
         Loop
 
