@@ -1640,10 +1640,10 @@ Public Class PCLinkLib_Connect
 
                     ' BG_Type holds a MeasureType value as an integer. The limits are parsed in
                     ' the current culture's number format and floored: "120.7" becomes 120.
-                    Dim Type As Integer = Convert.ToInt32(dr("BG_Type").ToString)
+                    Dim bgType As Integer = Convert.ToInt32(dr("BG_Type").ToString)
                     Dim low As Integer = Convert.ToInt32(Math.Floor(Convert.ToDouble(dr("Lower_Value").ToString)))
                     Dim high As Integer = Convert.ToInt32(Math.Floor(Convert.ToDouble(dr("Upper_Value").ToString)))
-                    Select Case Type
+                    Select Case bgType
                         Case GetDBData.MeasureType.Glucose_Gen, GetDBData.MeasureType.Ketone_Gen, GetDBData.MeasureType.CHOL_Gen, GetDBData.MeasureType.UA_Gen, GetDBData.MeasureType.Lactate_Gen, GetDBData.MeasureType.Hb_Gen, GetDBData.MeasureType.HCT_Gen
                             bp = TeldaLor.PcLink.Meter.Record.BloodParameter1.GeneralBG
                         Case GetDBData.MeasureType.Glucose_AC, GetDBData.MeasureType.Ketone_AC, GetDBData.MeasureType.CHOL_AC, GetDBData.MeasureType.UA_AC, GetDBData.MeasureType.Lactate_AC, GetDBData.MeasureType.Hb_AC, GetDBData.MeasureType.HCT_AC
