@@ -1629,7 +1629,7 @@ Public Class PCLinkLib_Connect
             If Not bSet Then
                 disConnect()
                 ' A connection failure also returns 2, after Msg_ComError.
-                Return 2
+                Return PublicFunction.ReadWriteTargetRange.NoSupport
             End If
             If bSet Then
                 Dim writeList As New List(Of Boolean)
@@ -1670,18 +1670,18 @@ Public Class PCLinkLib_Connect
             End If
             disConnect()
             If bSet Then
-                Return 1
+                Return PublicFunction.ReadWriteTargetRange.pass
             End If
-            Return 0
+            Return PublicFunction.ReadWriteTargetRange.fail
 
         Catch ex As Exception
             disConnect()
             ' Matched by substring. A NotSupportCommand part-way through the list returns 2 even
             ' if earlier rows were written.
             If ex.GetType.ToString.Contains("NotSupportCommand") Then
-                Return 2
+                Return PublicFunction.ReadWriteTargetRange.NoSupport
             End If
-            Return 0
+            Return PublicFunction.ReadWriteTargetRange.fail
 
         End Try
 

@@ -280,7 +280,7 @@ Public Class UC_MeterSet
 
                     ' SetTarget returns 1 for success, 0 for failure and 2 when the meter cannot
                     ' store target ranges. Any other value shows no message.
-                    If iRet = 1 Then
+                    If iRet = PublicFunction.ReadWriteTargetRange.pass Then
                         ' The profile is saved only after the meter accepted the targets, so a
                         ' failed meter write leaves the saved profile unchanged.
                         If PublicFunction.SaveUserProfile(datT) Then    '將目標值寫入資料庫
@@ -288,9 +288,9 @@ Public Class UC_MeterSet
                         Else
                             Tab3_setTarget.setMSG(MainForm.rm.GetString("TarRngToM_SaveFail"), False)
                         End If
-                    ElseIf iRet = 0 Then
+                    ElseIf iRet = PublicFunction.ReadWriteTargetRange.fail Then
                         Tab3_setTarget.setMSG(MainForm.rm.GetString("TarRngToM_SaveFail"), False)
-                    ElseIf iRet = 2 Then
+                    ElseIf iRet = PublicFunction.ReadWriteTargetRange.NoSupport Then
                         Tab3_setTarget.setMSG(MainForm.rm.GetString("WriteTargRngNoSupport"), False)
                     End If
                     ' Runs after every write attempt, whatever the result.
