@@ -8,10 +8,10 @@ Partial Public Class UC_Meter
     '當Meter Num.改變時，重新設定UserNo. , onLoad不fire
     Private bIsSetDataSource_Conway As Boolean
     ''' <summary>
-    ''' tmp carries MeterID, bMultiUser is True when the meter has more than one user slot, and
+    ''' meterID carries MeterID, bMultiUser is True when the meter has more than one user slot, and
     ''' Meter_AutoNo carries AutoNo.
     ''' </summary>
-    Friend Delegate Sub returnEvent(ByVal tmp As String, ByVal bMultiUser As Boolean, ByVal Meter_AutoNo As String)
+    Friend Delegate Sub returnEvent(ByVal meterID As String, ByVal bMultiUser As Boolean, ByVal Meter_AutoNo As String)
     ''' <summary>
     ''' bIsCable True means wired with iCOM 0. False means wireless, where iCOM is the port, 0 is
     ''' auto-link and -1 means no port was found.
@@ -60,17 +60,17 @@ Partial Public Class UC_Meter
             Me.Label3.Location = New System.Drawing.Point(PB_MeterPicture.Location.X - 2, PB_MeterPicture.Location.Y + PB_MeterPicture.Size.Height + 10)
         End If
     End Sub
-    Private Sub showUserNo(ByVal p As Boolean)
-        Me.l_UserNo.Visible = p
-        Me.cb_UserNo.Visible = p
-        Me.cb_UserNo.Enabled = p
+    Private Sub showUserNo(ByVal bShow As Boolean)
+        Me.l_UserNo.Visible = bShow
+        Me.cb_UserNo.Visible = bShow
+        Me.cb_UserNo.Enabled = bShow
         ' Combos sit 155 px right of their label and 4 px higher. Rows are 33 px apart.
         Me.CB_Meter.Location = New System.Drawing.Point(Me.Label3.Location.X + 155, Me.Label3.Location.Y - 4)
         Me.l_UserNo.Location = New System.Drawing.Point(Me.Label3.Location.X, Me.Label3.Location.Y + 33)
         Me.cb_UserNo.Location = New System.Drawing.Point(Me.l_UserNo.Location.X + 155, Me.l_UserNo.Location.Y - 4)
         Dim x As Integer = (Me.Label3.Location.X)
         Dim y As Integer = (Me.Label3.Location.Y)
-        If p = True Then
+        If bShow = True Then
             x = Me.l_UserNo.Location.X
             y = Me.l_UserNo.Location.Y
         End If
@@ -184,7 +184,7 @@ Partial Public Class UC_Meter
 
         cb_Conway_SelectedIndexChanged(Nothing, Nothing)
     End Sub
-    Private Function LoadBlustoothComPoer(ByVal i As Integer) As Boolean
+    Private Function LoadBlustoothComPoer(ByVal savedComPort As Integer) As Boolean
         Dim ComPortList As List(Of String)
         Me.cb_comport.DataSource = Nothing
         Me.cb_comport.Items.Clear()
@@ -201,8 +201,8 @@ Partial Public Class UC_Meter
                 ' Keeps only the digits, so "COM12" becomes "12". A port name with no digits gives
                 ' "", and Integer.Parse then throws.
                 Dim Number = Regex.Replace(str, "[^0-9]", "")
-                If Number = i.ToString Then
-                    def_comport = i
+                If Number = savedComPort.ToString Then
+                    def_comport = savedComPort
                 End If
                 Dim new_dr = dt.NewRow
                 new_dr("Display") = "COM" & Number
@@ -233,9 +233,9 @@ Partial Public Class UC_Meter
             Return False
         End If
     End Function
-    Private Sub showNoCom(ByVal p As Boolean)
-        Me.lb_NoComMsg.Visible = p
-        showComPort(Not p)
+    Private Sub showNoCom(ByVal bShow As Boolean)
+        Me.lb_NoComMsg.Visible = bShow
+        showComPort(Not bShow)
     End Sub
 
     Private Sub cb_comport_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_comport.SelectedIndexChanged
@@ -274,9 +274,9 @@ Partial Public Class UC_Meter
     End Sub
     Private Sub cb_Conway_SelectionChangeCommitted(sender As Object, e As EventArgs) Handles cb_Conway.SelectionChangeCommitted
     End Sub
-    Private Sub showComPort(ByVal p As Boolean)
-        Me.cb_comport.Visible = p
-        Me.lb_comport.Visible = p
+    Private Sub showComPort(ByVal bShow As Boolean)
+        Me.cb_comport.Visible = bShow
+        Me.lb_comport.Visible = bShow
     End Sub
 
     Private Sub CB_Meter_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CB_Meter.SelectedIndexChanged
