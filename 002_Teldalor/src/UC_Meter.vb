@@ -109,16 +109,16 @@ Partial Public Class UC_Meter
         ' The array has one slot per row, in combo order, so CB_Meter.Tag(index) gives that
         ' meter's AutoNo for getParameter. With no rows, SelectedIndex = 0 throws, so at least one
         ' meter row is required.
-        Dim METERINFO(DT_MeterInfo.Rows.Count - 1) As String
+        Dim meterAutoNos(DT_MeterInfo.Rows.Count - 1) As String
         For Each dr As DataRow In DT_MeterInfo.Rows
-            METERINFO(j) = dr("AutoNo").ToString
+            meterAutoNos(j) = dr("AutoNo").ToString
             Me.CB_Meter.Items.Add(dr("MeterName").ToString)
             If dr("AutoNo").ToString.Equals(PublicFunction.dr_Now_UserProfile("MeterNo").ToString) Then
                 nowMeter_UI_selIndex = j
             End If
             j = j + 1
         Next
-        CB_Meter.Tag = METERINFO
+        CB_Meter.Tag = meterAutoNos
         ' Setting the index raises CB_Meter_SelectedIndexChanged, which raises rtEvent_MeterID and
         ' may force the link back to wired. This step runs before the saved ConWay is restored
         ' below, so the saved value wins.
