@@ -136,14 +136,14 @@ Partial Public Class UC_Meter
         Me.lbConway.Visible = True
         ' ConWayShow 1 means wired only, with the link selector hidden. 2 means wireless only. Any
         ' other value offers both. Link value 1 is wired and 2 is wireless.
-        If Convert.ToInt32(PublicFunction.dt_SoftSetting.Rows(0).Item("ConWayShow").ToString) = 1 Then
+        If Convert.ToInt32(PublicFunction.dt_SoftSetting.Rows(0).Item("ConWayShow").ToString) = PublicFunction.DB_ConWayShow.Cable Then
             Me.cb_Conway.Visible = False
             Me.lbConway.Visible = False
             Dim new_dr = cb_Conway_dt.NewRow
             new_dr("Display") = MainForm.Default.rm.GetString("Conway_Wired")
             new_dr("Value") = 1
             cb_Conway_dt.Rows.Add(new_dr)
-        ElseIf Convert.ToInt32(PublicFunction.dt_SoftSetting.Rows(0).Item("ConWayShow").ToString) = 2 Then
+        ElseIf Convert.ToInt32(PublicFunction.dt_SoftSetting.Rows(0).Item("ConWayShow").ToString) = PublicFunction.DB_ConWayShow.Wireless Then
             Dim new_dr = cb_Conway_dt.NewRow
             new_dr("Display") = MainForm.Default.rm.GetString("Conway_Wireless")
             new_dr("Value") = 2
@@ -163,7 +163,7 @@ Partial Public Class UC_Meter
         Me.cb_Conway.ValueMember = "Value"
         Me.cb_Conway.DataSource = cb_Conway_dt
 
-        If PublicFunction.dr_Now_UserProfile("ConWay").ToString = 2.ToString Then
+        If PublicFunction.dr_Now_UserProfile("ConWay").ToString = CInt(PublicFunction.DB_ConWayShow.Wireless).ToString Then
             Me.cb_Conway.SelectedValue = 2
             '出comport
             Me.LoadBlustoothComPoer(Convert.ToInt32(PublicFunction.dr_Now_UserProfile("MeterComPort")))
@@ -257,7 +257,7 @@ Partial Public Class UC_Meter
     End Sub
 
     Private Sub cb_Conway_select_Event()
-        If cb_Conway.SelectedValue.ToString = 2.ToString Then
+        If cb_Conway.SelectedValue.ToString = CInt(PublicFunction.DB_ConWayShow.Wireless).ToString Then
             Dim has_comport = LoadBlustoothComPoer(Convert.ToInt32(PublicFunction.dr_Now_UserProfile("MeterComPort")))
             If cb_comport.SelectedValue IsNot Nothing Then
                 RaiseEvent rtEvent_CONNECT(False, Integer.Parse(cb_comport.SelectedValue.ToString))
@@ -371,7 +371,7 @@ Partial Public Class UC_Meter
             tmp_sql_dt.Rows.Add("MeterUserNo", (cb_UserNo.SelectedIndex + 1).ToString)
         End If
         tmp_sql_dt.Rows.Add("ConWay", cb_Conway.SelectedValue.ToString)
-        If cb_Conway.SelectedValue.ToString = 1.ToString Then
+        If cb_Conway.SelectedValue.ToString = CInt(PublicFunction.DB_ConWayShow.Cable).ToString Then
             ' Wired links store port 0.
             tmp_sql_dt.Rows.Add("MeterComPort", "0")
         Else
