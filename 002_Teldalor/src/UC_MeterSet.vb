@@ -272,18 +272,18 @@ Public Class UC_MeterSet
                 Case 3  '步驟三 寫入目標值
 
                     '儲存使用者血糖、執行續計目標值設定
-                    Dim datT As New DataTable
-                    Dim datO As New DataTable
-                    Tab3_setTarget.getBGTarget(datT, datO)    '取得目標值表單DataTable
+                    Dim profileDT As New DataTable
+                    Dim meterDT As New DataTable
+                    Tab3_setTarget.getBGTarget(profileDT, meterDT)    '取得目標值表單DataTable
 
-                    Dim iRet As Integer = SetTarget(datO)    '將目標值寫入血糖機
+                    Dim iRet As Integer = SetTarget(meterDT)    '將目標值寫入血糖機
 
                     ' SetTarget returns 1 for success, 0 for failure and 2 when the meter cannot
                     ' store target ranges. Any other value shows no message.
                     If iRet = PublicFunction.ReadWriteTargetRange.pass Then
                         ' The profile is saved only after the meter accepted the targets, so a
                         ' failed meter write leaves the saved profile unchanged.
-                        If PublicFunction.SaveUserProfile(datT) Then    '將目標值寫入資料庫
+                        If PublicFunction.SaveUserProfile(profileDT) Then    '將目標值寫入資料庫
                             Tab3_setTarget.setMSG(MainForm.rm.GetString("TarRngToM_SaveOK"), True)
                         Else
                             Tab3_setTarget.setMSG(MainForm.rm.GetString("TarRngToM_SaveFail"), False)
