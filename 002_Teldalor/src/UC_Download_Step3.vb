@@ -101,7 +101,7 @@ Partial Public Class UC_Download_Step3
 
         DGView1.Visible = True
         Dim i As Integer = 0
-        For Each Rows As DataRow In DT.Rows
+        For Each dr As DataRow In DT.Rows
             Dim sID As String = ""
             Dim sDate As Date
             Dim sTime As String = ""
@@ -116,21 +116,21 @@ Partial Public Class UC_Download_Step3
             Dim sSaveDT As String = SaveDT.Year & "/" & SaveDT.Month.ToString("00") & "/" & SaveDT.Day.ToString("00") & " " _
                                      & SaveDT.Hour.ToString("00") & ":" & SaveDT.Minute.ToString("00") & ":" & SaveDT.Second.ToString("00")
 
-            sDate = PublicFunction.string2DateTime_Date(Rows("MDate").ToString)
-            sTime = PublicFunction.TimeFormat(Rows("MTime").ToString, MainForm.sTimeFormat)
+            sDate = PublicFunction.string2DateTime_Date(dr("MDate").ToString)
+            sTime = PublicFunction.TimeFormat(dr("MTime").ToString, MainForm.sTimeFormat)
 
             ' Types other than 0 to 3 leave sValue empty, so the row is saved but not shown. A
             ' non-numeric type throws, with no handler in this method.
-            Select Case Convert.ToInt16(Rows.Item("PParasType").ToString)
+            Select Case Convert.ToInt16(dr.Item("PParasType").ToString)
                 Case 0 'HCT
-                    sValue = getParasTypeName(Convert.ToInt16(Rows("PParasType")), Convert.ToInt16(Rows("PParasSubType"))) & ":"
-                    Select Case Convert.ToInt16(Rows("PMeasuredStatus").ToString)
+                    sValue = getParasTypeName(Convert.ToInt16(dr("PParasType")), Convert.ToInt16(dr("PParasSubType"))) & ":"
+                    Select Case Convert.ToInt16(dr("PMeasuredStatus").ToString)
                         Case 1
                             sValue &= MainForm.Default.rm.GetString("Meter_display_low")
                         Case 2
                             sValue &= MainForm.Default.rm.GetString("Meter_display_Hi")
                         Case 0
-                            sValue &= PublicFunction.MP_Value(sMeterNo, Rows.Item("PParasSubType").ToString, Rows.Item("PValue1"), CType(Convert.ToInt16(Rows.Item("PParasType").ToString), PublicFunction.ParasType))
+                            sValue &= PublicFunction.MP_Value(sMeterNo, dr.Item("PParasSubType").ToString, dr.Item("PValue1"), CType(Convert.ToInt16(dr.Item("PParasType").ToString), PublicFunction.ParasType))
                         Case Else
                             ' An unknown status clears the whole text, so the row is left out of
                             ' the grid.
@@ -140,57 +140,57 @@ Partial Public Class UC_Download_Step3
                     ' The second reading for type 0 uses the S fields and the same status rules as
                     ' the first.
                     sHCT = ""
-                    Select Case Convert.ToInt16(Rows.Item("SMeasuredStatus").ToString)
+                    Select Case Convert.ToInt16(dr.Item("SMeasuredStatus").ToString)
                         Case 1
                             sHCT &= MainForm.Default.rm.GetString("Meter_display_low")
                         Case 2
                             sHCT &= MainForm.Default.rm.GetString("Meter_display_Hi")
                         Case 0
-                            sHCT &= PublicFunction.MP_Value(sMeterNo, Rows.Item("SMPType").ToString, Rows.Item("SValue1"), CType(Convert.ToInt16(Rows.Item("PParasType").ToString), PublicFunction.ParasType))
+                            sHCT &= PublicFunction.MP_Value(sMeterNo, dr.Item("SMPType").ToString, dr.Item("SValue1"), CType(Convert.ToInt16(dr.Item("PParasType").ToString), PublicFunction.ParasType))
                         Case Else
                             sHCT = ""
                     End Select
                     ' The time slot is written into the row before the existence check and the
                     ' save below, which both receive this row.
-                    Rows("PAPSlot") = PublicFunction.findTimeSlot(Rows("MTime").ToString).ToString
+                    dr("PAPSlot") = PublicFunction.findTimeSlot(dr("MTime").ToString).ToString
 
                 Case 1 '血压
 
                     sValue = MainForm.Default.rm.GetString("DataGridView_Sys") & ":" _
-                        & PublicFunction.BPValueTransfer(Convert.ToSingle(Rows.Item("PValue1")), PublicFunction.getMeterRound(sMeterNo, CType(Convert.ToInt16(Rows.Item("PParasType").ToString), PublicFunction.ParasType))) & " " _
+                        & PublicFunction.BPValueTransfer(Convert.ToSingle(dr.Item("PValue1")), PublicFunction.getMeterRound(sMeterNo, CType(Convert.ToInt16(dr.Item("PParasType").ToString), PublicFunction.ParasType))) & " " _
                         & MainForm.Default.rm.GetString("DataGridView_Dia") & ":" _
-                        & PublicFunction.BPValueTransfer(Convert.ToSingle(Rows.Item("PValue2")), PublicFunction.getMeterRound(sMeterNo, CType(Convert.ToInt16(Rows.Item("PParasType").ToString), PublicFunction.ParasType))) & " " _
-                        & MainForm.Default.rm.GetString("Pulse") & ":" & Rows.Item("PValue3")
+                        & PublicFunction.BPValueTransfer(Convert.ToSingle(dr.Item("PValue2")), PublicFunction.getMeterRound(sMeterNo, CType(Convert.ToInt16(dr.Item("PParasType").ToString), PublicFunction.ParasType))) & " " _
+                        & MainForm.Default.rm.GetString("Pulse") & ":" & dr.Item("PValue3")
 
                 Case 2 '體溫
-                    sValue = PublicFunction.ThermoValueTransfer(Convert.ToSingle(Rows.Item("PValue1")), PublicFunction.getMeterRound(sMeterNo, CType(Convert.ToInt16(Rows.Item("PParasType").ToString), PublicFunction.ParasType))).ToString
+                    sValue = PublicFunction.ThermoValueTransfer(Convert.ToSingle(dr.Item("PValue1")), PublicFunction.getMeterRound(sMeterNo, CType(Convert.ToInt16(dr.Item("PParasType").ToString), PublicFunction.ParasType))).ToString
                 Case 3 'TG
-                    sValue = PublicFunction.getParasTypeName(Convert.ToInt16(Rows("PParasType")), Convert.ToInt16(Rows("PParasSubType"))) & ":"
-                    Select Case Convert.ToInt16(Rows("PMeasuredStatus").ToString)
+                    sValue = PublicFunction.getParasTypeName(Convert.ToInt16(dr("PParasType")), Convert.ToInt16(dr("PParasSubType"))) & ":"
+                    Select Case Convert.ToInt16(dr("PMeasuredStatus").ToString)
                         Case 1
                             sValue &= MainForm.Default.rm.GetString("Meter_display_low")
                         Case 2
                             sValue &= MainForm.Default.rm.GetString("Meter_display_Hi")
                         Case 0
-                            sValue &= PublicFunction.MP_Value(sMeterNo, Rows.Item("PParasSubType").ToString, Rows.Item("PValue1"), CType(Convert.ToInt16(Rows.Item("PParasType").ToString), PublicFunction.ParasType))
+                            sValue &= PublicFunction.MP_Value(sMeterNo, dr.Item("PParasSubType").ToString, dr.Item("PValue1"), CType(Convert.ToInt16(dr.Item("PParasType").ToString), PublicFunction.ParasType))
                         Case Else
                             sValue = ""
                     End Select
             End Select
 
             '判断记录是否存在
-            If ifDataExist(Rows, dr_Now_UserProfile.Item("UserNo").ToString, sMeterNo) Then '记录已存在
+            If ifDataExist(dr, dr_Now_UserProfile.Item("UserNo").ToString, sMeterNo) Then '记录已存在
                 sSaveStatus = MainForm.Default.rm.GetString("SExist")
             Else '记录不存在
                 ' If the save fails, the status cell stays empty.
-                If AddRecoed2DB(Rows, dr_Now_UserProfile.Item("UserNo").ToString, sMeterNo, sSaveDT) Then
+                If AddRecoed2DB(dr, dr_Now_UserProfile.Item("UserNo").ToString, sMeterNo, sSaveDT) Then
                     sSaveStatus = MainForm.Default.rm.GetString("SSaved")
                 End If
             End If
 
             ' Rows with slot type 3 are saved but never numbered or shown. A row with an empty
             ' value is numbered but not shown, so if that is the second row the grid reads 1, 3.
-            If Convert.ToInt32(Rows!PMeterSlotType.ToString) <> 3 Then
+            If Convert.ToInt32(dr!PMeterSlotType.ToString) <> 3 Then
                 i += 1
                 sID = i.ToString
                 If sValue <> "" Then
