@@ -122,7 +122,7 @@ Partial Public Class UC_Download_Step3
             ' Types other than 0 to 3 leave sValue empty, so the row is saved but not shown. A
             ' non-numeric type throws, with no handler in this method.
             Select Case Convert.ToInt16(dr.Item("PParasType").ToString)
-                Case 0 'HCT
+                Case PublicFunction.ParasType.MP 'HCT
                     sValue = getParasTypeName(Convert.ToInt16(dr("PParasType")), Convert.ToInt16(dr("PParasSubType"))) & ":"
                     Select Case Convert.ToInt16(dr("PMeasuredStatus").ToString)
                         Case 1
@@ -154,7 +154,7 @@ Partial Public Class UC_Download_Step3
                     ' save below, which both receive this row.
                     dr("PAPSlot") = PublicFunction.findTimeSlot(dr("MTime").ToString).ToString
 
-                Case 1 '血压
+                Case PublicFunction.ParasType.BP '血压
 
                     sValue = MainForm.Default.rm.GetString("DataGridView_Sys") & ":" _
                         & PublicFunction.BPValueTransfer(Convert.ToSingle(dr.Item("PValue1")), PublicFunction.getMeterRound(sMeterNo, CType(Convert.ToInt16(dr.Item("PParasType").ToString), PublicFunction.ParasType))) & " " _
@@ -162,9 +162,9 @@ Partial Public Class UC_Download_Step3
                         & PublicFunction.BPValueTransfer(Convert.ToSingle(dr.Item("PValue2")), PublicFunction.getMeterRound(sMeterNo, CType(Convert.ToInt16(dr.Item("PParasType").ToString), PublicFunction.ParasType))) & " " _
                         & MainForm.Default.rm.GetString("Pulse") & ":" & dr.Item("PValue3")
 
-                Case 2 '體溫
+                Case PublicFunction.ParasType.IRT '體溫
                     sValue = PublicFunction.ThermoValueTransfer(Convert.ToSingle(dr.Item("PValue1")), PublicFunction.getMeterRound(sMeterNo, CType(Convert.ToInt16(dr.Item("PParasType").ToString), PublicFunction.ParasType))).ToString
-                Case 3 'TG
+                Case PublicFunction.ParasType.Is2in1 'TG
                     sValue = PublicFunction.getParasTypeName(Convert.ToInt16(dr("PParasType")), Convert.ToInt16(dr("PParasSubType"))) & ":"
                     Select Case Convert.ToInt16(dr("PMeasuredStatus").ToString)
                         Case 1
