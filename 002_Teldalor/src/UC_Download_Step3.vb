@@ -125,11 +125,11 @@ Partial Public Class UC_Download_Step3
                 Case PublicFunction.ParasType.MP 'HCT
                     sValue = getParasTypeName(Convert.ToInt16(dr("PParasType")), Convert.ToInt16(dr("PParasSubType"))) & ":"
                     Select Case Convert.ToInt16(dr("PMeasuredStatus").ToString)
-                        Case 1
+                        Case PublicFunction.EnumPMeasuredStatus.underLow
                             sValue &= MainForm.Default.rm.GetString("Meter_display_low")
-                        Case 2
+                        Case PublicFunction.EnumPMeasuredStatus.overHi
                             sValue &= MainForm.Default.rm.GetString("Meter_display_Hi")
-                        Case 0
+                        Case PublicFunction.EnumPMeasuredStatus.normal
                             sValue &= PublicFunction.MP_Value(sMeterNo, dr.Item("PParasSubType").ToString, dr.Item("PValue1"), CType(Convert.ToInt16(dr.Item("PParasType").ToString), PublicFunction.ParasType))
                         Case Else
                             ' An unknown status clears the whole text, so the row is left out of
@@ -141,11 +141,11 @@ Partial Public Class UC_Download_Step3
                     ' the first.
                     sHCT = ""
                     Select Case Convert.ToInt16(dr.Item("SMeasuredStatus").ToString)
-                        Case 1
+                        Case PublicFunction.EnumSMeasuredStatus.underLow
                             sHCT &= MainForm.Default.rm.GetString("Meter_display_low")
-                        Case 2
+                        Case PublicFunction.EnumSMeasuredStatus.overHi
                             sHCT &= MainForm.Default.rm.GetString("Meter_display_Hi")
-                        Case 0
+                        Case PublicFunction.EnumSMeasuredStatus.normal
                             sHCT &= PublicFunction.MP_Value(sMeterNo, dr.Item("SMPType").ToString, dr.Item("SValue1"), CType(Convert.ToInt16(dr.Item("PParasType").ToString), PublicFunction.ParasType))
                         Case Else
                             sHCT = ""
@@ -167,11 +167,11 @@ Partial Public Class UC_Download_Step3
                 Case PublicFunction.ParasType.Is2in1 'TG
                     sValue = PublicFunction.getParasTypeName(Convert.ToInt16(dr("PParasType")), Convert.ToInt16(dr("PParasSubType"))) & ":"
                     Select Case Convert.ToInt16(dr("PMeasuredStatus").ToString)
-                        Case 1
+                        Case PublicFunction.EnumPMeasuredStatus.underLow
                             sValue &= MainForm.Default.rm.GetString("Meter_display_low")
-                        Case 2
+                        Case PublicFunction.EnumPMeasuredStatus.overHi
                             sValue &= MainForm.Default.rm.GetString("Meter_display_Hi")
-                        Case 0
+                        Case PublicFunction.EnumPMeasuredStatus.normal
                             sValue &= PublicFunction.MP_Value(sMeterNo, dr.Item("PParasSubType").ToString, dr.Item("PValue1"), CType(Convert.ToInt16(dr.Item("PParasType").ToString), PublicFunction.ParasType))
                         Case Else
                             sValue = ""
