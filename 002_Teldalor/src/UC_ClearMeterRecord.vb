@@ -22,8 +22,8 @@ Public Class UC_ClearMeterRecord
     ''' Shows the result, navy when OK and red otherwise, and hides the step title and buttons.
     ''' reLoadUI brings them back.
     ''' </summary>
-    Friend Sub setMessage(ByVal p As String, ByVal OK As Boolean)
-        tb_MSG.Text = p
+    Friend Sub setMessage(ByVal message As String, ByVal OK As Boolean)
+        tb_MSG.Text = message
         If OK = True Then
             tb_MSG.ForeColor = Drawing.Color.Navy
         Else

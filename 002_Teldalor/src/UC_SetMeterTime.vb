@@ -53,8 +53,8 @@ Public Class UC_SetMeterTime
     ''' This replaces the page with a result message, navy when OK and red otherwise, and hides the
     ''' other controls. reLoadUI brings them back.
     ''' </summary>
-    Friend Sub setMSG(ByVal p As String, ByVal OK As Boolean)
-        tb_MSG.Text = p
+    Friend Sub setMSG(ByVal message As String, ByVal OK As Boolean)
+        tb_MSG.Text = message
         If OK = True Then
             tb_MSG.ForeColor = Drawing.Color.Navy
         Else

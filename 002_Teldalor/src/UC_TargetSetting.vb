@@ -265,8 +265,8 @@ Public Class UC_TargetSetting
     ''' <summary>
     ''' This hides the title and both buttons. Only reLoadUI shows them again.
     ''' </summary>
-    Friend Sub setMSG(ByVal p As String, ByVal OK As Boolean)
-        lb_MSG.Text = p
+    Friend Sub setMSG(ByVal message As String, ByVal OK As Boolean)
+        lb_MSG.Text = message
         If OK = True Then
             lb_MSG.ForeColor = Color.Navy
         Else
