@@ -101,14 +101,14 @@ Public Class UC_TargetSetting
         AddItems(retDT)
     End Sub
 
-    Private Sub AddItems(ByVal tmp As DataTable)
+    Private Sub AddItems(ByVal mpShowDT As DataTable)
 
         ' Clearing DataSource first is needed because Rows.Clear throws on a bound grid.
         dataGridView1.DataSource = Nothing
         dataGridView1.Rows.Clear()
         Dim rowHeight As Integer = 0
 
-        For Each dr As DataRow In tmp.Rows
+        For Each dr As DataRow In mpShowDT.Rows
             Dim iName_Value As Integer = Convert.ToInt32(dr("Value").ToString())
             Dim sUnitName As String = getUserSetting_Unit_Name(iName_Value)
             ' Each row starts with only the name cell. The other three cells are replaced below.
@@ -205,14 +205,14 @@ Public Class UC_TargetSetting
     End Sub
 
     ''' <summary>
-    ''' p is the value text and p_2 is the type id. Decimals pass only when checkUnit_Decimal allows
+    ''' sValue is the value text and iTypeID is the type id. Decimals pass only when checkUnit_Decimal allows
     ''' them for that type. Otherwise only whole numbers pass, with MSG_Integer shown. If IsInteger
     ''' fails, the result is False with no message.
     ''' </summary>
-    Private Function check_intFloat(ByVal p As String, ByVal p_2 As Integer) As Boolean
-        Dim bIsInput_Max_Decimal As Boolean = PublicFunction.checkUnit_Decimal(p, p_2)
+    Private Function check_intFloat(ByVal sValue As String, ByVal iTypeID As Integer) As Boolean
+        Dim bIsInput_Max_Decimal As Boolean = PublicFunction.checkUnit_Decimal(sValue, iTypeID)
         Dim bIs_Integer As Boolean = False
-        If PublicFunction.IsInteger(p, bIs_Integer) = True Then
+        If PublicFunction.IsInteger(sValue, bIs_Integer) = True Then
             If bIsInput_Max_Decimal = True Then
                 Return True
             Else
