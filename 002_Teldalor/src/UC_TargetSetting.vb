@@ -97,8 +97,7 @@ Public Class UC_TargetSetting
     Private Sub Add_Support_TargetSetting()
         ' The rows of the MPShow setting decide which reading types are listed. Each row's Value
         ' must parse as Int32.
-        Dim retDT As DataTable = getSoftwareSetting("MPShow", False)
-        AddItems(retDT)
+        AddItems(getSoftwareSetting("MPShow", False))
     End Sub
 
     Private Sub AddItems(ByVal mpShowDT As DataTable)
