@@ -26,15 +26,15 @@ Public Class DownLoadState
         Dim Path As New System.Drawing.Drawing2D.GraphicsPath()
         Dim curve As Single = 0
         Dim topOffset As Single = 0
-        Dim as1 As Single = MyBase.Size.Width
-        Dim as2 As Single = MyBase.Size.Height
+        Dim formWidth As Single = MyBase.Size.Width
+        Dim formHeight As Single = MyBase.Size.Height
         ' This form uses 20-pixel corner arcs.
         Dim arcRectWidth As Single = 20
         Dim arcRectHeight As Single = 20
         Path.AddArc(curve, topOffset, arcRectWidth, arcRectHeight, 180, 90)
-        Path.AddArc(as1 - arcRectWidth, topOffset, arcRectWidth, arcRectHeight, 270, 90)
-        Path.AddArc(as1 - arcRectWidth, as2 - arcRectHeight, arcRectWidth, arcRectHeight, 0, 90)
-        Path.AddArc(curve, as2 - arcRectHeight, arcRectWidth, arcRectHeight, 90, 90)
+        Path.AddArc(formWidth - arcRectWidth, topOffset, arcRectWidth, arcRectHeight, 270, 90)
+        Path.AddArc(formWidth - arcRectWidth, formHeight - arcRectHeight, arcRectWidth, arcRectHeight, 0, 90)
+        Path.AddArc(curve, formHeight - arcRectHeight, arcRectWidth, arcRectHeight, 90, 90)
         Path.CloseAllFigures()
 
         'Create region from path and associate to form
@@ -44,9 +44,9 @@ Public Class DownLoadState
 
     End Sub
 
-    Public Sub setContent(ByVal text As String)
+    Public Sub setContent(ByVal content As String)
 
-        Label1.Text = text
+        Label1.Text = content
 
         ' Each call advances the bar by one step. Once Value passes Maximum, setting it throws, so
         ' callers must not make more calls than Maximum.
