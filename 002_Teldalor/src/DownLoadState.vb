@@ -38,8 +38,7 @@ Public Class DownLoadState
         Path.CloseAllFigures()
 
         'Create region from path and associate to form
-        Dim rr As New Region(Path)
-        MyBase.Region = rr
+        MyBase.Region = New Region(Path)
         Path.Dispose()
 
     End Sub
