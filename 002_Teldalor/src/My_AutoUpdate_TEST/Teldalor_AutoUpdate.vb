@@ -42,9 +42,7 @@ Class Teldalor_AutoUpdate
         Dim tempVersion As String = HT("Version").ToString()
 
         ' check version
-        Dim tempVersion1 As String = Application.ProductVersion
-
-        If (tempVersion = tempVersion1) Then
+        If (tempVersion = Application.ProductVersion) Then
 
             Return 1
         Else
