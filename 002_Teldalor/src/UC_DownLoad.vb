@@ -247,12 +247,12 @@ Partial Public Class UC_DownLoad
     Private Function TestConnectMeter(ByVal bIsCable As Boolean, ByRef Successful_Port As Integer) As Boolean
         Cursor = Cursors.WaitCursor
         Dim Result As Boolean
-        Dim sTemp As String = "0"
-        Result = PCL_Connect.Connect2Meter(iCOM_Port.ToString, sMeterID, bIsCable, sTemp)
+        Dim sPort As String = "0"
+        Result = PCL_Connect.Connect2Meter(iCOM_Port.ToString, sMeterID, bIsCable, sPort)
 
-        ' sTemp starts as "0", so an untouched value gives port 0. Non-numeric text makes
+        ' sPort starts as "0", so an untouched value gives port 0. Non-numeric text makes
         ' Convert.ToInt32 throw.
-        Successful_Port = Convert.ToInt32(sTemp)
+        Successful_Port = Convert.ToInt32(sPort)
         ' The test connection is closed right away, whether it succeeded or not.
         PCL_Connect.DisConnect2Meter()
         Cursor = Cursors.Default
