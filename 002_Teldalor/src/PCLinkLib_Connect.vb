@@ -1405,16 +1405,16 @@ Public Class PCLinkLib_Connect
         Dim k As Integer = 0
         ' Reloads MPShow before Rows(0) is read below.
         PublicFunction.getSoftwareSetting("MPShow")
-        Dim bisE As String = Convert.ToString(Convert.ToInt32(PublicFunction.dt_SoftSetting.Rows(0)("MPShow").ToString()), 2)
-        Do While bisE.Length > 0
+        Dim mpShowBits As String = Convert.ToString(Convert.ToInt32(PublicFunction.dt_SoftSetting.Rows(0)("MPShow").ToString()), 2)
+        Do While mpShowBits.Length > 0
 
-            If bisE.Substring(bisE.Length - 1, 1) = "1" Then
-                Dim mmea As GetDBData.Meter_Measure = PublicFunction.DB2LocalResource("MPShow", k)
-                If mmea.Name Is Nothing OrElse mmea.Name = String.Empty Then
+            If mpShowBits.Substring(mpShowBits.Length - 1, 1) = "1" Then
+                Dim measure As GetDBData.Meter_Measure = PublicFunction.DB2LocalResource("MPShow", k)
+                If measure.Name Is Nothing OrElse measure.Name = String.Empty Then
                 Else
                     ' Only these seven measure kinds have target ranges read; others are skipped.
                     Dim bSupport As Boolean = True
-                    Select Case mmea.measureType
+                    Select Case measure.measureType
                         Case GetDBData.MeasureType.Glucose
                         Case GetDBData.MeasureType.Ketone
                         Case GetDBData.MeasureType.CHOL
@@ -1434,12 +1434,12 @@ Public Class PCLinkLib_Connect
                         Do While timeFlag >= 0
                             Dim high As Integer = 0
                             Dim low As Integer = 0
-                            Dim mmmea As GetDBData.Meter_Measure = PublicFunction.DB2LocalResource_2(mmea.measureType, timeFlag, False)
-                            If mmmea.Name Is Nothing OrElse mmmea.Name = String.Empty Then
+                            Dim slotMeasure As GetDBData.Meter_Measure = PublicFunction.DB2LocalResource_2(measure.measureType, timeFlag, False)
+                            If slotMeasure.Name Is Nothing OrElse slotMeasure.Name = String.Empty Then
                             Else
-                                Select Case ReadBGTargetRange(mmmea.measureType, low, high)
+                                Select Case ReadBGTargetRange(slotMeasure.measureType, low, high)
                                     Case PublicFunction.ReadWriteTargetRange.pass
-                                        PublicFunction.SaveUserProfile(getUserProfileParameters_TargetRange(mmmea.measureType, low, high))
+                                        PublicFunction.SaveUserProfile(getUserProfileParameters_TargetRange(slotMeasure.measureType, low, high))
                                     Case PublicFunction.ReadWriteTargetRange.fail
                                         'read error
                                     Case PublicFunction.ReadWriteTargetRange.NoSupport
@@ -1451,7 +1451,7 @@ Public Class PCLinkLib_Connect
                     End If
                 End If
             End If
-            bisE = bisE.Substring(0, bisE.Length - 1)
+            mpShowBits = mpShowBits.Substring(0, mpShowBits.Length - 1)
             k += 1
         Loop
 
@@ -1629,7 +1629,7 @@ Public Class PCLinkLib_Connect
             If Not bSet Then
                 disConnect()
                 ' A connection failure also returns 2, after Msg_ComError.
-                Return 2
+                Return PublicFunction.ReadWriteTargetRange.NoSupport
             End If
             If bSet Then
                 Dim writeList As New List(Of Boolean)
@@ -1640,10 +1640,10 @@ Public Class PCLinkLib_Connect
 
                     ' BG_Type holds a MeasureType value as an integer. The limits are parsed in
                     ' the current culture's number format and floored: "120.7" becomes 120.
-                    Dim Type As Integer = Convert.ToInt32(dr("BG_Type").ToString)
+                    Dim bgType As Integer = Convert.ToInt32(dr("BG_Type").ToString)
                     Dim low As Integer = Convert.ToInt32(Math.Floor(Convert.ToDouble(dr("Lower_Value").ToString)))
                     Dim high As Integer = Convert.ToInt32(Math.Floor(Convert.ToDouble(dr("Upper_Value").ToString)))
-                    Select Case Type
+                    Select Case bgType
                         Case GetDBData.MeasureType.Glucose_Gen, GetDBData.MeasureType.Ketone_Gen, GetDBData.MeasureType.CHOL_Gen, GetDBData.MeasureType.UA_Gen, GetDBData.MeasureType.Lactate_Gen, GetDBData.MeasureType.Hb_Gen, GetDBData.MeasureType.HCT_Gen
                             bp = TeldaLor.PcLink.Meter.Record.BloodParameter1.GeneralBG
                         Case GetDBData.MeasureType.Glucose_AC, GetDBData.MeasureType.Ketone_AC, GetDBData.MeasureType.CHOL_AC, GetDBData.MeasureType.UA_AC, GetDBData.MeasureType.Lactate_AC, GetDBData.MeasureType.Hb_AC, GetDBData.MeasureType.HCT_AC
@@ -1670,18 +1670,18 @@ Public Class PCLinkLib_Connect
             End If
             disConnect()
             If bSet Then
-                Return 1
+                Return PublicFunction.ReadWriteTargetRange.pass
             End If
-            Return 0
+            Return PublicFunction.ReadWriteTargetRange.fail
 
         Catch ex As Exception
             disConnect()
             ' Matched by substring. A NotSupportCommand part-way through the list returns 2 even
             ' if earlier rows were written.
             If ex.GetType.ToString.Contains("NotSupportCommand") Then
-                Return 2
+                Return PublicFunction.ReadWriteTargetRange.NoSupport
             End If
-            Return 0
+            Return PublicFunction.ReadWriteTargetRange.fail
 
         End Try
 

@@ -8,10 +8,10 @@ Partial Public Class UC_Meter
     '當Meter Num.改變時，重新設定UserNo. , onLoad不fire
     Private bIsSetDataSource_Conway As Boolean
     ''' <summary>
-    ''' tmp carries MeterID, bMultiUser is True when the meter has more than one user slot, and
+    ''' meterID carries MeterID, bMultiUser is True when the meter has more than one user slot, and
     ''' Meter_AutoNo carries AutoNo.
     ''' </summary>
-    Friend Delegate Sub returnEvent(ByVal tmp As String, ByVal bMultiUser As Boolean, ByVal Meter_AutoNo As String)
+    Friend Delegate Sub returnEvent(ByVal meterID As String, ByVal bMultiUser As Boolean, ByVal Meter_AutoNo As String)
     ''' <summary>
     ''' bIsCable True means wired with iCOM 0. False means wireless, where iCOM is the port, 0 is
     ''' auto-link and -1 means no port was found.
@@ -60,17 +60,17 @@ Partial Public Class UC_Meter
             Me.Label3.Location = New System.Drawing.Point(PB_MeterPicture.Location.X - 2, PB_MeterPicture.Location.Y + PB_MeterPicture.Size.Height + 10)
         End If
     End Sub
-    Private Sub showUserNo(ByVal p As Boolean)
-        Me.l_UserNo.Visible = p
-        Me.cb_UserNo.Visible = p
-        Me.cb_UserNo.Enabled = p
+    Private Sub showUserNo(ByVal bShow As Boolean)
+        Me.l_UserNo.Visible = bShow
+        Me.cb_UserNo.Visible = bShow
+        Me.cb_UserNo.Enabled = bShow
         ' Combos sit 155 px right of their label and 4 px higher. Rows are 33 px apart.
         Me.CB_Meter.Location = New System.Drawing.Point(Me.Label3.Location.X + 155, Me.Label3.Location.Y - 4)
         Me.l_UserNo.Location = New System.Drawing.Point(Me.Label3.Location.X, Me.Label3.Location.Y + 33)
         Me.cb_UserNo.Location = New System.Drawing.Point(Me.l_UserNo.Location.X + 155, Me.l_UserNo.Location.Y - 4)
         Dim x As Integer = (Me.Label3.Location.X)
         Dim y As Integer = (Me.Label3.Location.Y)
-        If p = True Then
+        If bShow = True Then
             x = Me.l_UserNo.Location.X
             y = Me.l_UserNo.Location.Y
         End If
@@ -109,16 +109,16 @@ Partial Public Class UC_Meter
         ' The array has one slot per row, in combo order, so CB_Meter.Tag(index) gives that
         ' meter's AutoNo for getParameter. With no rows, SelectedIndex = 0 throws, so at least one
         ' meter row is required.
-        Dim METERINFO(DT_MeterInfo.Rows.Count - 1) As String
+        Dim meterAutoNos(DT_MeterInfo.Rows.Count - 1) As String
         For Each dr As DataRow In DT_MeterInfo.Rows
-            METERINFO(j) = dr("AutoNo").ToString
+            meterAutoNos(j) = dr("AutoNo").ToString
             Me.CB_Meter.Items.Add(dr("MeterName").ToString)
             If dr("AutoNo").ToString.Equals(PublicFunction.dr_Now_UserProfile("MeterNo").ToString) Then
                 nowMeter_UI_selIndex = j
             End If
             j = j + 1
         Next
-        CB_Meter.Tag = METERINFO
+        CB_Meter.Tag = meterAutoNos
         ' Setting the index raises CB_Meter_SelectedIndexChanged, which raises rtEvent_MeterID and
         ' may force the link back to wired. This step runs before the saved ConWay is restored
         ' below, so the saved value wins.
@@ -136,14 +136,14 @@ Partial Public Class UC_Meter
         Me.lbConway.Visible = True
         ' ConWayShow 1 means wired only, with the link selector hidden. 2 means wireless only. Any
         ' other value offers both. Link value 1 is wired and 2 is wireless.
-        If Convert.ToInt32(PublicFunction.dt_SoftSetting.Rows(0).Item("ConWayShow").ToString) = 1 Then
+        If Convert.ToInt32(PublicFunction.dt_SoftSetting.Rows(0).Item("ConWayShow").ToString) = PublicFunction.DB_ConWayShow.Cable Then
             Me.cb_Conway.Visible = False
             Me.lbConway.Visible = False
             Dim new_dr = cb_Conway_dt.NewRow
             new_dr("Display") = MainForm.Default.rm.GetString("Conway_Wired")
             new_dr("Value") = 1
             cb_Conway_dt.Rows.Add(new_dr)
-        ElseIf Convert.ToInt32(PublicFunction.dt_SoftSetting.Rows(0).Item("ConWayShow").ToString) = 2 Then
+        ElseIf Convert.ToInt32(PublicFunction.dt_SoftSetting.Rows(0).Item("ConWayShow").ToString) = PublicFunction.DB_ConWayShow.Wireless Then
             Dim new_dr = cb_Conway_dt.NewRow
             new_dr("Display") = MainForm.Default.rm.GetString("Conway_Wireless")
             new_dr("Value") = 2
@@ -163,7 +163,7 @@ Partial Public Class UC_Meter
         Me.cb_Conway.ValueMember = "Value"
         Me.cb_Conway.DataSource = cb_Conway_dt
 
-        If PublicFunction.dr_Now_UserProfile("ConWay").ToString = 2.ToString Then
+        If PublicFunction.dr_Now_UserProfile("ConWay").ToString = CInt(PublicFunction.DB_ConWayShow.Wireless).ToString Then
             Me.cb_Conway.SelectedValue = 2
             '出comport
             Me.LoadBlustoothComPoer(Convert.ToInt32(PublicFunction.dr_Now_UserProfile("MeterComPort")))
@@ -184,7 +184,7 @@ Partial Public Class UC_Meter
 
         cb_Conway_SelectedIndexChanged(Nothing, Nothing)
     End Sub
-    Private Function LoadBlustoothComPoer(ByVal i As Integer) As Boolean
+    Private Function LoadBlustoothComPoer(ByVal savedComPort As Integer) As Boolean
         Dim ComPortList As List(Of String)
         Me.cb_comport.DataSource = Nothing
         Me.cb_comport.Items.Clear()
@@ -201,8 +201,8 @@ Partial Public Class UC_Meter
                 ' Keeps only the digits, so "COM12" becomes "12". A port name with no digits gives
                 ' "", and Integer.Parse then throws.
                 Dim Number = Regex.Replace(str, "[^0-9]", "")
-                If Number = i.ToString Then
-                    def_comport = i
+                If Number = savedComPort.ToString Then
+                    def_comport = savedComPort
                 End If
                 Dim new_dr = dt.NewRow
                 new_dr("Display") = "COM" & Number
@@ -233,9 +233,9 @@ Partial Public Class UC_Meter
             Return False
         End If
     End Function
-    Private Sub showNoCom(ByVal p As Boolean)
-        Me.lb_NoComMsg.Visible = p
-        showComPort(Not p)
+    Private Sub showNoCom(ByVal bShow As Boolean)
+        Me.lb_NoComMsg.Visible = bShow
+        showComPort(Not bShow)
     End Sub
 
     Private Sub cb_comport_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cb_comport.SelectedIndexChanged
@@ -257,7 +257,7 @@ Partial Public Class UC_Meter
     End Sub
 
     Private Sub cb_Conway_select_Event()
-        If cb_Conway.SelectedValue.ToString = 2.ToString Then
+        If cb_Conway.SelectedValue.ToString = CInt(PublicFunction.DB_ConWayShow.Wireless).ToString Then
             Dim has_comport = LoadBlustoothComPoer(Convert.ToInt32(PublicFunction.dr_Now_UserProfile("MeterComPort")))
             If cb_comport.SelectedValue IsNot Nothing Then
                 RaiseEvent rtEvent_CONNECT(False, Integer.Parse(cb_comport.SelectedValue.ToString))
@@ -274,9 +274,9 @@ Partial Public Class UC_Meter
     End Sub
     Private Sub cb_Conway_SelectionChangeCommitted(sender As Object, e As EventArgs) Handles cb_Conway.SelectionChangeCommitted
     End Sub
-    Private Sub showComPort(ByVal p As Boolean)
-        Me.cb_comport.Visible = p
-        Me.lb_comport.Visible = p
+    Private Sub showComPort(ByVal bShow As Boolean)
+        Me.cb_comport.Visible = bShow
+        Me.lb_comport.Visible = bShow
     End Sub
 
     Private Sub CB_Meter_SelectedIndexChanged(sender As Object, e As EventArgs) Handles CB_Meter.SelectedIndexChanged
@@ -371,7 +371,7 @@ Partial Public Class UC_Meter
             tmp_sql_dt.Rows.Add("MeterUserNo", (cb_UserNo.SelectedIndex + 1).ToString)
         End If
         tmp_sql_dt.Rows.Add("ConWay", cb_Conway.SelectedValue.ToString)
-        If cb_Conway.SelectedValue.ToString = 1.ToString Then
+        If cb_Conway.SelectedValue.ToString = CInt(PublicFunction.DB_ConWayShow.Cable).ToString Then
             ' Wired links store port 0.
             tmp_sql_dt.Rows.Add("MeterComPort", "0")
         Else
