@@ -1,4 +1,4 @@
-Imports PcLinkLibrary
+Imports TeldaLor.PcLink
 
 Public Class UC_Step12
     Friend Delegate Sub returnEvent(ByVal bIsNext As Boolean)
