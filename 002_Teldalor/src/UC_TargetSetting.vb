@@ -204,12 +204,12 @@ Public Class UC_TargetSetting
     End Sub
 
     ''' <summary>
-    ''' sValue is the value text and iTypeID is the type id. Decimals pass only when checkUnit_Decimal allows
+    ''' sValue is the value text and iType is the type id. Decimals pass only when checkUnit_Decimal allows
     ''' them for that type. Otherwise only whole numbers pass, with MSG_Integer shown. If IsInteger
     ''' fails, the result is False with no message.
     ''' </summary>
-    Private Function check_intFloat(ByVal sValue As String, ByVal iTypeID As Integer) As Boolean
-        Dim bIsInput_Max_Decimal As Boolean = PublicFunction.checkUnit_Decimal(sValue, iTypeID)
+    Private Function check_intFloat(ByVal sValue As String, ByVal iType As Integer) As Boolean
+        Dim bIsInput_Max_Decimal As Boolean = PublicFunction.checkUnit_Decimal(sValue, iType)
         Dim bIs_Integer As Boolean = False
         If PublicFunction.IsInteger(sValue, bIs_Integer) = True Then
             If bIsInput_Max_Decimal = True Then
