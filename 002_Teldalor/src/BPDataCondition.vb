@@ -134,18 +134,18 @@ Public Class BPDataCondition
         DTP_BGTo.Visible = True
         DTP_BGFrom.Enabled = False
         DTP_BGTo.Enabled = False
-        ' These literals must match the DateRange values stored in the "value" column of the data
+        ' The cases are the DateRange values stored in the "value" column of the data
         ' range table.
         Select Case CInt(CB_DataRange.SelectedValue)
-            Case 1
+            Case DateRange.Month_1
                 DTP_BGFrom.Value = DateAdd(DateInterval.Month, -1, Today)
                 DTP_BGTo.Value = Today
-            Case 2 : DTP_BGFrom.Value = DateAdd(DateInterval.Month, -2, Today) : DTP_BGTo.Value = Today
-            Case 3 : DTP_BGFrom.Value = DateAdd(DateInterval.Month, -6, Today) : DTP_BGTo.Value = Today
-            Case 4 : DTP_BGFrom.Value = DateAdd(DateInterval.Year, -1, Today) : DTP_BGTo.Value = Today
+            Case DateRange.Month_2 : DTP_BGFrom.Value = DateAdd(DateInterval.Month, -2, Today) : DTP_BGTo.Value = Today
+            Case DateRange.halfyear : DTP_BGFrom.Value = DateAdd(DateInterval.Month, -6, Today) : DTP_BGTo.Value = Today
+            Case DateRange.year : DTP_BGFrom.Value = DateAdd(DateInterval.Year, -1, Today) : DTP_BGTo.Value = Today
             ' Hidden pickers keep their last dates.
-            Case 99 : DTP_BGFrom.Visible = False : DTP_BGTo.Visible = False : Label4.Visible = False
-            Case 100 : DTP_BGTo.Enabled = True : DTP_BGFrom.Enabled = True
+            Case DateRange.All : DTP_BGFrom.Visible = False : DTP_BGTo.Visible = False : Label4.Visible = False
+            Case DateRange.Userdefine : DTP_BGTo.Enabled = True : DTP_BGFrom.Enabled = True
         End Select
     End Sub
 
